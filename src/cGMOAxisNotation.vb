@@ -1,0 +1,28 @@
+Friend Class cGMOAxisNotation : Inherits cGeometricObject
+
+    ''' <summary>
+    ''' GenerateFromParameters runs only after MyBase.New(2), so it sees whatever state the base
+    ''' constructor set up.
+    ''' </summary>
+    Sub New()
+        MyBase.New(2)
+        GenerateFromParameters()
+    End Sub
+
+    Sub New(ByVal inLx As Double, ByVal inBx As Double, _
+                          ByVal inCap1 As String, _
+                          ByVal inCap2 As String, _
+                          ByVal inCap3 As String)
+
+    End Sub
+
+    Overrides Function SelectInRectangle(ByVal inX1 As Double, ByVal inY1 As Double, _
+                                ByVal inX2 As Double, ByVal inY2 As Double) As Boolean
+        
+    End Function
+
+    Overrides Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+        
+    End Function
+
+End Class

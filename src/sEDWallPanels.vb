@@ -1,0 +1,242 @@
+Option Compare Text
+Imports SelteVo.cAPDEnums
+''' <summary>
+''' Slot 0 of Items is never used: panels sit at 1..Count(), so New(n) makes room for n panels
+''' and New(0) holds none.
+''' </summary>
+Public Structure sEDWallPanels
+    Public Items() As sEDWallPanel
+    Public Sub New(inCount As Integer)
+        ReDim Items(inCount)
+    End Sub
+    ''' <summary>
+    ''' Returns the upper bound, not the array length, because of the unused slot 0. Returns 0
+    ''' when Items is Nothing.
+    ''' </summary>
+    Public Function Count() As Integer
+        If Items IsNot Nothing Then
+            Return Items.GetUpperBound(0)
+        End If
+        Return 0
+    End Function
+    Public Function WallObjectCount() As Integer
+        Dim mCount As Integer = 0
+        For I As Integer = 1 To Count()
+            For J As Integer = 1 To Items(I).WallObjects.Count()
+                mCount = mCount + 1
+            Next
+        Next
+        Return mCount
+    End Function
+    ''' <summary>
+    ''' An index out of range gives a new empty panel on read and is ignored on write, so
+    ''' neither throws.
+    ''' </summary>
+    Public Default Property Item(Index As Integer) As sEDWallPanel
+        Get
+            If Index >= 0 AndAlso Index <= Count() Then
+                Return Items(Index)
+            Else
+                Return New sEDWallPanel
+            End If
+        End Get
+        Set(value As sEDWallPanel)
+            If Index >= 0 AndAlso Index <= Count() Then
+                Items(Index) = value
+            End If
+        End Set
+    End Property
+    ''' <summary>
+    ''' Also works on an empty structure: Count() is 0, so the first panel lands at index 1.
+    ''' </summary>
+    Public Sub Add(inObj As sEDWallPanel)
+        Dim newSize As Integer
+        newSize = Count() + 1
+        ReDim Preserve Items(newSize)
+        Items(newSize) = inObj
+    End Sub
+    Public Sub Add(inObjs As sEDWallPanels)
+        Dim I, mCount, current As Integer
+        mCount = inObjs.Count()
+        current = Count()
+        ReDim Preserve Items(mCount + current)
+        For I = 1 To mCount
+            Items(current + I) = inObjs.Item(I)
+        Next
+    End Sub
+    ''' <summary>
+    ''' Panels whose centre lines share an end point or intersect end up in one group, and the
+    ''' joining is transitive. With inCheckStory, a touching panel on another storey stays out
+    ''' and starts its own group.
+    ''' </summary>
+    Public Function GenerateWallGroups(Optional inCheckStory As Boolean = False) As sEDWallGroups
+        Dim I, J, J1, jCount, cCount As Integer
+        Dim jStr() As String
+        Dim wgCount As Integer
+        Dim isJoined() As Boolean
+        Dim idStr As String
+        Dim tStr() As String
+        Dim outWGs As sEDWallGroups
+        Dim newWG As sEDWallGroup
+
+        cCount = Count()
+        idStr = cAppDet.PrefSets.GetDetPrefVal(DetPrefOptsMainWall.MemberIDPrefix)
+        If cCount > 0 Then
+            ReDim isJoined(cCount)
+            ReDim jStr(0)
+            For I = 1 To cCount
+                If Not isJoined(I) Then
+                    isJoined(I) = True
+                    wgCount = wgCount + 1
+                    ReDim Preserve jStr(wgCount)
+                    ' Str puts a leading space before a positive number, so Str(3) is " 3".
+                    ' The list reads like " 1  4  7", and the split below yields empty entries
+                    ' that are skipped.
+                    jStr(wgCount) = Str(I)
+                    GetConnectedList(jStr(wgCount), I, isJoined, inCheckStory)
+                End If
+            Next
+            outWGs = New sEDWallGroups(wgCount)
+            For J1 = 1 To wgCount
+                J = J1
+                ' The storey and Z offset from Items(1) are only a starting value. Each added
+                ' panel overwrites them, so the group keeps the values of its last listed
+                ' panel.
+                newWG = New sEDWallGroup(Items(1).StoryID, Items(1).ZOffset)
+                outWGs.Item(J) = newWG
+                tStr = jStr(J1).Split(" ".ToCharArray)
+                jCount = tStr.GetUpperBound(0)
+                For I = 0 To jCount
+                    If tStr(I) <> "" Then
+                        ' cCount is reused here as a panel index; the total is no longer
+                        ' needed.
+                        cCount = CInt(tStr(I))
+                        outWGs.Items(J).Panels.Add(Items(cCount))
+                        outWGs.Items(J).StoryID = Items(cCount).StoryID
+                        outWGs.Items(J).ZOffset = Items(cCount).ZOffset
+                        outWGs.Items(J).IDName = cApp.FormatSeqNumber("", J, wgCount)
+                        outWGs.Items(J).Caption = cApp.FormatSeqNumber("WG-", J, wgCount)
+                    End If
+                Next
+            Next
+            Return outWGs
+        Else
+            Return New sEDWallGroups(0)
+        End If
+
+    End Function
+    ''' <summary>
+    ''' Depth-first walk from panel inID. Each panel is marked joined before the recursive call,
+    ''' so it is listed once and cannot be revisited. Recursion depth can reach the panel count.
+    ''' </summary>
+    Private Function GetConnectedList(ByRef inConList As String, _
+                                      ByVal inID As Integer, _
+                                      ByRef isJoined() As Boolean, _
+                                      inCheckStory As Boolean) As FunctionResponse
+        Dim I As Integer
+        Dim N1, N2, N12, N22 As sPoint2D
+        Dim isTrue As Boolean
+        Dim tCount As Integer
+        tCount = UBound(isJoined, 1)
+        N1 = Items(inID).CLine.Pt1
+        N2 = Items(inID).CLine.Pt2
+        For I = 1 To tCount
+            isTrue = False
+            If Not isJoined(I) Then
+                N12 = Items(I).CLine.Pt1
+                N22 = Items(I).CLine.Pt2
+                isTrue = N1.CheckOnPoint(N12) _
+                         Or N1.CheckOnPoint(N22) _
+                         Or N2.CheckOnPoint(N12) _
+                         Or N2.CheckOnPoint(N22)
+                If Not isTrue Then
+                    If Items(inID).CLine.CheckIntersectionWithLine(Items(I).CLine) = LineLineChecks.Intersect Then
+                        isTrue = True
+                    End If
+                End If
+                If isTrue Then
+                    If inCheckStory Then
+                        If Items(inID).StoryID = Items(I).StoryID Then
+                            inConList = inConList & " " & Str(I)
+                            isJoined(I) = True
+                            GetConnectedList(inConList, I, isJoined, inCheckStory)
+                        End If
+                    Else
+                        inConList = inConList & " " & Str(I)
+                        isJoined(I) = True
+                        GetConnectedList(inConList, I, isJoined, inCheckStory)
+                    End If
+                End If
+            End If
+        Next
+    End Function
+    Public Function GenerateWallStacks() As sEDWallPanelStacks
+        Dim I, J1, J11, jCount, cCount As Integer
+        Dim jStr() As String
+        Dim pColCount As Integer
+        Dim isJoined() As Boolean
+        Dim tStr() As String
+        Dim outWSs As sEDWallPanelStacks
+
+        cCount = Count()
+        If cCount > 0 Then
+            ReDim isJoined(cCount)
+            ReDim jStr(0)
+            For I = 1 To cCount
+                If Not isJoined(I) Then
+                    isJoined(I) = True
+                    pColCount = pColCount + 1
+                    ReDim Preserve jStr(pColCount)
+                    jStr(pColCount) = Str(I)
+                    GetConnectedStackList(jStr(pColCount), I, isJoined)
+                End If
+            Next
+            outWSs = New sEDWallPanelStacks(pColCount)
+            For J1 = 1 To pColCount
+                tStr = jStr(J1).Split(" ".ToCharArray)
+                jCount = tStr.GetUpperBound(0)
+                For J11 = 0 To jCount
+                    If tStr(J11) <> "" Then
+                        cCount = CInt(tStr(J11))
+                        outWSs.Items(J1).Panels.Add(Items(cCount))
+                    End If
+                Next
+                outWSs.Items(J1).IDName = cApp.FormatSeqNumber("", J1, pColCount)
+                outWSs.Items(J1).Caption = cApp.FormatSeqNumber("WS-", J1, pColCount)
+            Next
+            Return outWSs
+        Else
+            Return New sEDWallPanelStacks(0)
+
+        End If
+    End Function
+    ''' <summary>
+    ''' Follows panels on the same ray on the storey directly above or below.
+    ''' </summary>
+    Private Function GetConnectedStackList(ByRef inConList As String, _
+                            ByVal inID As Integer, _
+                            ByRef isJoined() As Boolean) As FunctionResponse
+        Dim I As Integer
+        Dim tCount As Integer
+        Dim sID As Integer
+        tCount = UBound(isJoined, 1)
+        sID = Items(inID).StoryID
+        For I = 1 To tCount
+            If Not isJoined(I) Then
+                If (Items(I).StoryID = sID + 1 Or Items(I).StoryID = sID - 1) Then
+                    If Items(inID).CLine.IsSameRayAsLine(Items(I).CLine) Then
+                        inConList = inConList & " " & Str(I)
+                        isJoined(I) = True
+                        GetConnectedStackList(inConList, I, isJoined)
+                        ' Only the first unjoined match in index order is followed, so each
+                        ' call extends the stack by at most one panel. If a panel has matches
+                        ' both above and below, the stack continues one way only; a panel left
+                        ' on the other side starts a separate stack.
+                        Exit For
+                    End If
+                End If
+            End If
+        Next
+    End Function
+
+End Structure

@@ -1,0 +1,596 @@
+Option Compare Text
+
+Imports System.Drawing
+
+Partial Public Structure sGridSystem2D
+    Implements iGraphicEntity2D
+    ''' <summary>
+    ''' A grid system is a value type, so assigning it or passing it by value copies the struct. Its
+    ''' collections are indexed from 1 up to Count, and every loop here follows that rule.
+    ''' </summary>
+    Public IDName As String
+
+    Public DispTag As String
+    Public XMLTag As String
+
+    Public AddDimMargin As Boolean
+    Public AddDimesions As Boolean
+    Private myType As GridSystemTypes
+    Private myGLs As sGridLines2D
+    Private myDLs As sDimLines2D
+    Private myLins As sLines2D
+    Private myBounds As sBounds2D
+    Private myMargins As sMargins2D
+    Private myDispTag As String
+    Private myOrigin As sOriginPoint
+    Private myDrawProps As sDrawProperties
+    Private myTextProps As sTextProperties
+    Private myScaleFact As Double
+
+    ''' <summary>
+    ''' Grid lines, dimension lines and additional lines go through Duplicate, so the new system
+    ''' does not reuse the same arrays through a copied reference.
+    ''' </summary>
+    Public Function Duplcate() As sGridSystem2D
+        Dim oRet As New sGridSystem2D(myGLs.Duplicate, myMargins, myType, myScaleFact)
+        oRet.Origin = Origin
+        oRet.AddDimesions = AddDimesions
+        oRet.AddDimMargin = AddDimMargin
+        oRet.SetDimLines(myDLs.Duplicate)
+        oRet.SetAddinalLines(myLins.Duplicate)
+        Return oRet
+    End Function
+
+    Public Sub SetScaleFactor(ByVal inFact As Double)
+        myScaleFact = inFact
+    End Sub
+
+    Public Property Origin() As sOriginPoint
+        Get
+            Origin = myOrigin
+        End Get
+        Set(ByVal Value As sOriginPoint)
+            myOrigin = Value
+        End Set
+    End Property
+
+    Public ReadOnly Property SystemType() As GridSystemTypes
+        Get
+            SystemType = myType
+        End Get
+    End Property
+
+    Public Sub AddToGridLines(ByVal inGL As sGridLine2D)
+        myGLs.Add(inGL)
+    End Sub
+
+    Public Function GetPlanGridLinesInBounds(ByVal inB As sBounds2D) As sGridLines2D
+        GetPlanGridLinesInBounds = New sGridLines2D
+
+        For lCount As Integer = 1 To myGLs.Count
+            If inB.CheckLineIntersectsOrInside(myGLs(lCount).CLGlobal) = True Then
+                GetPlanGridLinesInBounds.Add(myGLs(lCount))
+            End If
+        Next lCount
+        If GetPlanGridLinesInBounds.Count = 1 Then ReDim GetPlanGridLinesInBounds.GridLines(0)
+
+    End Function
+
+    ''' <summary>
+    ''' Builds a section-view grid from the Primary grid lines that cross inLine. Each crossing
+    ''' becomes an X line whose Cord is its distance from inLine.Pt1. Example: a line from (0,0) to
+    ''' (10,0) that meets a grid line at (4,0) gives an X line at 4.
+    ''' </summary>
+    Public Function GetPlanGridLinesAccrossLine(ByVal inLine As sLine2D) As sGridLines2D
+        Dim nGL As Integer
+        Dim iCount As Integer
+        Dim aBodPts(0) As sPoint2D
+        Dim dDist As Double
+        Dim oGL As sGridLine2D
+        Dim oGLs As sGridLines2D
+
+        nGL = myGLs.Count
+        iCount = 0
+        ' Reserves room for twice the grid line count. The array is trimmed to the real count at
+        ' the end.
+        oGLs = New sGridLines2D(nGL * 2)
+
+        For lCount As Integer = 1 To nGL
+
+            oGL = myGLs(lCount)
+
+            If oGL.GridType = GridLineTypes.Primary Then
+
+                If inLine.CheckIntersectionWithLine(myGLs(lCount).CLGlobal, aBodPts) = LineLineChecks.Intersect Then
+
+                    ' The intersection check fills the crossing point into slot 1 of aBodPts.
+                    dDist = inLine.Pt1.DistanceFromPoint(aBodPts(1))
+                    iCount += 1
+                    oGLs(iCount) = New sGridLine2D(myGLs(lCount).Caption, GridLineDirections.X, dDist)
+                    oGLs.GridLines(iCount).BubbleLoc = GridBubleLocations.AtEnd
+
+                End If
+
+            End If
+
+        Next lCount
+
+        ' A Guide line in the Y direction at 0 is added only when at least one crossing was found.
+        ' It marks the section line itself.
+        If iCount > 0 Then
+
+            iCount += 1
+            oGLs(iCount) = New sGridLine2D("", GridLineDirections.Y, 0)
+            oGLs.GridLines(iCount).GridType = GridLineTypes.Guide
+
+        End If
+
+        ' When nothing crossed, this leaves upper bound 0, so the result's Count is 0.
+        ReDim Preserve oGLs.GridLines(iCount)
+        Return oGLs
+
+    End Function
+
+    ''' <summary>
+    ''' Grid line centre lines take slots 1 to n, and the additional lines are appended after them.
+    ''' </summary>
+    Public Function GetLines() As sLines2D
+        Dim iNGL As Integer
+        Dim oLins As sLines2D
+
+        iNGL = GridLines.Count
+        oLins = New sLines2D(iNGL)
+
+        For lCount As Integer = 1 To iNGL
+            oLins(lCount) = GridLines(lCount).CLine
+        Next lCount
+
+        For lCount As Integer = 1 To myLins.Count
+            oLins.Add(myLins(lCount))
+        Next lCount
+        Return oLins
+
+    End Function
+
+    Public ReadOnly Property GridLines() As sGridLines2D
+        Get
+            GridLines = myGLs
+        End Get
+    End Property
+
+    Public Sub SetGridLines(ByVal inGLs As sGridLines2D)
+        myGLs = inGLs
+    End Sub
+
+    Public ReadOnly Property DimLines() As sDimLines2D
+        Get
+            DimLines = myDLs
+        End Get
+    End Property
+
+    Public Sub SetAddinalLines(ByVal inLins As sLines2D)
+        myLins = inLins
+    End Sub
+
+    Public Sub SetDimLines(ByVal inGLs As sDimLines2D)
+        myDLs = inGLs
+    End Sub
+
+    Public Sub GenerateLinesForGridLines()
+        Dim dBufDist As Double
+
+        ' A scale factor of exactly 1 is replaced by 96, and the new value stays in the field.
+        If myScaleFact = 1 Then
+            myScaleFact = 96
+        End If
+
+        ' Example: a text size of 0.125 in at scale 96 gives a buffer of 24. Only the ortho layout
+        ' uses this buffer.
+        dBufDist = 2 * cApp.CurrentTextSizeInInch * myScaleFact
+
+        Select Case myType
+            Case GridSystemTypes.Ortho
+                GenerateLinesForOrthoSystem(dBufDist)
+
+            Case GridSystemTypes.Cylindrical
+                GenerateLinesForCylidrical()
+        End Select
+
+    End Sub
+
+    Public Property DisplayTag() As String
+        Get
+            DisplayTag = myDispTag
+        End Get
+        Set(ByVal Value As String)
+            myDispTag = Value
+        End Set
+    End Property
+
+    Public Function CompareTo(ByVal obj As Object) As Integer Implements iCompare.CompareTo
+
+    End Function
+
+    ''' <summary>
+    ''' Each grid line and each additional line gets the system's draw and text properties before
+    ''' drawing, which overwrites its own. Dimension lines take the text colour for their line, fill
+    ''' and label.
+    ''' </summary>
+    Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntity2D.Draw2D
+        Dim lCount As Integer
+
+        For lCount = 1 To myGLs.Count
+            myGLs.GridLines(lCount).DrawProperties = myDrawProps
+            myGLs.GridLines(lCount).TextProperties = myTextProps
+            myGLs(lCount).Draw2D(inPaper, inViewer)
+        Next lCount
+        For lCount = 1 To myLins.Count
+            myLins.Lines(lCount).DrawProperties = myDrawProps
+            myLins.Lines(lCount).TextProperties = myTextProps
+            myLins(lCount).Draw2D(inPaper, inViewer)
+        Next lCount
+
+        Dim oDL As sDimLine2D
+        For lCount = 1 To myDLs.Count
+            oDL = myDLs(lCount)
+            oDL.DrawProps.LineColor = myTextProps.Color
+            oDL.DrawProps.FillColor1 = myTextProps.Color
+            oDL.DrawProps.Filled = True
+            oDL.TextProps.Color = myTextProps.Color
+            oDL.TextProps.VAlign = myTextProps.VAlign
+            oDL.Draw2D(inPaper, inViewer)
+        Next lCount
+
+
+    End Function
+
+    ''' <summary>
+    ''' Lines no longer than ten times the point-merge tolerance come back as a dimension line with
+    ''' an empty label. Longer ones are labelled with their length formatted in working units.
+    ''' </summary>
+    Private Function GetDimensionLine(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As sDimLine2D
+        Dim oLine As New sLine2D(inX1, inY1, inX2, inY2)
+        Dim dLen As Double
+
+        dLen = oLine.Length()
+        If dLen > cApp.Tol.PointMerge * 10 Then
+            Dim sBufTag As String
+            sBufTag = cApp.WorkUnits.ConvertUnitAndFormatNumber(dLen, DataTypes.Length)
+
+            Dim oDL As New sDimLine2D(sBufTag, oLine.Pt1, oLine.Pt2, oLine.Pt2)
+
+            oDL.DrawProps.LineColor = myTextProps.Color
+            oDL.DrawProps.FillColor1 = myTextProps.Color
+            oDL.DrawProps.Filled = True
+            oDL.TextProps.Color = myTextProps.Color
+            oDL.TextProps.VAlign = myTextProps.VAlign
+
+            GetDimensionLine = oDL
+        Else
+            GetDimensionLine = New sDimLine2D("")
+        End If
+
+    End Function
+
+    Private Function WriteDimensionToGrFile(ByVal inGRF As cGraphicFileWriter, ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As FunctionResponse
+        Dim oLine As New sLine2D(inX1, inY1, inX2, inY2)
+        Dim dLen As Double
+
+        dLen = oLine.Length()
+        ' The length is scaled before the tolerance test and the label, so both work in scaled
+        ' units. Nothing is written for shorter lines.
+        dLen *= myScaleFact
+
+        If dLen > cApp.Tol.PointMerge * 10 Then
+            Dim sBufTag As String
+            sBufTag = cApp.WorkUnits.ConvertUnitAndFormatNumber(dLen, DataTypes.Length)
+
+            Dim oDL As New sDimLine2D(sBufTag, oLine.Pt1, oLine.Pt2, oLine.Pt2)
+
+            oDL.DrawProps.LineColor = myTextProps.Color
+            oDL.DrawProps.FillColor1 = myTextProps.Color
+            oDL.DrawProps.Filled = True
+            oDL.TextProps.Color = myTextProps.Color
+            oDL.TextProps.VAlign = myTextProps.VAlign
+
+            inGRF.WriteDimLine2D(oDL)
+        End If
+
+    End Function
+
+    Public Property DrawProperties() As sDrawProperties Implements iGraphicEntity2D.DrawProperties
+        Get
+            DrawProperties = myDrawProps
+        End Get
+        Set(ByVal Value As sDrawProperties)
+            myDrawProps = Value
+        End Set
+    End Property
+
+    Public Function GetBounds() As sBounds2D
+        GetBounds = myBounds
+    End Function
+
+    ''' <summary>
+    ''' The cached bounds are not moved here. GetBounds returns them unchanged until UpdateBounds
+    ''' runs again.
+    ''' </summary>
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
+        For lCount As Integer = 1 To myGLs.Count
+            myGLs.GridLines(lCount).CLine.Move(inDx, inDy)
+        Next
+
+        For lCount As Integer = 1 To myDLs.Count
+            myDLs.DimLines(lCount).Move(inDx, inDy)
+        Next lCount
+        For lCount As Integer = 1 To myLins.Count
+            myLins.Lines(lCount).Move(inDx, inDy)
+        Next lCount
+    End Sub
+
+    Public Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntity2D.ReadFromGraphicFile
+
+    End Function
+
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
+
+    End Sub
+
+    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
+
+    End Sub
+
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
+        For lCount As Integer = 1 To myGLs.Count
+            myGLs.GridLines(lCount).CLine.Scale(inDx, inDy)
+        Next
+
+        For lCount As Integer = 1 To myDLs.Count
+            myDLs.DimLines(lCount).Scale(inDx, inDy)
+        Next lCount
+        For lCount As Integer = 1 To myLins.Count
+            myLins.Lines(lCount).Scale(inDx, inDy)
+        Next lCount
+    End Sub
+
+    Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
+
+    End Sub
+
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
+
+    End Function
+
+    Public Function SelectInRectangle(ByVal inRect As sRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
+
+    End Function
+
+    Public Property TextProperties() As sTextProperties
+        Get
+            TextProperties = myTextProps
+        End Get
+        Set(ByVal Value As sTextProperties)
+            myTextProps = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Builds bounds from grid line coordinates instead of geometry. X-direction lines set the X
+    ''' extent, Y-direction lines set the Y extent, and T lines add their centre line. Lines whose
+    ''' Cord is 1e6 or more in size are skipped.
+    ''' </summary>
+    Private Sub UpdateLocalModelBounds(ByRef inBound As sBounds2D)
+        Dim iNGL As Integer
+        Dim fDistLim As Double
+
+        iNGL = myGLs.Count
+        Dim oBounds As New sBounds2D(0)
+        fDistLim = 1000000
+
+        For lCount As Integer = 1 To iNGL
+            If myGLs(lCount).Cord > -fDistLim And myGLs(lCount).Cord < fDistLim Then
+                Select Case myGLs(lCount).Direction
+                    Case GridLineDirections.X
+                        oBounds.MinX = Math.Min(oBounds.MinX, myGLs(lCount).Cord)
+                        oBounds.MaxX = Math.Max(oBounds.MaxX, myGLs(lCount).Cord)
+                    Case GridLineDirections.Y
+                        oBounds.MinY = Math.Min(oBounds.MinY, myGLs(lCount).Cord)
+                        oBounds.MaxY = Math.Max(oBounds.MaxY, myGLs(lCount).Cord)
+                    Case GridLineDirections.T
+                        myGLs(lCount).CLine.UpdateBounds(oBounds)
+                End Select
+            End If
+        Next lCount
+        ' An extent this large is treated as unset for that direction, and the extent already in
+        ' inBound is used instead.
+        If oBounds.Width > 3.4028234663852886E+37 Then
+            oBounds.MinX = inBound.MinX
+            oBounds.MaxX = inBound.MaxX
+        End If
+        If oBounds.Height > 3.4028234663852886E+37 Then
+            oBounds.MinY = inBound.MinY
+            oBounds.MaxY = inBound.MaxY
+        End If
+
+        ' Absolute margins are added as plain distances on each side. Any other margins go through
+        ' AdjustByMargins.
+        If myMargins.Absolute = True Then
+            oBounds.MinX -= myMargins.Left
+            oBounds.MinY -= myMargins.Bottom
+            oBounds.MaxX += myMargins.Right
+            oBounds.MaxY += myMargins.Top
+        Else
+            Call oBounds.AdjustByMargins(myMargins)
+        End If
+        inBound.Update(oBounds)
+    End Sub
+
+    ''' <summary>
+    ''' With no grid lines this does nothing, and the cached bounds are kept. Only lines of positive
+    ''' length count.
+    ''' </summary>
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
+        Dim iNGL As Integer
+
+        iNGL = myGLs.Count
+        If iNGL > 0 Then
+            Dim oBounds As New sBounds2D(0)
+
+            For lCount As Integer = 1 To iNGL
+                If myGLs(lCount).CLine.Length > 0 Then
+                    myGLs(lCount).CLine.UpdateBounds(oBounds)
+                End If
+
+            Next lCount
+
+            For lCount As Integer = 1 To myLins.Count
+                If myLins(lCount).Length > 0 Then
+                    myLins(lCount).UpdateBounds(oBounds)
+                End If
+
+            Next lCount
+
+            ' When no line had length, the bounds come from the Cord values instead. Only this
+            ' fallback is divided by the scale factor, and a factor of 0 skips that division.
+            If oBounds.IsValid() = False Then
+                Call UpdateLocalModelBounds(oBounds)
+                If myScaleFact <> 0 Then
+                    Call oBounds.Scale(1 / myScaleFact, 1 / myScaleFact)
+                End If
+            End If
+            ' The cached bounds are what GetBounds returns.
+            myBounds = oBounds
+            inBound.Update(oBounds)
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Grid lines and additional lines get the same property overwrite as in Draw2D before they are
+    ''' written.
+    ''' </summary>
+    Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
+        Dim lCount As Integer
+
+        For lCount = 1 To myGLs.Count
+            myGLs.GridLines(lCount).DrawProperties = myDrawProps
+            myGLs.GridLines(lCount).TextProperties = myTextProps
+            myGLs(lCount).WriteToGraphicFile(inGRF)
+        Next lCount
+        For lCount = 1 To myLins.Count
+            myLins.Lines(lCount).DrawProperties = myDrawProps
+            myLins.Lines(lCount).TextProperties = myTextProps
+            myLins.Lines(lCount).WriteToGraphicFile(inGRF)
+        Next lCount
+
+        Dim oDL As sDimLine2D
+        For lCount = 1 To myDLs.Count
+            oDL = myDLs(lCount)
+            oDL.DrawProps.LineColor = myTextProps.Color
+            oDL.DrawProps.FillColor1 = myTextProps.Color
+            oDL.DrawProps.Filled = True
+            oDL.TextProps.Color = myTextProps.Color
+            oDL.TextProps.VAlign = myTextProps.VAlign
+            oDL.WriteToGraphicFile(inGRF)
+        Next lCount
+    End Function
+
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+
+        ' The default tag is stored in the field, so later writes from this same instance reuse
+        ' it.
+        If XMLTag = "" Then XMLTag = "GridSystem2D"
+
+        With inFile
+            ' Child elements are written in this order: flags, scale, type, translation, rotation,
+            ' margins, grid lines, dimension lines, additional lines.
+            .WriteNodeStart(XMLTag, inTabs)
+            .WriteValueLine("AddDimMargin", AddDimMargin, inTabs + 1)
+            .WriteValueLine("AddDimesions", AddDimesions.ToString, inTabs + 1)
+            .WriteValueLine("ScaleFactor", cApp.DblToStr(myScaleFact), inTabs + 1)
+            .WriteValueLine("SysType", SystemType.ToString, inTabs + 1)
+            myOrigin.Point.WriteToXML(inFile, inTabs + 1, "Translation")
+            myOrigin.Rot.WriteToXML(inFile, inTabs + 1, "Rotation")
+            myMargins.WriteAttributesToXML(inFile, inTabs + 1, "Margins")
+            myGLs.WriteToXML(inFile, inTabs + 1)
+            myDLs.WriteToXML(inFile, inTabs + 1)
+            myLins.WriteToXML(inFile, inTabs + 1)
+            .WriteNodeEnd(XMLTag, inTabs)
+        End With
+    End Function
+
+    Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+
+    End Sub
+
+    Public Sub Clip1(ByVal inPg As sPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+
+    End Sub
+
+    Public Sub Clip2(ByVal inRect As sRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
+
+    End Sub
+
+    Public Function EntityType() As String Implements iGraphicEntity2D.EntityType
+        EntityType = GraphicEntityTypes.SpecialFittings
+    End Function
+
+    Public Property IsAlive() As Boolean Implements iGraphicEntity2D.IsAlive
+        Get
+
+        End Get
+        Set(ByVal Value As Boolean)
+
+        End Set
+    End Property
+
+    Public Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes) Implements iGraphicEntity2D.FlipAboutAxis
+
+    End Sub
+
+    Public Sub FlipAboutLine(ByVal inLine As sLine2D) Implements iGraphicEntity2D.FlipAboutLine
+
+    End Sub
+
+    Public Property Tag() As String Implements iGraphicEntity2D.Tag
+        Get
+
+        End Get
+        Set(ByVal Value As String)
+
+        End Set
+    End Property
+
+    Public Property Edited() As Boolean Implements iGraphicEntity2D.Edited
+        Get
+
+        End Get
+        Set(ByVal Value As Boolean)
+
+        End Set
+    End Property
+
+    Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.CopyCurrentToPrevious
+
+    End Sub
+
+    Public Property ArrowEnd() As sArrowHead Implements iGraphicEntity2D.ArrowEnd
+        Get
+
+        End Get
+        Set(ByVal Value As sArrowHead)
+
+        End Set
+    End Property
+
+    Public Property ArrowStart() As sArrowHead Implements iGraphicEntity2D.ArrowStart
+        Get
+
+        End Get
+        Set(ByVal Value As sArrowHead)
+
+        End Set
+    End Property
+
+End Structure
