@@ -545,3 +545,956 @@ Public Enum DesignSeismicLevels
 End Enum
 
 #End Region
+
+Public Enum DetailingRunOpts
+    NewModelRunNew = 0
+    OldModelRunNew = 1
+    OldModelSynchronize = 2
+End Enum
+
+Public Enum DetPrefOptsMainColumnHRS
+    MemberIDPrefix = 0
+    DetAllCols = 1
+    DetSimilarCols = 2
+    ElevColumnID = 3
+    ElevGroupID = 4
+    ElevSectionID = 5
+    PlanColumnID = 6
+    PlanGroupID = 7
+    PlanSectionID = 8
+End Enum
+
+Public Enum DetPrefOptsMainFooting
+    MemberIDPrefix = 0
+    BotBarPercent = 1
+    BotBarSize = 2
+    BotBarXDirSize = 3
+    BotBarXDirSp = 4
+    BotBarYDirSize = 5
+    BotBatYDirSp = 6
+    DetailAboveTypical = 7
+    DetailAllBars = 8
+    EnforceMinAst = 9
+    LargestBarSize = 10
+    MaxBarLength = 11
+    MaxBarNo = 12
+    MaxBarSp = 13
+    MaxExcessArea = 14
+    MinBarNo = 15
+    MinBarSp = 16
+    OpeningsBarExtension = 17
+    OpeningsBarSize = 18
+    OpeningsEdgeBarNo = 19
+    SeqID = 20
+    SmallestBarLength = 21
+    SmallestBarSize = 22
+    TopBarPercent = 23
+    TopBarSize = 24
+    TopBarsYDirSp = 25
+    TopBarXDirSize = 26
+    TopBarXDirSp = 27
+    TopBarYDirSize = 28
+End Enum
+
+Public Enum DetPrefOptsMainMat
+    BotBarPercent = 0
+    BotBarSize = 1
+    BotBarXDirSize = 2
+    BotBarXDirSp = 3
+    BotBarYDirSize = 4
+    BotBatYDirSp = 5
+    EnforceMinAst = 6
+    LargestBarSize = 7
+    MaxBarLength = 8
+    MaxBarNo = 9
+    MaxBarSp = 10
+    MaxExcessArea = 11
+    MinBarNo = 12
+    MinBarSp = 13
+    OpeningsBarExtension = 14
+    OpeningsBarSize = 15
+    OpeningsEdgeBarNo = 16
+    SmallestBarLength = 17
+    SmallestBarSize = 18
+    TopBarPercent = 19
+    TopBarSize = 20
+    TopBarsYDirSp = 21
+    TopBarXDirSize = 22
+    TopBarXDirSp = 23
+    TopBarYDirSize = 24
+End Enum
+
+Public Enum DetPrefOptsMainSlab
+    BotBarXDirSize = 0
+    BotBarXDirSp = 1
+    BotBarYDirSize = 2
+    BotBarYDirSp = 3
+    ColStripBot = 4
+    ColStripBotPercent = 5
+    ColStripTop = 6
+    ColStripTopPercent = 7
+    EnforceMinAst = 8
+    LargestBarSize = 9
+    MaxBarNo = 10
+    MaxBarSp = 11
+    MaxExcessArea = 12
+    MidStripBot = 13
+    MidStripBotPercent = 14
+    MidStripTop = 15
+    MidStripTopPercent = 16
+    MinBarNo = 17
+    MinBarSp = 18
+    OpeningsBarExtension = 19
+    OpeningsBarSize = 20
+    OpeningsEdgeBarNo = 21
+    RibBotBarNo = 22
+    RibBotBarSize = 23
+    RibStirrupNo = 24
+    RibStirrupSize = 25
+    RibTopBarNo = 26
+    RibTopBarSize = 27
+    SmallestBarLength = 28
+    SmallestBarSize = 29
+    TopBarXDirSize = 30
+    TopBarXDirSp = 31
+    TopBarYDirSize = 32
+    TopBarYDirSp = 33
+    WaffleTopSlabBarSize = 34
+    WaffleTopSlabBarSp = 35
+End Enum
+
+Public Enum DetPrefOptsMainWall
+    MemberIDPrefix = 0
+    DetAllWalls = 1
+    DetSimilarWalls = 2
+    EnforceMinAst = 3
+    HzBarPercent = 4
+    HzBarSize = 5
+    JointBarPercent = 6
+    JointBarSize = 7
+    KickerLength = 8
+    LargestBarSize = 9
+    MaxBarNo = 10
+    MaxBarSp = 11
+    MaxExcessArea = 12
+    MinBarNo = 13
+    MinBarSp = 14
+    MinDevLength = 15
+    MinSpliceL = 16
+    OpeningsBarSize = 17
+    OpeningsEdgeBarNo = 18
+    SeqID = 19
+    SmallestBarLength = 20
+    SmallestBarSize = 21
+    SpliceAboveFloor = 22
+    SpliceAtMidheight = 23
+    VtBarPercent = 24
+    VtBarSize = 25
+End Enum
+
+Public Enum DetPrefTypes
+    None = 0
+    Parameter = 1
+End Enum
+
+Public Enum DetProjectInfo
+    None = 0
+End Enum
+
+Public Enum DetQuadEdgeTypes
+    None = 0
+    Expand = 1
+    QuadAbove = 2
+    QuadBelow = 3
+    QuadSame = 4
+    Opening = 5
+    SlabEdge = 6
+End Enum
+
+Public Enum DetStandards
+    ACI_315_05 = 0
+    BS_8666_05 = 1
+    Indian = 2
+    European = 3
+End Enum
+
+Public Enum DetTendonEndTypes
+    Anchor = 0
+    Jack = 1
+End Enum
+
+Public Enum DetViewPlaceOpts
+    None = 0
+    AutoWrap = 1
+    ScaleToFit = 2
+End Enum
+
+Public Enum DetViewPlaceOptsMain
+    PlanDivideToFit = 0
+    PlanKeepView = 1
+    PlanScaleToFit = 2
+    SectsDivideToFit = 3
+    SectsKeepView = 4
+    SectsScaleToFit = 5
+    TableDivideToFit = 6
+    TableKeepView = 7
+    TableScaleToFit = 8
+End Enum
+
+Public Enum DimMarkerTypes
+    ArrowSimpleFilled = 0
+    ArrowTriangle = 1
+    MarkCircle = 2
+    ArrowParallel = 3
+    ArrowShort = 4
+    ArrowShortFilled = 5
+    ArrowSimple = 6
+    ArrowTriangleShort = 7
+    FullAuto = 8
+    MarkSquare = 9
+    TickInclined = 10
+    TickInclShort = 11
+    TickVerticle = 12
+    TickVertLong = 13
+End Enum
+
+Public Enum DrawingTypes
+    BeamElevations = 0
+    CoverSheet = 1
+    GeneralNotes = 2
+    BeamFraming = 3
+    ColElevations = 4
+    WallGroupPlans = 5
+    BeamFramingHRS = 6
+    ColEleTableHRS = 7
+    ColumnFraming = 8
+    ColumnFramingHRS = 9
+    FootingFraming = 10
+    FootingPlan = 11
+    FootingTable = 12
+    FrameFraming = 13
+    MatFraming = 14
+    MatPlanBot = 15
+    MatPlanTop = 16
+    MatSections = 17
+    SlabFraming = 18
+    SlabPlanBot = 19
+    SlabPlanTop = 20
+    SlabSections = 21
+    TendonLayout = 22
+    WallGroupFraming = 23
+    WallStackElevations = 24
+    WallStackFraming = 25
+    BeamEleTable = 26
+    BeamElevationsHRS = 27
+    Blank = 28
+    ColEleTable = 29
+    ColElevationsHRS = 30
+    MatPlan = 31
+    SlabPlan = 32
+End Enum
+
+Public Enum DrgSnapGridModes
+    OnViewMoved = 0
+End Enum
+
+Public Enum eDataBaseUnits
+    Eng_lb_in = 1
+    Eng_lb_ft = 2
+    Eng_Kip_in = 3
+    Eng_Kip_ft = 4
+    Met_KN_mm = 5
+    Met_KN_m = 6
+    Met_Kgf_mm = 7
+    Met_Kgf_m = 8
+    Met_N_mm = 9
+    Met_N_m = 10
+    Met_Ton_mm = 11
+    Met_Ton_m = 12
+    MetAlt_KN_cm = 13
+    MetAlt_Kgf_cm = 14
+    MetAlt_N_cm = 15
+    MetAlt_Ton_cm = 16
+End Enum
+
+Public Enum eDetUnitsSystem
+    None = 0
+    Metric_mm = 1
+    Metric_cm = 2
+    Metric_m = 3
+    Eng_in = 4
+    Eng_ft = 5
+    Pound = 6
+    Kip = 7
+    Ton = 8
+    Newton = 9
+    KiloNewton = 10
+    Kilogram = 11
+    MTon = 12
+End Enum
+
+Public Enum eHelp
+    cHelpFilePrintView = 0
+End Enum
+
+Public Enum ExceptionActions
+    ShowMessageAndLog = 0
+    AddToLog = 1
+    ShowMessage = 2
+End Enum
+
+Public Enum ExceptionLevels
+    None = 0
+    Serious = 1
+    Fatal = 2
+    Information = 3
+    Warning = 4
+    Question = 5
+End Enum
+
+Public Enum fHelp
+    ePrefDimLineProps = 0
+End Enum
+
+Public Enum FlipAxisTypes
+    None = 0
+    GlobalX = 1
+    GlobalY = 2
+    LocalX = 3
+    LocalY = 4
+End Enum
+
+Public Enum FunctionResponse
+    OK = 0
+    NotOK = 1
+    Cancelled = 2
+    Aborted = 3
+    None = 4
+End Enum
+
+Public Enum GraphicEntityTypes
+    RebarCall = 0
+    SpecialFittings = 1
+    Symbol = 2
+End Enum
+
+Public Enum GraphicObjectsDrawModes
+    OutlineOnly = 0
+End Enum
+
+Public Enum GrCursorTypes
+    DefaultType = 0
+    DrawPlus = 1
+    MoveX = 2
+    MoveXY = 3
+    NotMoveable = 4
+    Pan = 5
+    Previous = 6
+    SizeRotate = 7
+    SizeX = 8
+    SizeXY = 9
+    SizeY = 10
+    Wait = 11
+    ZoomWin = 12
+    MoveY = 13
+End Enum
+
+Public Enum GrDrawContraintTypes
+    None = 0
+    FullAuto = 1
+    Angle = 2
+    DxDy = 3
+    Length = 4
+    LengthAndAngle = 5
+    X = 6
+    Y = 7
+    A45 = 8
+    XY = 9
+    XY45 = 10
+End Enum
+
+Public Enum GrDrawEndModes
+    TwoClick = 0
+    FullAuto = 1
+    OneClick = 2
+    ThreeClick = 3
+End Enum
+
+Public Enum GrEntityTypes
+    sLine2D = 0
+    sPoint2D = 1
+End Enum
+
+Public Enum GridBubleLocations
+    None = 0
+    AtStart = 1
+    AtEnd = 2
+End Enum
+
+Public Enum GridLineDirections
+    X = 0
+    Y = 1
+    T = 2
+End Enum
+
+Public Enum GridLineTypes
+    Primary = 0
+    Guide = 1
+End Enum
+
+Public Enum GridSystemTypes
+    Ortho = 0
+    Cylindrical = 1
+    ObliqueXY = 2
+End Enum
+
+Public Enum GrViewerModes
+    MovePan = 0
+    ZoomWindow = 1
+    DrawLine = 2
+    SelectGen = 3
+    DrawObject = 4
+    DrawPolygon = 5
+    DrawPolyline = 6
+    DrawCurveGen = 7
+    DrawRectangle = 8
+    DrawBezier4Pt = 9
+    DrawBezierCont = 10
+    DrawDimLine3Pt = 11
+    DrawPoint = 12
+    RotateCamera = 13
+    ZoomInOut = 14
+    SlectInRect2D = 15
+    MoveWalk = 16
+    SelectAtPoint = 17
+End Enum
+
+Public Enum HelpContextIDs
+    idhIramFileExportDrawings = 0
+End Enum
+
+Public Enum HelpTopicIDs
+    ZenleLixSAP_FormCallRebarEditorBeam = 0
+    ZenleLixSAP_FormCallRebarEditorBeamOptions = 1
+End Enum
+
+Public Enum HorAlignTypes
+    None = 0
+    Mid = 1
+    Left = 2
+    FullAuto = 3
+    Right = 4
+    OutLeft = 5
+    OutRight = 6
+End Enum
+
+Public Enum LengthUnitTypes
+    None = 0
+    Inch = 1
+    Foot = 2
+    Millimeter = 3
+    Centimeter = 4
+    Meter = 5
+End Enum
+
+Public Enum LineLineChecks
+    Intersect = 0
+    SameRay = 1
+    OutofSegment = 2
+    Parallel = 3
+End Enum
+
+Public Enum LineOffsetChecks
+    OnLevel = 0
+    FullyAbove = 1
+    FullyBelow = 2
+    Intersect = 3
+End Enum
+
+Public Enum LocalLanguages
+    Chinese = 0
+    English = 1
+    Thai = 2
+End Enum
+
+Public Enum MemberDetViewTypes
+    Section = 0
+    Framing = 1
+    Elevation = 2
+    BOQ = 3
+    SectionNoBars = 4
+    Table = 5
+    Plan = 6
+    RebarSchedule = 7
+    RebarTable = 8
+    PlanNoBars = 9
+    ElevationAllBars = 10
+    PlanBot = 11
+    PlanTop = 12
+    PlanAllBars = 13
+    PlanAllBarsBot = 14
+    AstProfileA = 15
+    ElvationTendonCurve = 16
+    PlanAllBarsTop = 17
+    PlanTendons = 18
+    PlanAllTendons = 19
+    TabBeamCurtailment = 20
+    TabDrawingList = 21
+    TabGeneralNotes = 22
+    TabRebarShapeSymbols = 23
+    TabSlabCurtailmentCol = 24
+    TabSlabCurtailmentMid = 25
+    TendonCurvePointsTable = 26
+    AstProfileB = 27
+    General = 28
+    TabDisclaimer = 29
+    TendonSchedule = 30
+End Enum
+
+Public Enum MemberTypes
+    SubModel = 0
+    Mat = 1
+    Slab = 2
+    BeamCont = 3
+    Footing = 4
+    Beam = 5
+    ColStack = 6
+    WallGroup = 7
+    WallStack = 8
+    Tendon = 9
+    Column = 10
+    User = 11
+    Frame = 12
+    Wall = 13
+End Enum
+
+Public Enum MeshTypes
+    Lines = 0
+End Enum
+
+Public Enum ModelEntityTypes
+    tSectionCut2D = 0
+End Enum
+
+Public Enum NorthSymbolTypes
+    ArrowCircle = 0
+End Enum
+
+Public Enum ObjectAlignTypes
+    Bottom = 0
+    Center = 1
+    Left = 2
+    Middle = 3
+    Right = 4
+    Top = 5
+End Enum
+
+Public Enum ObjectCompareResults
+    None = 0
+    PartailMatch = 1
+    ExactMatch = 2
+    NoMatch = 3
+End Enum
+
+Public Enum ObjViewCategories
+    None = 0
+    SlabPlan = 1
+    Beam = 2
+    General = 3
+    Wall = 4
+    Footing = 5
+    Column = 6
+    Table = 7
+End Enum
+
+Public Enum OutputDevices
+    GDIPlus = 0
+    Printer = 1
+End Enum
+
+Public Enum PointLineChecks
+    OnLine = 0
+    OnPt1 = 1
+    RightOfRay = 2
+    LeftOfRay = 3
+    OnPt2 = 4
+    OnRay = 5
+End Enum
+
+Public Enum ProjectionTypes
+    None = 0
+    ModelXY = 1
+    Perspective = 2
+    Planner = 3
+End Enum
+
+Public Enum RCDetViewItems
+    ViewCaption = 0
+    ColumnOL = 1
+    SlabXSDim = 2
+    ColumnXS = 3
+    RebarBeamCall = 4
+    WallOL = 5
+    RebarWallEleFF = 6
+    SectionMarkBeam = 7
+    TendonForceR = 8
+    ColumnDim = 9
+    GridLine = 10
+    SlabOL = 11
+    BeamNo = 12
+    BeamOL = 13
+    RebarBeamBot = 14
+    RebarBeamTop = 15
+    RebarStripsA = 16
+    WallEle = 17
+    AstProfileAct = 18
+    AstProfileReq = 19
+    BeamDim = 20
+    BeamDimXS = 21
+    RebarSlabPlanBot = 22
+    RebarSlabPlanTop = 23
+    RebarStripsB = 24
+    RebarWallEleNF = 25
+    StoryID = 26
+    StoryLevel = 27
+    TendonEleCordy = 28
+    WallDim = 29
+    BeamEle = 30
+    RebarSlabPlanCall = 31
+    RebarSlabXSCall = 32
+    SectionMarkSlab = 33
+    TendonEnds = 34
+    ColumnDimXS = 35
+    MembDataDn = 36
+    RebarBeamWeb = 37
+    RebarColCall = 38
+    RebarStripOL = 39
+    RebarWallXSCall = 40
+    RebarWallXSXs = 41
+    TendonForceL = 42
+    WallCL = 43
+    WallFill = 44
+    WallNo = 45
+    BeamCL = 46
+    BeamFraming = 47
+    BeamXS = 48
+    ColumnEle = 49
+    ColumnNo = 50
+    DetRegionAng = 51
+    Ghost = 52
+    MemberDesc = 53
+    RebarBeamDim = 54
+    RebarColWeb = 55
+    RebarColXS = 56
+    RebarSlabXSEle = 57
+    RebarSlabXSXs = 58
+    RebarWallEleCall = 59
+    RebarWallXSEle = 60
+    SectionMarkCol = 61
+    TableText = 62
+    TendonCLine = 63
+    WallXS = 64
+    WallXSEle = 65
+    FootingNo = 66
+    FootingOL = 67
+    RebarColEle = 68
+    RibOL = 69
+    SlabXS = 70
+    TableHeadText = 71
+    TableLines = 72
+    TableOutline = 73
+    TendonEleCordX = 74
+End Enum
+
+Public Enum RCMemberTypes
+    Columns = 0
+    Slabs = 1
+    Beams = 2
+    Walls = 3
+    Footings = 4
+    Mats = 5
+End Enum
+
+Public Enum Rebar3DLocation
+    BotBar = 0
+    TopBar = 1
+End Enum
+
+Public Enum Rebar3DMemberType
+    SlabStrip = 0
+    Tendon = 1
+End Enum
+
+Public Enum RebarAstSelectionChecks
+    None = 0
+    AstTooLarge = 1
+    AstTooSmall = 2
+    WithinLimits = 3
+End Enum
+
+Public Enum RebarCoatingForLd
+    None = 0
+    Eppoxy = 1
+End Enum
+
+Public Enum RebarEndCodes
+    None = 0
+    Cut = 1
+    Bend90 = 2
+    Curtail = 3
+    Bend180 = 4
+    Joggle = 5
+    Bend135 = 6
+    Bend45 = 7
+End Enum
+
+Public Enum RebarLocations
+    Top = 0
+    Bottom = 1
+    Middle = 2
+    Stirrups = 3
+    Corner = 4
+    CornerTop = 5
+End Enum
+
+Public Enum RebarPlacementCodes
+    None = 0
+    BE1 = 1
+    BE2 = 2
+    TE1 = 3
+    TE2 = 4
+    BI1 = 5
+    BI2 = 6
+    TI1 = 7
+    TI2 = 8
+End Enum
+
+Public Enum RebarSetTypes
+    None = 0
+End Enum
+
+Public Enum RebarSetTypesCSI
+    None = 0
+End Enum
+
+Public Enum RebarSetTypesZENLELIX
+    Canadian = 0
+    SI = 1
+    USCustomary = 2
+    User = 3
+    USSoftMetric = 4
+End Enum
+
+Public Enum RebarShapeCodes
+    Straight = 0
+    Rectangular = 1
+    JoggleDouble = 2
+    JoggleSingle = 3
+    UEqual = 4
+    RectangularLapped = 5
+    UunEqqual = 6
+    Circle = 7
+    Diamond = 8
+    Spiral = 9
+End Enum
+
+Public Enum RebarStirrupShapes
+    Rectangle135 = 0
+    Rectangle90 = 1
+End Enum
+
+Public Enum RebarStripLayerTypes
+    StripA = 0
+    StripB = 1
+End Enum
+
+Public Enum RebarTypesForLd
+    Deformed1 = 0
+    Plain = 1
+    Deformed2 = 2
+    Fabric = 3
+End Enum
+
+Public Enum RebarUsageTypes
+    Any = 0
+    Compression = 1
+    Shear = 2
+End Enum
+
+Public Enum RevisionCodes
+    None = 0
+    Modified = 1
+    UnChanged = 2
+    Deleted = 3
+    NewItem = 4
+End Enum
+
+Public Enum SectionCardinalPoints
+    AxesIntersection = 0
+    BotCenter = 1
+    BotLeft = 2
+    BotRight = 3
+    Centroid = 4
+    MidCenter = 5
+    MidLeft = 6
+    MidRight = 7
+    ShearCenter = 8
+    TopCenter = 9
+    TopLeft = 10
+    TopRight = 11
+End Enum
+
+Public Enum SectionMarkTypes
+    None = 0
+    CircTriLine = 1
+    Simple = 2
+    TriLine = 3
+End Enum
+
+Public Enum SizingDirectionTypes
+    AlongX = 0
+    AlongXY = 1
+    AlongY = 2
+    Locked = 3
+    All = 4
+End Enum
+
+Public Enum SlabRegionTypes
+    None = 0
+    ColStrip = 1
+    MidStrip = 2
+    Genral = 3
+End Enum
+
+Public Enum StatusLevelTypes
+    Warning = 0
+    Ready = 1
+End Enum
+
+Public Enum StdReportPageStyles
+    SingleView = 0
+End Enum
+
+Public Enum StdTitleBlockStyles
+    DrawingTitleRightFull = 0
+    DrawingTitleBottom = 1
+    DrawingTitleRight = 2
+    ReportPageHeader = 3
+    User = 4
+    ViewTitleBottom = 5
+End Enum
+
+Public Enum SurfaceLocations
+    None = 0
+    Top = 1
+    Bottom = 2
+    Middle = 3
+    Both = 4
+    Far = 5
+    Near = 6
+End Enum
+
+Public Enum Symbol2DTypes
+    LevelSymbol = 0
+    NorthSymbol = 1
+    Anchor = 2
+    Column = 3
+    CutLine = 4
+    GridMarker = 5
+    Jack = 6
+    SectionLine = 7
+    TendonAnchor = 8
+    TendonJack = 9
+    TendonJack2 = 10
+End Enum
+
+Public Enum UserInterfaceLevels
+    Advance = 0
+    Basic = 1
+End Enum
+
+Public Enum UserInterfaceStyle
+    XP = 0
+End Enum
+
+Public Enum UserResponseTypes
+    Cancel = 0
+    OK = 1
+    Ignore = 2
+End Enum
+
+Public Enum VerAlignTypes
+    None = 0
+    Mid = 1
+    Bot = 2
+    Top = 3
+    FullAuto = 4
+    OutBot = 5
+    OutTop = 6
+    Bottom = 7
+    Low = 8
+End Enum
+
+Public Enum VIEW_TAGS
+    DefaultTag = 0
+End Enum
+
+Public Enum ViewPlanes
+    XY = 0
+    YZ = 1
+End Enum
+
+Public Enum ViewTagTypes
+    ObjectType = 0
+End Enum
+
+Public Enum ViwCapTypes
+    CircleScale = 0
+End Enum
+
+Public Enum WallColLocationTypes
+    Below = 0
+    Above = 1
+End Enum
+
+Public Enum WallDesignTypes
+    SDSection = 0
+    Uniform = 1
+End Enum
+
+Public Enum WallDetQuadTypes
+    Pier = 0
+    Spandral = 1
+End Enum
+
+Public Enum WallEdgeLocations
+    AtStart = 0
+    AtEnd = 1
+    Above = 2
+End Enum
+
+Public Enum WallPanelEdgeTypes
+    Closed = 0
+    Continuous = 1
+    Junction = 2
+End Enum
+
+Public Enum WorkUnitTypes
+    Metric = 0
+    US = 1
+    MetricM = 2
+    SI = 3
+    SIM = 4
+    USFt = 5
+End Enum
+
+Public Enum XMLLineTypes
+    Attributes = 0
+    NodeEnd = 1
+    NodeStart = 2
+    ValPair = 3
+End Enum
+
+Public Enum XSBarPointerTypes
+    Simple = 0
+End Enum
