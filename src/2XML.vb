@@ -165,6 +165,17 @@ Public Structure sXMLTagVals
 
 End Structure
 
+Public Structure sXMLTagVal
+    Public Tag As String
+    Public Value As String
+    Public RevCode As RevisionCodes
+
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+        inFile.WriteValueLine(Tag, Value, inTabs)
+    End Function
+
+End Structure
+
 Public Structure sXMLTagAttr
     Public Tag As String
     Public Attrs As String

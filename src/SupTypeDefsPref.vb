@@ -53,7 +53,7 @@ Public Structure sDetailingPrefMain
     End Sub
 
     '++++++++++++++++++++++++++++++++++++ WRITE ++++++++++++++++++++++++++++++++++++++++++++++++
-    Public Function WriteToXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inTabs As Integer, ByVal inXMLTag As String) As Boolean
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inXMLTag As String) As Boolean
         ' Only the drawing setup is written, under DefDrawingSetup; the other sections are not
         ' saved here.
         inFile.WriteNodeStart(inXMLTag, inTabs)
@@ -298,6 +298,14 @@ Public Structure sDODrawingSizes
         Units = inUnits
     End Sub
     ''' <summary>
+    ''' Appends a size after the last one (slot 0 stays unused).
+    ''' </summary>
+    Public Sub AddNew(ByVal inCap As String, ByVal inW As Double, ByVal inH As Double)
+        Dim n As Integer = Count() + 1
+        ReDim Preserve Items(n)
+        Items(n) = New sDODrawingSize(inCap, inW, inH)
+    End Sub
+    ''' <summary>
     ''' Items is 1-based with slot 0 unused, so the upper bound is the count. For example, Items(0
     ''' To 5) holds 5 sizes.
     ''' </summary>
@@ -377,6 +385,14 @@ Public Structure sDODrawingSizesList
         Items(myInd).AddNew("E1", 30, 42)
         Items(myInd).AddNew("Custom", 30, 42)
         SizesID = 3 'ANSI Engineering
+    End Sub
+    ''' <summary>
+    ''' Appends an empty set of sizes in the given units, e.g. AddNew("mm", "Metric (ISO)").
+    ''' </summary>
+    Public Sub AddNew(ByVal inUnits As String, ByVal inCap As String)
+        Dim n As Integer = Count() + 1
+        ReDim Preserve Items(n)
+        Items(n) = New sDODrawingSizes(inCap, inUnits)
     End Sub
     ''' <summary>
     ''' Same 1-based rule as sDODrawingSizes.Count: the upper bound is the number of sets.
@@ -532,6 +548,14 @@ Public Structure sDODrawingScales
         Units = inUnits
     End Sub
     ''' <summary>
+    ''' Appends a scale after the last one (slot 0 stays unused).
+    ''' </summary>
+    Public Sub AddNew(ByVal inCap As String, ByVal inFact As Double)
+        Dim n As Integer = Count() + 1
+        ReDim Preserve Items(n)
+        Items(n) = New sDODrawingScale(inCap, inFact)
+    End Sub
+    ''' <summary>
     ''' Same 1-based rule: slot 0 of Items is unused and the upper bound is the count.
     ''' </summary>
     Public Function Count() As Integer
@@ -555,4 +579,156 @@ Public Structure sDODrawingScales
         Return myOut
     End Function
 End Structure
+Partial Public Structure sDODrawingScalesList
+    ''' <summary>
+    ''' Appends an empty scale list whose IDName is the unit tag, e.g. AddNew("SI", "Metric").
+    ''' </summary>
+    Public Sub AddNew(ByVal inUnits As String, ByVal inScaleType As String)
+        Dim n As Integer = Count() + 1
+        ReDim Preserve Items(n)
+        Items(n) = New sDODrawingScales(inScaleType, inUnits)
+        Items(n).IDName = inUnits
+    End Sub
+End Structure
 #End Region
+#Region " Project "
+''' <summary>
+''' Project information for the title blocks, taken from the ProjectInfo preferences.
+''' </summary>
+Public Structure sDetProjInfo
+    Implements iDetPrefStructure
+    Public ProjectName As String
+    Public ProjectNo As String
+    Public JobTitle As String
+    Public Client As String
+    Public Consultant As String
+    Public DesignBy As String
+    Public DrawnBy As String
+    Public CheckedBy As String
+    Public ApprovedBy As String
+    ''' <summary>
+    ''' New drawings get this information in their title blocks.
+    ''' </summary>
+    Public ForNewDrawings As Boolean
+
+    Public Function GetProjectName() As String
+        Return ProjectName
+    End Function
+    Public Function GetProjectNo() As String
+        Return ProjectNo
+    End Function
+    Public Function GetJobTitle() As String
+        Return JobTitle
+    End Function
+    Public Function GetClient() As String
+        Return Client
+    End Function
+    Public Function GetConsultant() As String
+        Return Consultant
+    End Function
+    Public Function GetDesignBy() As String
+        Return DesignBy
+    End Function
+    Public Function GetDrawnBy() As String
+        Return DrawnBy
+    End Function
+    Public Function GetCheckedBy() As String
+        Return CheckedBy
+    End Function
+    Public Function GetApprovedBy() As String
+        Return ApprovedBy
+    End Function
+    Public Function GetForNewDrawings() As Boolean
+        Return ForNewDrawings
+    End Function
+
+    Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
+        With cAppDet.PrefSets
+            ProjectName = CStr(.GetPrefValProjInfo(DetProjectInfo.ProjectName))
+            ProjectNo = CStr(.GetPrefValProjInfo(DetProjectInfo.ProjectNo))
+            JobTitle = CStr(.GetPrefValProjInfo(DetProjectInfo.JobTitle))
+            Client = CStr(.GetPrefValProjInfo(DetProjectInfo.Client))
+            Consultant = CStr(.GetPrefValProjInfo(DetProjectInfo.Consultant))
+            DesignBy = CStr(.GetPrefValProjInfo(DetProjectInfo.DesignBy))
+            DrawnBy = CStr(.GetPrefValProjInfo(DetProjectInfo.DrawnBy))
+            CheckedBy = CStr(.GetPrefValProjInfo(DetProjectInfo.CheckedBy))
+            ApprovedBy = CStr(.GetPrefValProjInfo(DetProjectInfo.ApprovedBy))
+            ForNewDrawings = CBool(.GetPrefValProjInfo(DetProjectInfo.ForNewDrawings))
+        End With
+    End Sub
+    Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
+    End Sub
+    Public Sub InitializeForStandards(ByVal inStandards As DetStandards) Implements iDetPrefStructure.InitializeForStandards
+    End Sub
+End Structure
+#End Region
+#Region " Tolerances "
+''' <summary>
+''' General detailing tolerances, in model units (inches).
+''' </summary>
+Public Structure sDetTolGen
+    Public PointMerge As Double
+    ''' <summary>
+    ''' Outlines (openings, wall panels) are shrunk by this much before marking.
+    ''' </summary>
+    Public ObjShrink As Double
+    ''' <summary>
+    ''' Width of the band of slab taken into a section.
+    ''' </summary>
+    Public SlabWidthForXS As Double
+End Structure
+''' <summary>
+''' Column sections outside MinXSSize..MaxXSSize (model units) get no bars.
+''' </summary>
+Public Structure sDetTolCols
+    Public MinXSSize As Double
+    Public MaxXSSize As Double
+End Structure
+''' <summary>
+''' Detailing tolerances per member type, in model units (inches, square inches). They do not come
+''' from the preference files; InitializeForStandards sets them.
+''' </summary>
+Public Structure sDetTolerences
+    Implements iDetPrefStructure
+    Public Gen As sDetTolGen
+    Public Beams As sDetTolBeams
+    Public Slabs As sDetTolSlabs
+    Public Walls As sDetTolWalls
+    Public Cols As sDetTolCols
+
+    Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
+    End Sub
+    Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
+    End Sub
+    Public Sub InitializeForStandards(ByVal inStandards As DetStandards) Implements iDetPrefStructure.InitializeForStandards
+        Gen.PointMerge = 0.01
+        Gen.ObjShrink = 0.5
+        Gen.SlabWidthForXS = 24
+
+        Beams.SuppDistTol = 12
+        Beams.AstDistTol = 1
+        Beams.AstValTol = 0.01
+        Beams.MinAstVal = 0.001
+        Beams.AvValTol = 0.001
+        Beams.AvgStirrupDia = 0.5
+        Beams.SpacingIncr = 1
+        Beams.MinDepth = 4
+        Beams.MaxDepth = 240
+        Beams.MinWidth = 4
+        Beams.MaxWidth = 240
+        Beams.DrawGapFromCol = 12
+
+        Slabs.SuppDistTol = 12
+        Slabs.Rebars.AstValTol = 0.001
+        Slabs.Rebars.MinBarLength = 24
+
+        Walls.MinLForRebar = 12
+        Walls.MinTForRebar = 4
+        Walls.MinLForDim = 6
+
+        Cols.MinXSSize = 4
+        Cols.MaxXSSize = 240
+    End Sub
+End Structure
+#End Region
+

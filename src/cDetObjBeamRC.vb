@@ -3307,7 +3307,7 @@ Partial Public Class cDetObjBeamRC
     '---------------------------------------------------------------------
     '========================================================================
     '
-    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As CSINAControls.cXMLFile, _
+    Protected Overrides Sub WriteLocalObjectsToXML(ByRef inFile As cXMLFile, _
                                                       ByVal inTabs As Integer)
         With inFile
 
@@ -3336,7 +3336,7 @@ Partial Public Class cDetObjBeamRC
     '---------------------------------------------------------------------
     '========================================================================
     '
-    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As CSINAControls.cXMLFile, _
+    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As cXMLFile, _
                                 ByVal inEndTag As String)
         With inFile
             While Not .EOF

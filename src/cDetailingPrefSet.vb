@@ -102,7 +102,7 @@ Partial Public Class cDetailingPrefSet
     ''' relies on this, because a category tag selects the preference that the following Pref lines
     ''' apply to.
     ''' </summary>
-    Public Function WriteValuesToXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inTabs As Integer) As Boolean
+    Public Function WriteValuesToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
 
         inFile.WriteNodeStart(XMLTag, inTabs)
         For i As Integer = 0 To (myPrefs.Count - 1)
@@ -122,7 +122,7 @@ Partial Public Class cDetailingPrefSet
     ''' Reads until inEndTag or the closing XMLTag, whichever comes first. Tag matching ignores case
     ''' under Option Compare Text.
     ''' </summary>
-    Public Function ReadValuesFromXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inEndTag As String) As Boolean
+    Public Function ReadValuesFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim myActivePref As cDetPreferance = Nothing
         While Not inFile.EOF
             inFile.ReadNextLine()
@@ -178,10 +178,10 @@ Partial Public Class cDetailingPrefSet
             End Select
         End While
     End Function
-    Public Overrides Function WriteToXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inTabs As Integer) As Boolean
+    Public Overrides Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
 
     End Function
-    Public Overrides Function ReadFromXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inEndTag As String) As Boolean
+    Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
 
         ' Tag names are matched by spelling with case ignored, so "Discription" has to keep that
         ' spelling to match.

@@ -568,7 +568,7 @@ Public Class cGraphicModel
     Public Overrides Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
 
     End Function
-    Public Overrides Function ReadFromXML(ByRef inFile As CSINAControls.cXMLFile, ByVal inEndTag As String) As Boolean
+    Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
 
     End Function
 

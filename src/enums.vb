@@ -327,6 +327,8 @@ Public Enum DetModelTypes
     Frame = 9
     BeamsHRS = 10
     ColumnsHRS = 11
+    Opening = 12
+    Pier = 13
 End Enum
 
 ''' <summary>
@@ -699,6 +701,16 @@ End Enum
 
 Public Enum DetProjectInfo
     None = 0
+    ProjectName = 1
+    ProjectNo = 2
+    JobTitle = 3
+    Client = 4
+    Consultant = 5
+    DesignBy = 6
+    DrawnBy = 7
+    CheckedBy = 8
+    ApprovedBy = 9
+    ForNewDrawings = 10
 End Enum
 
 Public Enum DetQuadEdgeTypes
@@ -1493,6 +1505,7 @@ Public Enum XMLLineTypes
     NodeEnd = 1
     NodeStart = 2
     ValPair = 3
+    None = 4
 End Enum
 
 Public Enum XSBarPointerTypes

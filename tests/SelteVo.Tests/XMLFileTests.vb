@@ -1,0 +1,45 @@
+Public Class XMLFileTests
+
+    <Fact>
+    Public Sub NestedNodeWrittenByCXMLFileReadsBackThroughSXMLRoot()
+        Dim tName As String = Path.GetTempFileName()
+        Dim tOut As New cXMLFile(tName, OpenMode.Output)
+        tOut.WriteHeaderLine()
+        tOut.WriteNodeStart("Model", 0)
+        tOut.WriteValueLine("Name", "Slab <A> & ""B""", 1)
+        tOut.WriteAttributeLine("Pt", 1, "X", "1.5", "Y", "-2")
+        tOut.WriteNodeStart("Beam", 1)
+        tOut.WriteValueLine("Span", 3.25, 2)
+        tOut.WriteNodeEnd("Beam", 1)
+        tOut.WriteNodeEnd("Model", 0)
+        tOut.CloseFile()
+
+        Dim tRoot As New sXMLRoot(tName, "Model")
+        Assert.Equal(1, tRoot.Vals.Count)
+        Assert.Equal("Slab <A> & ""B""", tRoot.Vals.Items(1).Value)
+        Assert.Equal("Pt", tRoot.Attrs.Items(1).Tag)
+        Assert.Equal(1, tRoot.Nodes.Count)
+        Assert.Equal("Beam", tRoot.Nodes.Items(1).XMLTag)
+        Assert.Equal("Span", tRoot.Nodes.Items(1).Vals.Items(1).Tag)
+        Assert.Equal(3.25, CDbl(tRoot.Nodes.Items(1).Vals.Items(1).Value))
+
+        Dim tIn As New cXMLFile(tName, OpenMode.Input)
+        Do Until tIn.EOF
+            tIn.ReadNextLine()
+            If tIn.TagText = "Pt" Then Exit Do
+        Loop
+        Dim tPairs() As String = tIn.AttributesPairString(",")
+        Assert.Equal(1.5, cXMLFile.FindDblAttrFromPairList(tPairs, "x", 0.0))
+        Assert.Equal(-2.0, cXMLFile.FindDblAttrFromPairList(tPairs, "Y", 0.0))
+        tIn.CloseFile()
+        File.Delete(tName)
+    End Sub
+
+    <Fact>
+    Public Sub MissingFileReadsAsEmpty()
+        Dim tIn As New cXMLFile(Path.Combine(Path.GetTempPath(), "no-such-file.xml"), OpenMode.Input)
+        Assert.False(tIn.IsFileOpen)
+        Assert.True(tIn.EOF)
+    End Sub
+
+End Class
