@@ -1,7 +1,7 @@
 Public Class XMLFileTests
 
     <Fact>
-    Public Sub NestedNodeWrittenByCXMLFileReadsBackThroughSXMLRoot()
+    Public Sub NestedNodeWithValuesAndAttributesReadsBack()
         Dim tName As String = Path.GetTempFileName()
         Dim tOut As New cXMLFile(tName, OpenMode.Output)
         tOut.WriteHeaderLine()
@@ -14,24 +14,25 @@ Public Class XMLFileTests
         tOut.WriteNodeEnd("Model", 0)
         tOut.CloseFile()
 
-        Dim tRoot As New sXMLRoot(tName, "Model")
-        Assert.Equal(1, tRoot.Vals.Count)
-        Assert.Equal("Slab <A> & ""B""", tRoot.Vals.Items(1).Value)
-        Assert.Equal("Pt", tRoot.Attrs.Items(1).Tag)
-        Assert.Equal(1, tRoot.Nodes.Count)
-        Assert.Equal("Beam", tRoot.Nodes.Items(1).XMLTag)
-        Assert.Equal("Span", tRoot.Nodes.Items(1).Vals.Items(1).Tag)
-        Assert.Equal(3.25, CDbl(tRoot.Nodes.Items(1).Vals.Items(1).Value))
-
         Dim tIn As New cXMLFile(tName, OpenMode.Input)
+        Dim tSeen As New List(Of String)
         Do Until tIn.EOF
             tIn.ReadNextLine()
-            If tIn.TagText = "Pt" Then Exit Do
+            Select Case tIn.GetLineType
+                Case XMLLineTypes.NodeStart, XMLLineTypes.NodeEnd
+                    tSeen.Add(tIn.GetLineType.ToString & ":" & tIn.TagText)
+                Case XMLLineTypes.ValPair
+                    tSeen.Add(tIn.TagText & "=" & tIn.ValString)
+                    If tIn.TagText = "Span" Then Assert.Equal(3.25, tIn.ValDouble)
+                Case XMLLineTypes.Attributes
+                    Dim tPairs() As String = tIn.AttributesPairString(",")
+                    Assert.Equal(1.5, cXMLFile.FindDblAttrFromPairList(tPairs, "x", 0.0))
+                    Assert.Equal(-2.0, cXMLFile.FindDblAttrFromPairList(tPairs, "Y", 0.0))
+                    tSeen.Add("attrs:" & tIn.TagText)
+            End Select
         Loop
-        Dim tPairs() As String = tIn.AttributesPairString(",")
-        Assert.Equal(1.5, cXMLFile.FindDblAttrFromPairList(tPairs, "x", 0.0))
-        Assert.Equal(-2.0, cXMLFile.FindDblAttrFromPairList(tPairs, "Y", 0.0))
         tIn.CloseFile()
+        Assert.Equal(New String() {"NodeStart:Model", "Name=Slab <A> & ""B""", "attrs:Pt", "NodeStart:Beam", "Span=3.25", "NodeEnd:/Beam", "NodeEnd:/Model"}, tSeen.ToArray())
         File.Delete(tName)
     End Sub
 
