@@ -673,6 +673,16 @@ Public Class fCDEditorText
         myCurrDrawObj = New cGrEntCOTextPointer(CallOut2D)
         myViewer.SetDrawObjectMode(myCurrDrawObj, GrDrawEndModes.TwoClick, False)
     End Sub
+    ''' <summary>
+    ''' Same as SetCalloutDraw, with a callout drawn as an extent with dots at its ends.
+    ''' </summary>
+    Private Sub SetCalloutDotsDraw()
+        Dim CallOut2D As New sCallOut2D(" Text", 0, 0, 0.1, 0.1)
+        CallOut2D.DrawProperties = myCurrDrawProps
+        CallOut2D.TextProperties = myCurrTextProps
+        myCurrDrawObj = New cGrEntCOExtentWithDots(CallOut2D)
+        myViewer.SetDrawObjectMode(myCurrDrawObj, GrDrawEndModes.TwoClick, False)
+    End Sub
     Private Function AddEntitityToModel(ByVal inObj As cGraphicObject, ByVal inSelect As Boolean, ByVal inClearSelection As Boolean) As FunctionResponse
         Try
             ' ShowNodes is set before the cast, so objects that are not a cGraphicEntity still get
@@ -718,6 +728,44 @@ Public Class fCDEditorText
 #End Region
 
 #Region "Mode Utilities"
+    ''' <summary>
+    ''' Builds the editing model: the view itself at index 0 (UpdateView starts at 1), then its
+    ''' untagged notes (DrawnEntities) and its dimension lines and callouts as tagged entities. The
+    ''' application's undo list is kept aside and an empty one is used while the dialog is open.
+    ''' </summary>
+    Private Function InitializeDisplay() As FunctionResponse
+        myTempUndoList = cApp.UndoList
+        cApp.UndoList = New cOperations
+        myClipShapes = New cGraphicObjects
+        myViewAllowMove = myView.Moveable
+        myView.Moveable = False
+        ' New notes carry no display tag, so they get the default note properties.
+        myCurrDrawProps = cApp.GetDrawPropertiesFromViewOpts("", OutputDevices.GDIPlus)
+        myCurrTextProps = cApp.GetTextPropertiesFromViewOpts("", OutputDevices.GDIPlus)
+
+        myGRModel = New cGraphicModel
+        myGRModel.GrObjects.Add(myView, "")
+        myViewer = New cGraphicViewerGDI(picMain)
+        With myViewer
+            .GraphicModel = myGRModel
+            .TextBox = txtPic
+            .DimensionScale = myVScale
+            .ShowGrid = miShowGrid.Checked
+            .SnapGrid = miSnapGrid.Checked
+            .SnapIntersections = miSnapIntersection.Checked
+            .SnapLines = miSnapLines.Checked
+            .SnapLineMids = miSnapMidPt.Checked
+            .SnapPoints = miPoints.Checked
+        End With
+        AddEntitityListToModel(myView.DrawnEntities, False, False)
+        AddEntitityListToModel(myView.GetViewEntities, False, False)
+        miViewInFront.Checked = myDrawViewFirst
+        SetSelectByPointer()
+        myViewer.ResetView(True)
+        SetMenuBAr()
+        Return FunctionResponse.OK
+    End Function
+
     Private Sub SetDrawMode(ByVal inTool As ToolStripButton)
         ' This runs before myDrawTool is replaced, so the previous tool's button is unchecked.
         ' Moving it after the assignment would uncheck the new tool instead.
@@ -1017,7 +1065,7 @@ Public Class fCDEditorText
                                     ' CInt rounds to the nearest whole degree, with halves going
                                     ' to even. A line at 0.4° or -179.6° counts as horizontal; one
                                     ' at 0.6° does not.
-                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines.Item(j).AngleDeg))
+                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines(j).AngleDeg))
                                     If LineAngle = 0 Or LineAngle = 180 Then
                                         'close enough get the distance and the closest point
                                         Dim d As Double = myPt.DistanceFromLine(mySnapLines.Item(j))
@@ -1044,7 +1092,7 @@ Public Class fCDEditorText
                                 Dim iIndex As Integer = 0
                                 Dim MinDist As Double = Single.MaxValue
                                 For j As Integer = 1 To mySnapLines.Count
-                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines.Item(j).AngleDeg))
+                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines(j).AngleDeg))
                                     If LineAngle = 90 Or LineAngle = 270 Then
                                         'close enough get the distance and the closest point
                                         Dim d As Double = myPt.DistanceFromLine(mySnapLines.Item(j))
@@ -1069,7 +1117,7 @@ Public Class fCDEditorText
                                 Dim iIndex As Integer = 0
                                 Dim MinDist As Double = Single.MaxValue
                                 For j As Integer = 1 To mySnapLines.Count
-                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines.Item(j).AngleDeg))
+                                    Dim LineAngle As Integer = Abs(CInt(mySnapLines(j).AngleDeg))
                                     'close enough get the distance and the closest point
                                     Dim d As Double = myPt.DistanceFromLine(mySnapLines.Item(j))
                                     If d < MinDist Then
@@ -1080,7 +1128,7 @@ Public Class fCDEditorText
                                 'found the closest line- if none get out
                                 If iIndex > 0 Then
                                     'get the projection point
-                                    ang = Abs(CInt(mySnapLines.Item(iIndex).AngleDeg))
+                                    ang = Abs(CInt(mySnapLines(iIndex).AngleDeg))
                                     Dim myProjPt As sPoint2D = mySnapLines(iIndex).GetNormalProjectionPoint(myPt)
 
                                     newDx = myProjPt.X - myPt.X

@@ -55,7 +55,7 @@ Public Class fCDFileExportDrawings
     txtDir.Anchor = AnchorStyles.Top Or AnchorStyles.Left
     cmdDirectory.Anchor = AnchorStyles.Top Or AnchorStyles.Left
 
-    cApp.ConfromFormToCSIStandards(Me)
+    cApp.ConfromFormToZENLELIXStandards(Me)
 
     Frame1.Anchor = ancFrame1
     Frame2.Anchor = ancFrame2

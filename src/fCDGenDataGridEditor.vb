@@ -44,7 +44,7 @@ Public Class fCDGenDataGridEditor
         cmdOK.Anchor = AnchorStyles.Left Or AnchorStyles.Top
 
         ' conform to application standards
-        cApp.ConfromFormToCSIStandards(Me)
+        cApp.ConfromFormToZENLELIXStandards(Me)
         flxMain.Anchor = inAnc1
         cmdCancel.Anchor = inAnc2
         cmdOK.Anchor = inAnc3

@@ -215,6 +215,59 @@ Public Class fCDObjSlabSectionEditor
     End Function
 
     ''' <summary>
+    ''' Shows the plan of the current slab without bars, with its section lines on it, and
+    ''' previews the first line.
+    ''' </summary>
+    Private Function RefreshSlabObject() As FunctionResponse
+        Dim aScale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
+        Dim aRefLine As sLine3D
+        Dim aRefPoint As sPoint3D
+        Dim aPlan As New cGrView2D
+
+        myModelPlan.GrObjects.Clear()
+        myModelPlan.ClearSelection()
+        SetStatusMessage("Refreshing Plan View...")
+        Me.Cursor = Cursors.WaitCursor
+
+        myPlanBaseView = New cDetBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), myDetObj.Caption & ":Plan", _
+                                          MemberDetViewTypes.PlanNoBars, aScale, aScale, New sBounds3D(0, 0, 0, 0, 0, 0), _
+                                          myDetObj, aRefLine, aRefPoint)
+        If myDetObj.GenerateNewView(myPlanBaseView) = FunctionResponse.OK Then
+            ' The plan bounds are read in model units before FinalizeView2D divides the view by
+            ' ScaleX and moves its lower-left corner to the origin. AddSectionLines,
+            ' UpdateSectionView and DrawXSLine map between model and plan with them.
+            myPlanBaseView.View2D.ComputeBounds()
+            myPlanBounds = myPlanBaseView.View2D.Bounds
+            myPlanBaseView.FinalizeView2D()
+            aPlan.IsCurrent = True
+            aPlan.View2D = myPlanBaseView.View2D
+            aPlan.View2D.AssignDrawPropertiesFromViewOpts()
+            aPlan.View2D.AssignTextPropertiesFromViewOpts()
+            aPlan.ComputeBounds()
+            ' Only section lines can be picked or dragged in the plan.
+            aPlan.Moveable = False
+            aPlan.Selectable = False
+            myModelPlan.ProjectedBounds = aPlan.View2D.Bounds
+            myModelPlan.GrObjects.Add(aPlan, "")
+            AddSectionLines()
+            cApp.Tol.MousePickModel = (myModelPlan.ProjectedBounds.AverageSize / 200)
+        End If
+
+        myModelXS.GrObjects.Clear()
+        myModelXS.GrObjects.Add(myXSView, "")
+        myVPlan.GraphicModel = myModelPlan
+        myVPlan.ResetView(True)
+        ' Index 0 is the plan, so more than one object means at least one section line.
+        If myModelPlan.GrObjects.Count > 1 Then
+            myModelPlan.AddToSlection(1)
+            UpdateSectionView()
+        End If
+        myVPlan.RefreshDisplay()
+        Me.Cursor = Cursors.Default
+        SetStatusMessage("")
+    End Function
+
+    ''' <summary>
     ''' Add Section Lines for the current detailed object output
     ''' </summary>
     ''' <returns></returns>

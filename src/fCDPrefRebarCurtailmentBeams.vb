@@ -549,7 +549,7 @@ Public Class fCDPrefRebarCurtailmentBeams
         '********************************************************************
         Dim aErrMess As String = ""
         Dim aBox As Control = DirectCast(sender, Control)
-        If Not cApp.ValidateTextBox(aBox, CSINAControls.DataTypes.GenNumber, _
+        If Not cApp.ValidateTextBox(aBox, DataTypes.GenNumber, _
                 inMinVal, inMaxVal, aErrMess) Then
             ' Cancelling keeps focus in the box until its value is within range.
             e.Cancel = True

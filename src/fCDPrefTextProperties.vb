@@ -4,7 +4,7 @@ Public Class fCDPrefTextProperties
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         myInternal = True
         '
-        cApp.ConfromFormToCSIStandards(Me)
+        cApp.ConfromFormToZENLELIXStandards(Me)
         '
         Me.Text = " Text Properties"
         Me.Icon = cApp.AppIcon

@@ -247,26 +247,26 @@ Public Class fCDPrefViewOpts
     ''' GDIPlus or Printer, myDP and myTP keep their previous values.
     ''' </summary>
     Private Function UpdateOptDisplay() As FunctionResponse
-        Dim temp As String = myOpts.Item(myOptID).Caption()
+        Dim temp As String = myOpts.Item(myOptID).Caption
         grpMain.Text = " " & temp & " "
         Select Case myDevice
             Case OutputDevices.GDIPlus
-                myDP = myOpts.Item(myOptID).DrawProps()
-                myTP = myOpts.Item(myOptID).TextDraw()
+                myDP = myOpts.Item(myOptID).DrawProps
+                myTP = myOpts.Item(myOptID).TextDraw
             Case OutputDevices.Printer
-                myDP = myOpts.Item(myOptID).PrintProps()
-                myTP = myOpts.Item(myOptID).TextPrint()
+                myDP = myOpts.Item(myOptID).PrintProps
+                myTP = myOpts.Item(myOptID).TextPrint
         End Select
 
-        myArr1 = myOpts.Item(myOptID).Arrow1()
-        myArr2 = myOpts.Item(myOptID).Arrow2()
+        myArr1 = myOpts.Item(myOptID).Arrow1
+        myArr2 = myOpts.Item(myOptID).Arrow2
         Dim myR As FunctionResponse
-        chkVisible.Checked = myOpts.Item(myOptID).Visible()
-        cboLayer.Text = myOpts.Item(myOptID).LayerName()
+        chkVisible.Checked = myOpts.Item(myOptID).Visible
+        cboLayer.Text = myOpts.Item(myOptID).LayerName
 
         Dim k As Integer
 
-        If myOpts.Item(myOptID).HasLine() = True Then
+        If myOpts.Item(myOptID).HasLine = True Then
             EnableGroup(grpLine, True)
             chkLine.Checked = myDP.Outlined
             lblclrLine.BackColor() = myDP.LineColor
@@ -281,7 +281,7 @@ Public Class fCDPrefViewOpts
         Else
             EnableGroup(grpLine, False)
         End If
-        If myOpts.Item(myOptID).HasFill() = True Then
+        If myOpts.Item(myOptID).HasFill = True Then
             EnableGroup(grpFill, True)
             chkFill.Checked = myDP.Filled
             ' Texture is only selectable when a texture file is set; otherwise it is shown
@@ -337,12 +337,12 @@ Public Class fCDPrefViewOpts
             ' is set.
             Select Case myDevice
                 Case OutputDevices.GDIPlus
-                    myOpts.Items(myOptID).DrawProps() = myDP
-                    myOpts.Items(myOptID).TextDraw() = myTP
+                    myOpts.Items(myOptID).DrawProps = myDP
+                    myOpts.Items(myOptID).TextDraw = myTP
                     myOpts.Items(myOptID).Arrow1 = myArr1
                     myOpts.Items(myOptID).Arrow2 = myArr2
                 Case OutputDevices.Printer
-                    myOpts.Items(myOptID).PrintProps() = myDP
+                    myOpts.Items(myOptID).PrintProps = myDP
                     myOpts.Items(myOptID).TextPrint = myTP
                     myOpts.Items(myOptID).Arrow1 = myArr1
                     myOpts.Items(myOptID).Arrow2 = myArr2
@@ -472,7 +472,7 @@ Public Class fCDPrefViewOpts
     Private Sub chkVisible_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkVisible.Click
         ' Visibility and layer go straight to the item rather than through the working fields, so
         ' they apply to both devices.
-        myOpts.Items(myOptID).Visible() = chkVisible.Checked
+        myOpts.Items(myOptID).Visible = chkVisible.Checked
         myDP.Visible() = chkVisible.Checked
     End Sub
     Private Sub chkBold_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkBold.Click
@@ -487,7 +487,7 @@ Public Class fCDPrefViewOpts
     End Sub
 
     Private Sub cboLayer_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboLayer.SelectedIndexChanged
-        myOpts.Items(myOptID).LayerName() = cboLayer.Text
+        myOpts.Items(myOptID).LayerName = cboLayer.Text
     End Sub
 
     Private Sub cboThickLine_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboThickLine.SelectedIndexChanged
@@ -592,8 +592,8 @@ Public Class fCDPrefViewOpts
         ElseIf myDevice = OutputDevices.Printer Then
             j = myOpts.Count()
             For z = 1 To j
-                myOpts.Items(z).PrintProps = myOpts.Item(z).DrawProps()
-                myOpts.Items(z).TextPrint = myOpts.Item(z).TextDraw()
+                myOpts.Items(z).PrintProps = myOpts.Item(z).DrawProps
+                myOpts.Items(z).TextPrint = myOpts.Item(z).TextDraw
             Next
         End If
 
