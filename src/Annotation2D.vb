@@ -541,12 +541,12 @@ Public Structure sAnnotations2D
         End If
     End Function
 
-    Public Sub Clear() Implements iGraphicEntities2D.Clear
+    Public Sub Clear()
         ReDim Items(0)
     End Sub
 
 
-    Public Sub Add(ByVal inAns As iGraphicEntities2D) Implements iGraphicEntities2D.Add
+    Public Sub Add(ByVal inAns As iGraphicEntities2D)
         Dim nn As Integer = inAns.Count
         Dim nn2 As Integer = Count()
         ReDim Preserve Items(nn2 + nn)

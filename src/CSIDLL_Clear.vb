@@ -344,18 +344,18 @@ Public Structure sDODefObjScales
             ' Each call goes through the Items array and not the Item property, because the
             ' property returns a copy of the structure and any update made on that copy would be
             ' lost.
-            Items(DetModelTypes.Slab).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSlab))
-            Items(DetModelTypes.Beam).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainBeam))
-            Items(DetModelTypes.Slab_Mat).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat))
-            Items(DetModelTypes.Footing).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainFooting))
-            Items(DetModelTypes.Column).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainColumn))
-            Items(DetModelTypes.Wall).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainWall))
+            Items(DetModelTypes.Slabs).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSlab))
+            Items(DetModelTypes.BeamsRC).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainBeam))
+            Items(DetModelTypes.Mats).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat))
+            Items(DetModelTypes.Footings).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainFooting))
+            Items(DetModelTypes.ColumnsRC).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainColumn))
+            Items(DetModelTypes.WallGroup).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainWall))
             ' Openings take the wall preferences and piers take the column preferences, so no
             ' separate set is read for either.
             Items(DetModelTypes.Opening).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainWall))
             Items(DetModelTypes.Pier).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainColumn))
-            Items(DetModelTypes.HSSBeam).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSBeam))
-            Items(DetModelTypes.HSSColumn).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSColumn))
+            Items(DetModelTypes.BeamsHRS).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSBeam))
+            Items(DetModelTypes.ColumnsHRS).UpdateFromPrefs(.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSColumn))
         End With
     End Function
 
@@ -384,6 +384,63 @@ Public Structure sDOPrefSlab
     Dim TopCallOffsets As sDOBarCallOffsets
     Dim BotCallOffsets As sDOBarCallOffsets
 
+    ''' <summary>
+    ''' Reads the slab preference set: rule flags, the end codes (stored as enum names, as
+    ''' UpdatePrefsAfterEdit writes them), scales, bar selection and callout options. Run
+    ''' ConvertToModelUnits after this.
+    ''' </summary>
+    Public Function UpdateFromPrefs() As FunctionResponse
+        Dim Pref As cDetPreferance
+        Pref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSlab)
+        UseRules = Pref.ValueB("CurtUsingRules")
+        UseAst = Pref.ValueB("CurtUsingArea")
+        DetailAllBars = Pref.ValueB("DetailAllBars")
+        DetailAboveTypical = Pref.ValueB("DetailAboveTypical")
+        RebarEndCode = GetRebarEndCodeFromText(Pref.ValueS("RebarEndCode"), RebarEndCode)
+        RebarCurtailCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCurtailCode"), RebarCurtailCode)
+        RebarLapCode = GetRebarEndCodeFromText(Pref.ValueS("RebarLapCode"), RebarLapCode)
+        RebarCutCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCutCode"), RebarCutCode)
+        ShowTwoLayersInXS = Pref.ValueB("ShowTwoLayersInXS")
+        ShowXSBarsInSection = Pref.ValueB("ShowXSBarsInSection")
+
+        DefScales.UpdateFromPrefs(Pref)
+        BarSelect.UpdateFromPrefs(Pref)
+        BarCall.UpdateFromPrefs(Pref)
+        Return FunctionResponse.OK
+    End Function
+    ''' <summary>
+    ''' Defaults that the preference files do not hold: end codes, curtailment rules per strip
+    ''' (fractions of the span and percentages of the bars), callout offsets and scales.
+    ''' </summary>
+    Public Sub InitialzeForStandards(ByVal inStandards As DetStandards)
+        RebarEndCode = RebarEndCodes.Bend90
+        RebarCurtailCode = RebarEndCodes.Cut
+        RebarLapCode = RebarEndCodes.Joggle
+        RebarCutCode = RebarEndCodes.Cut
+        TopCallOffsets = New sDOBarCallOffsets(0.3, 0.5, 0.1)
+        BotCallOffsets = New sDOBarCallOffsets(0.7, 0.5, 0.1)
+        DefScales = New sDODefObjScale(100, 20, 200, 1)
+        Dim tTop, tTopWDP, tBot As sDOBarCurtailRule
+        Select Case inStandards
+            Case DetStandards.BS_8666_05, DetStandards.Indian
+                tTop = New sDOBarCurtailRule(0.3, 0.15, 50, 50, 12)
+                tTopWDP = New sDOBarCurtailRule(0.3, 0.2, 50, 50, 12)
+                tBot = New sDOBarCurtailRule(0.0, 0.2, 40, 60, 12)
+            Case Else
+                tTop = New sDOBarCurtailRule(0.3, 0.2, 50, 50, 12)
+                tTopWDP = New sDOBarCurtailRule(0.33, 0.2, 50, 50, 12)
+                tBot = New sDOBarCurtailRule(0.0, 0.125, 50, 50, 12)
+        End Select
+        Dim tMidTop As New sDOBarCurtailRule(0.22, 0.22, 100, 0, 12)
+        BarCurtail.ColTop = New sDOBarCurtailRulesSpan(tTop, tTop, tTop, tTop, True)
+        BarCurtail.ColBot = New sDOBarCurtailRulesSpan(tBot, tBot, tBot, tBot, True)
+        BarCurtail.MidTop = New sDOBarCurtailRulesSpan(tMidTop, tMidTop, tMidTop, tMidTop, True)
+        BarCurtail.MidBot = New sDOBarCurtailRulesSpan(tBot, tBot, tBot, tBot, True)
+        BarCurtail.ColTopWDP = New sDOBarCurtailRulesSpan(tTopWDP, tTopWDP, tTopWDP, tTopWDP, True)
+        BarCurtail.ColBotWDP = BarCurtail.ColBot
+        BarCurtail.MidTopWDP = BarCurtail.MidTop
+        BarCurtail.MidBotWDP = BarCurtail.MidBot
+    End Sub
     ''' <summary>
     ''' Writes the edited end, curtail, lap and cut codes back to the slab preference set as enum
     ''' names.
@@ -443,6 +500,60 @@ Public Structure sDOPrefBeam
     Dim TopCallOffsets As sDOBarCallOffsets
     Dim BotCallOffsets As sDOBarCallOffsets
 
+    ''' <summary>
+    ''' Reads the beam preference set as the slab version does, plus the stirrup code. Run
+    ''' ConvertToModelUnits after this.
+    ''' </summary>
+    Public Function UpdateFromPrefs() As FunctionResponse
+        Dim Pref As cDetPreferance
+        Pref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainBeam)
+        UseRules = Pref.ValueB(DetPrefOptsMainBeam.CurtUsingRules.ToString)
+        CheckCurt = Pref.ValueB(DetPrefOptsMainBeam.CheckCurt.ToString)
+        DetailAllBars = Pref.ValueB(DetPrefOptsMainBeam.DetailAllBars.ToString)
+        DetailAboveTypical = Pref.ValueB(DetPrefOptsMainBeam.DetailAboveTypical.ToString)
+        PlanDispSeqID = Pref.ValueB(DetPrefOptsMainBeam.SeqID.ToString)
+        RebarEndCode = GetRebarEndCodeFromText(Pref.ValueS("RebarEndCode"), RebarEndCode)
+        RebarCurtailCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCurtailCode"), RebarCurtailCode)
+        RebarLapCode = GetRebarEndCodeFromText(Pref.ValueS("RebarLapCode"), RebarLapCode)
+        RebarCutCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCutCode"), RebarCutCode)
+        RebarStirrupCode = GetRebarStirrupCodeFromText(Pref.ValueS("RebarStirrupCode"), RebarStirrupCode)
+
+        DefScales.UpdateFromPrefs(Pref)
+        BarSelect.UpdateFromPrefs(Pref)
+        BarCall.UpdateFromPrefs(Pref)
+        Return FunctionResponse.OK
+    End Function
+    ''' <summary>
+    ''' Defaults that the preference files do not hold: end codes, curtailment rules (fractions of
+    ''' the span and percentages of the bars; the top exterior ends hook), callout offsets and
+    ''' scales.
+    ''' </summary>
+    Public Sub InitialzeForStandards(ByVal inStandards As DetStandards)
+        RebarEndCode = RebarEndCodes.Bend90
+        RebarCurtailCode = RebarEndCodes.Cut
+        RebarLapCode = RebarEndCodes.Joggle
+        RebarCutCode = RebarEndCodes.Cut
+        RebarStirrupCode = RebarStirrupShapes.Rectangle135
+        If inStandards = DetStandards.BS_8666_05 Then RebarStirrupCode = RebarStirrupShapes.Rectangle90
+        TopCallOffsets = New sDOBarCallOffsets(0.3, 0.5, 0.1)
+        BotCallOffsets = New sDOBarCallOffsets(0.7, 0.5, 0.1)
+        DefScales = New sDODefObjScale(50, 20, 100, 1)
+        Dim tTopExt, tTopInt, tBotExt, tBotInt As sDOBarCurtailRule
+        Select Case inStandards
+            Case DetStandards.BS_8666_05, DetStandards.Indian
+                tTopExt = New sDOBarCurtailRule(0.25, 0.15, 20, 80, 12, RebarEndCodes.Bend90, RebarEndCodes.Bend90, RebarEndCodes.Curtail, RebarEndCodes.Curtail)
+                tTopInt = New sDOBarCurtailRule(0.25, 0.15, 20, 80, 12)
+                tBotExt = New sDOBarCurtailRule(0.0, 0.1, 30, 70, 12, RebarEndCodes.Cut, RebarEndCodes.Cut, RebarEndCodes.Curtail, RebarEndCodes.Curtail)
+                tBotInt = New sDOBarCurtailRule(0.0, 0.2, 30, 70, 12)
+            Case Else
+                tTopExt = New sDOBarCurtailRule(0.3, 0.2, 50, 50, 12, RebarEndCodes.Bend90, RebarEndCodes.Bend90, RebarEndCodes.Curtail, RebarEndCodes.Curtail)
+                tTopInt = New sDOBarCurtailRule(0.3, 0.2, 50, 50, 12)
+                tBotExt = New sDOBarCurtailRule(0.0, 0.125, 50, 50, 12, RebarEndCodes.Cut, RebarEndCodes.Cut, RebarEndCodes.Curtail, RebarEndCodes.Curtail)
+                tBotInt = New sDOBarCurtailRule(0.0, 0.125, 50, 50, 12)
+        End Select
+        BarCurtail.TopBars = New sDOBarCurtailRulesSpan(tTopExt, tTopExt, tTopInt, tTopInt, True)
+        BarCurtail.BotBars = New sDOBarCurtailRulesSpan(tBotExt, tBotExt, tBotInt, tBotInt, True)
+    End Sub
     ''' <summary>
     ''' Same as the slab version, plus the stirrup code, written to the beam preference set.
     ''' </summary>
@@ -547,6 +658,27 @@ Public Structure sDOPrefMat
 
         End With
     End Sub
+    ''' <summary>
+    ''' Reads the mat preference set as the slab version does. Run ConvertToModelUnits after this.
+    ''' </summary>
+    Public Function UpdateFromPrefs() As FunctionResponse
+        Dim Pref As cDetPreferance
+        Pref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat)
+        UseRules = Pref.ValueB("CurtUsingRules")
+        CheckCurt = Pref.ValueB("CheckCurt")
+        DetailAllBars = Pref.ValueB("DetailAllBars")
+        DetailAboveTypical = Pref.ValueB("DetailAboveTypical")
+        RebarEndCode = GetRebarEndCodeFromText(Pref.ValueS("RebarEndCode"), RebarEndCode)
+        RebarCurtailCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCurtailCode"), RebarCurtailCode)
+        RebarLapCode = GetRebarEndCodeFromText(Pref.ValueS("RebarLapCode"), RebarLapCode)
+        RebarCutCode = GetRebarEndCodeFromText(Pref.ValueS("RebarCutCode"), RebarCutCode)
+        ShowTwoLayersInXS = Pref.ValueB("ShowTwoLayersInXS")
+
+        DefScales.UpdateFromPrefs(Pref)
+        BarSelect.UpdateFromPrefs(Pref)
+        BarCall.UpdateFromPrefs(Pref)
+        Return FunctionResponse.OK
+    End Function
     Public Sub UpdatePrefsAfterEdit()
         Dim Pref As cDetPreferance
         Pref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat)
@@ -695,6 +827,12 @@ Public Structure sDOPrefBeamHRS
     End Function
     Public Sub ConvertToModelUnits()
     End Sub
+End Structure
+''' <summary>
+''' Steel frame settings: only the default scales.
+''' </summary>
+Public Structure sDOPrefFrameHRS
+    Dim DefScales As sDODefObjScale
 End Structure
 ''' <summary>
 ''' Steel column settings, loaded from the steel column preference set.

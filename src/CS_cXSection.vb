@@ -1,6 +1,37 @@
 Option Compare Text
 Option Explicit On
 
+''' <summary>
+''' Section properties of a cross section: area, centroid and second moments about the centroid.
+''' </summary>
+Public Structure sXSProperties
+  Public Area As Double
+  Public Cx As Double
+  Public Cy As Double
+  Public Ixx As Double
+  Public Iyy As Double
+  Public Ixy As Double
+End Structure
+
+''' <summary>
+''' One named dimension of a parametric shape, e.g. B = 300 "Width".
+''' </summary>
+Public Structure sXSParameter
+  Public IDName As String
+  Public Caption As String
+  Public Desc As String
+  Public Value As Double
+End Structure
+
+''' <summary>
+''' What a point of a cross section holds: a bar (designation, diameter, area) or a cable.
+''' </summary>
+Public Structure sXSPointProperties
+  Public Desig As String
+  Public Dia As Double
+  Public Area As Double
+End Structure
+
 Public Class cXSection
   Inherits cXSShape
 
@@ -91,6 +122,10 @@ Public Class cXSShapeParametric
 
   Protected myParams() As sXSParameter
   Protected myUpturn As Boolean
+  ''' <summary>
+  ''' The shape's outline, made by GenPolygons with its bounding box from (0, 0) to (width, height).
+  ''' </summary>
+  Public Polygons As sPolygons2D
 
   Public Sub New()
     Dim i As Integer
@@ -134,6 +169,20 @@ Public Class cXSShapeParametric
     End Set
   End Property
 
+  ''' <summary>
+  ''' Makes Polygons one closed polygon through the corners given as x1, y1, x2, y2, ...
+  ''' </summary>
+  Protected Sub SetOutline(ByVal ParamArray inXY() As Double)
+    Dim n As Integer = (inXY.GetUpperBound(0) + 1) \ 2
+    Dim aPts(n + 1) As sPoint2D
+    For i As Integer = 1 To n
+      aPts(i) = New sPoint2D(inXY(2 * i - 2), inXY(2 * i - 1))
+    Next
+    aPts(n + 1) = aPts(1)
+    Polygons = New sPolygons2D(1)
+    Polygons.Polygons(1) = New sPolygon2D(aPts)
+  End Sub
+
   Public Overridable Function GetDimLines(ByVal inGap As Double) As sDimLines2D
     Dim aDims As New sDimLines2D(2)
     Dim B, H As Double
@@ -170,6 +219,11 @@ Public Partial Class cXSShapeParamRect
     GenPolygons()
   End Sub
 
+  Private Sub GenPolygons()
+    Dim B As Double = Me("B"), H As Double = Me("H")
+    SetOutline(0, 0, B, 0, B, H, 0, H)
+  End Sub
+
   Public Overrides Function GetDimLines(ByVal inGap As Double) As sDimLines2D
     Dim aDims As New sDimLines2D(2)
     Dim B, H As Double
@@ -201,6 +255,15 @@ Public Partial Class cXSShapeParamTrepzoid
     AddParameter("B2", "B2", inBotB, "Width Bot")
     AddParameter("H", "H", inH, "Height")
     GenPolygons()
+  End Sub
+
+  ''' <summary>
+  ''' Top width B1 and bottom width B2 are centred on the wider of the two.
+  ''' </summary>
+  Private Sub GenPolygons()
+    Dim B1 As Double = Me("B1"), B2 As Double = Me("B2"), H As Double = Me("H")
+    Dim C As Double = Math.Max(B1, B2) / 2
+    SetOutline(C - B2 / 2, 0, C + B2 / 2, 0, C + B1 / 2, H, C - B1 / 2, H)
   End Sub
 
   Public Overrides Function GetDimLines(ByVal inGap As Double) As sDimLines2D
@@ -262,6 +325,22 @@ Public Partial Class cXSShapeParamTee
     GenPolygons()
   End Sub
 
+  ''' <summary>
+  ''' Web of width BwB at its flange-free end and Bw where it meets the flange (BwB defaults to
+  ''' Bw), centred under a flange B wide and Hf thick: on top, or at the bottom for an upturn.
+  ''' </summary>
+  Private Sub GenPolygons()
+    Dim B As Double = Me("B"), H As Double = Me("H"), Bw As Double = Me("Bw"), Hf As Double = Me("Hf")
+    Dim BwB As Double = Me("BwB")
+    If BwB <= 0 Then BwB = Bw
+    Dim C As Double = Math.Max(B, BwB) / 2
+    If myUpturn Then
+      SetOutline(C - B / 2, 0, C + B / 2, 0, C + B / 2, Hf, C + BwB / 2, Hf, C + Bw / 2, H, C - Bw / 2, H, C - BwB / 2, Hf, C - B / 2, Hf)
+    Else
+      SetOutline(C - BwB / 2, 0, C + BwB / 2, 0, C + Bw / 2, H - Hf, C + B / 2, H - Hf, C + B / 2, H, C - B / 2, H, C - B / 2, H - Hf, C - Bw / 2, H - Hf)
+    End If
+  End Sub
+
 End Class
 
 Public Partial Class cXSShapeParamL
@@ -296,6 +375,20 @@ Public Partial Class cXSShapeParamL
     GenPolygons()
   End Sub
 
+  ''' <summary>
+  ''' Like the tee, but the web stands at the left edge (x = 0) under a flange running right.
+  ''' </summary>
+  Private Sub GenPolygons()
+    Dim B As Double = Me("B"), H As Double = Me("H"), Bw As Double = Me("Bw"), Hf As Double = Me("Hf")
+    Dim BwB As Double = Me("BwB")
+    If BwB <= 0 Then BwB = Bw
+    If myUpturn Then
+      SetOutline(0, 0, B, 0, B, Hf, BwB, Hf, Bw, H, 0, H)
+    Else
+      SetOutline(0, 0, BwB, 0, Bw, H - Hf, B, H - Hf, B, H, 0, H)
+    End If
+  End Sub
+
 End Class
 
 Public Partial Class cXSShapeParamI
@@ -317,6 +410,17 @@ Public Partial Class cXSShapeParamI
     GenPolygons()
   End Sub
 
+  ''' <summary>
+  ''' Bottom flange BfB by HfB, web Bw wide, top flange B by HfT, all centred on the widest part.
+  ''' </summary>
+  Private Sub GenPolygons()
+    Dim B As Double = Me("B"), H As Double = Me("H"), Bw As Double = Me("Bw")
+    Dim HfT As Double = Me("HfT"), HfB As Double = Me("HfB"), BfB As Double = Me("BfB")
+    Dim C As Double = Math.Max(B, BfB) / 2
+    SetOutline(C - BfB / 2, 0, C + BfB / 2, 0, C + BfB / 2, HfB, C + Bw / 2, HfB, C + Bw / 2, H - HfT, C + B / 2, H - HfT, _
+               C + B / 2, H, C - B / 2, H, C - B / 2, H - HfT, C - Bw / 2, H - HfT, C - Bw / 2, HfB, C - BfB / 2, HfB)
+  End Sub
+
 End Class
 
 Public Partial Class cXSShapeParamC
@@ -334,6 +438,15 @@ Public Partial Class cXSShapeParamC
     AddParameter("HfB", "HfB", inHf, "Bot Flange Thickness")
     AddParameter("BfB", "BfB", inTopB, "Bot Flange Width")
     GenPolygons()
+  End Sub
+
+  ''' <summary>
+  ''' Channel: web Bw wide at the left edge, flanges B (top) and BfB (bottom) running right.
+  ''' </summary>
+  Private Sub GenPolygons()
+    Dim B As Double = Me("B"), H As Double = Me("H"), Bw As Double = Me("Bw")
+    Dim HfT As Double = Me("HfT"), HfB As Double = Me("HfB"), BfB As Double = Me("BfB")
+    SetOutline(0, 0, BfB, 0, BfB, HfB, Bw, HfB, Bw, H - HfT, B, H - HfT, B, H, 0, H)
   End Sub
 
 End Class
@@ -356,6 +469,21 @@ Public Partial Class cXSShapeParamCircle
   Public Sub New(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inDia As Double, Optional ByVal inNPoints As Integer = 16)
     AddParameter("D", "D", inDia, "Diameter")
     GenPolygons(inX0, inY0, inNPoints)
+  End Sub
+
+  ''' <summary>
+  ''' inNPoints points on the circle of diameter D about (inX0, inY0), the first on +X.
+  ''' </summary>
+  Private Sub GenPolygons(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inNPoints As Integer)
+    Dim R As Double = Me("D") / 2
+    Dim aPts(inNPoints + 1) As sPoint2D
+    For i As Integer = 1 To inNPoints
+      Dim A As Double = 2 * Math.PI * (i - 1) / inNPoints
+      aPts(i) = New sPoint2D(inX0 + R * Math.Cos(A), inY0 + R * Math.Sin(A))
+    Next
+    aPts(inNPoints + 1) = aPts(1)
+    Polygons = New sPolygons2D(1)
+    Polygons.Polygons(1) = New sPolygon2D(aPts)
   End Sub
 
 

@@ -204,6 +204,48 @@ Handle:
         myUnits.Remove(key1)
     End Sub
     ''' <summary>
+    ''' Replaces the units with those the work units file lists for inSystem, then adds the derived
+    ''' units. Each line is System,Key,Caption,Label,Factor,Decimals; lines of other systems, such as
+    ''' the heading line, are skipped. Factor is the size of the shown unit in data base (kip-inch)
+    ''' units, as ConvertTO and ConvertBack use it. The system must list the base units L, M, SF, X
+    ''' and R, and F for the force. Returns False when the file lists nothing for inSystem; a file
+    ''' that cannot be read raises "Resource Files Not Found.".
+    ''' </summary>
+    Public Function InitializeFromFile(ByVal inFile As String, ByVal inSystem As WorkUnitTypes) As Boolean
+        Dim fNum As Integer
+        Dim aStr As String
+        Dim sArr() As String
+        Dim nFound As Integer
+
+        On Error GoTo L0
+        fNum = FreeFile()
+        FileOpen(fNum, inFile, OpenMode.Input)
+        Clear()
+        While Not EOF(fNum)
+            aStr = LineInput(fNum)
+            sArr = aStr.Split(",".ToCharArray)
+            If sArr.GetUpperBound(0) >= 5 AndAlso sArr(0).Trim = inSystem.ToString Then
+                ' Val reads "." as the decimal point whatever the regional settings.
+                Add(sArr(1).Trim, sArr(2).Trim, sArr(3).Trim, Val(sArr(4)), CShort(Val(sArr(5))))
+                nFound += 1
+            End If
+        End While
+        FileClose(fNum)
+        On Error GoTo 0
+
+        If nFound = 0 Then Return False
+        DerivedUnits()
+        LengthName = Label("L")
+        ForceName = Label("F")
+        LengthFactor = Me.Factor("L")
+        ForceFactor = Me.Factor("F")
+        MomentFactor = Me.Factor("F") * Me.Factor("L")
+        Return True
+L0:
+        FileClose(fNum)
+        Throw New Exception("Resource Files Not Found.")
+    End Function
+    ''' <summary>
     ''' The base units L, M, SF, X and R must already exist, or the first Factor or Decimals call
     ''' raises. Order matters: EL reads EI, and CA and CV read A and V, so those must be added
     ''' first.

@@ -40,7 +40,7 @@ Partial Public Structure sSDWaffleOutline
         GetPolygonsInPlan = New sPolygons2D
         ' A single polygon, set at level 0.
         GetPolygonsInPlan = New sPolygons2D(1)
-        GetPolygonsInPlan.Item(1) = MidPlane.Duplicate
+        GetPolygonsInPlan.Polygons(1) = MidPlane.Duplicate
         With GetPolygonsInPlan
             Dim i As Integer = 1
             .Polygons(i).CheckAndFix()
@@ -189,6 +189,118 @@ Partial Public Structure sSDWaffleOutline
     End Function
 
 
+    ''' <summary>
+    ''' Rib centre positions over inMin to inMax, inSp apart and centred in that range, then
+    ''' shifted by inOff. Index 1 on; none when inSp is 0.
+    ''' </summary>
+    Private Function GetRibPositions(ByVal inMin As Double, ByVal inMax As Double, ByVal inOff As Double, ByVal inSp As Double) As Double()
+        Dim aPos(0) As Double
+        If inSp > 0 Then
+            Dim aN As Integer = CInt(Math.Floor((inMax - inMin) / inSp))
+            Dim aStart As Double = inMin + ((inMax - inMin) - aN * inSp) / 2 + inOff
+            ReDim aPos(aN + 1)
+            For k As Integer = 0 To aN
+                aPos(k + 1) = aStart + k * inSp
+            Next k
+        End If
+        Return aPos
+    End Function
+
+    ''' <summary>
+    ''' The lines of the ribs at inPos: the centre line of each, or both faces when inW is given.
+    ''' </summary>
+    Private Function GetRibFaces(ByVal inPos() As Double, ByVal inW As Double) As Double()
+        Dim aN As Integer = inPos.GetUpperBound(0)
+        Dim aFaces(0) As Double
+        If inW > 0 Then
+            ReDim aFaces(2 * aN)
+            For k As Integer = 1 To aN
+                aFaces(2 * k - 1) = inPos(k) - inW / 2
+                aFaces(2 * k) = inPos(k) + inW / 2
+            Next k
+        Else
+            aFaces = inPos
+        End If
+        Return aFaces
+    End Function
+
+    ''' <summary>
+    ''' The stretches of inMin to inMax between the ribs at inPos, each rib taking inW of it, as
+    ''' start and end pairs from index 1. With no width the ribs just split the range.
+    ''' </summary>
+    Private Function GetRibGaps(ByVal inMin As Double, ByVal inMax As Double, ByVal inPos() As Double, ByVal inW As Double) As Double()
+        Dim aGaps(0) As Double
+        Dim aN As Integer = 0
+        Dim aPrev As Double = inMin
+        For k As Integer = 1 To inPos.GetUpperBound(0) + 1
+            Dim aFrom As Double = inMax, aTo As Double = inMax
+            If k <= inPos.GetUpperBound(0) Then
+                aFrom = inPos(k) - inW / 2
+                aTo = inPos(k) + inW / 2
+            End If
+            If aFrom > aPrev Then
+                aN += 2
+                ReDim Preserve aGaps(aN)
+                aGaps(aN - 1) = aPrev
+                aGaps(aN) = Math.Min(aFrom, inMax)
+            End If
+            aPrev = Math.Max(aPrev, aTo)
+        Next k
+        Return aGaps
+    End Function
+
+    ''' <summary>
+    ''' Ribs of direction 1: lines along Y across inB, at X positions inSp apart (see
+    ''' GetRibPositions); their centre lines, or both faces when inW is given.
+    ''' </summary>
+    Private Function GenXRibLinesInPlan(ByVal inB As sBounds2D, ByVal inOff As Double, ByVal inSp As Double, ByVal inW As Double) As sLines2D
+        Dim aX() As Double = GetRibFaces(GetRibPositions(inB.MinX, inB.MaxX, inOff, inSp), inW)
+        Dim aLines As New sLines2D(0)
+        For k As Integer = 1 To aX.GetUpperBound(0)
+            aLines.Add(New sLine2D(aX(k), inB.MinY, aX(k), inB.MaxY))
+        Next k
+        Return aLines
+    End Function
+
+    ''' <summary>
+    ''' Ribs of direction 2: lines along X across inB, at Y positions inSp apart.
+    ''' </summary>
+    Private Function GenYRibLinesInPlan(ByVal inB As sBounds2D, ByVal inOff As Double, ByVal inSp As Double, ByVal inW As Double) As sLines2D
+        Dim aY() As Double = GetRibFaces(GetRibPositions(inB.MinY, inB.MaxY, inOff, inSp), inW)
+        Dim aLines As New sLines2D(0)
+        For k As Integer = 1 To aY.GetUpperBound(0)
+            aLines.Add(New sLine2D(inB.MinX, aY(k), inB.MaxX, aY(k)))
+        Next k
+        Return aLines
+    End Function
+
+    ''' <summary>
+    ''' Both rib directions, each line broken where it meets a rib of the other direction: between
+    ''' the crossings for centre lines, between the other ribs' faces when widths are given.
+    ''' </summary>
+    Private Function GenXYRibSegmentLinesInPlan(ByVal inB As sBounds2D, ByVal inOffX As Double, ByVal inOffY As Double, _
+                                                ByVal inSpX As Double, ByVal inSpY As Double, _
+                                                ByVal inWX As Double, ByVal inWY As Double) As sLines2D
+        Dim aXPos() As Double = GetRibPositions(inB.MinX, inB.MaxX, inOffX, inSpX)
+        Dim aYPos() As Double = GetRibPositions(inB.MinY, inB.MaxY, inOffY, inSpY)
+        Dim aX() As Double = GetRibFaces(aXPos, inWX)
+        Dim aY() As Double = GetRibFaces(aYPos, inWY)
+        Dim aXGaps() As Double = GetRibGaps(inB.MinX, inB.MaxX, aXPos, inWX)
+        Dim aYGaps() As Double = GetRibGaps(inB.MinY, inB.MaxY, aYPos, inWY)
+        Dim aLines As New sLines2D(0)
+        For k As Integer = 1 To aX.GetUpperBound(0)
+            For g As Integer = 1 To aYGaps.GetUpperBound(0) Step 2
+                aLines.Add(New sLine2D(aX(k), aYGaps(g), aX(k), aYGaps(g + 1)))
+            Next g
+        Next k
+        For k As Integer = 1 To aY.GetUpperBound(0)
+            For g As Integer = 1 To aXGaps.GetUpperBound(0) Step 2
+                aLines.Add(New sLine2D(aXGaps(g), aY(k), aXGaps(g + 1), aY(k)))
+            Next g
+        Next k
+        Return aLines
+    End Function
+
     Public Function GetPolygonsInSection(ByVal inLine As sLine2D, _
                                          ByVal inIncludeRibs As Boolean) As sPolygons2D
         'get inline angle
@@ -237,7 +349,7 @@ Partial Public Structure sSDWaffleOutline
 
                 With GetPolygonsInSection
                     For i = 1 To Cnt
-                        .Item(i) = New sPolygon2D
+                        .Polygons(i) = New sPolygon2D
                         .Polygons(i).MakeFromLineAlongX(intLines(i), botSF, topSF, False)
 
 

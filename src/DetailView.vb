@@ -289,7 +289,7 @@ Partial Public Structure sDODrawingScalesList
 
     For I = 1 To inBound
       J = I - iOffSet
-      Captions(J) = Me.Items(I).IDName
+      Captions.SetValue(Me.Items(I).IDName, J)
     Next I
   End Function
 
@@ -923,7 +923,7 @@ Public Class cDetBaseViews
   ''' <value></value>
   ''' <returns>String array with the caption of all the serching views</returns>
   ''' <remarks></remarks>
-  Default Public ReadOnly Property Captions(ByVal inType As MemberDetViewTypes) As String()
+  Public ReadOnly Property Captions(ByVal inType As MemberDetViewTypes) As String()
     Get
       ' The result is 1-based with slot 0 empty: two matches give an array of length 3. With no
       ' match the array stays Nothing.
@@ -986,9 +986,19 @@ Public Class cDetBaseViews
 #Region "Extra Methods"
 
 
-  Public Shadows ReadOnly Property Item(ByVal Index As Integer) As cDetBaseView
+  Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As cDetBaseView
     Get
       Return CType(Me.List.Item(Index), cDetBaseView)
+    End Get
+  End Property
+
+  ''' <summary>
+  ''' The default form by view type gives the Captions of that type, so that BaseViews(i) gives a
+  ''' view and BaseViews(MemberDetViewTypes.Section) the section captions.
+  ''' </summary>
+  Default Public Shadows ReadOnly Property Item(ByVal inType As MemberDetViewTypes) As String()
+    Get
+      Return Captions(inType)
     End Get
   End Property
 
@@ -1021,7 +1031,7 @@ Public Class cDetBaseViews
   ''' <param name="inView">Values to be used to add</param>
   ''' <param name="inCheckAlive">Option to inlude the dead views in search </param>
   ''' <remarks></remarks>
-  Public Sub SetBaseView(ByVal inID As String, ByVal inView As cDetBaseView, _
+  Public Overloads Sub SetBaseView(ByVal inID As String, ByVal inView As cDetBaseView, _
                               Optional ByVal inCheckAlive As Boolean = True)
     Dim I As Integer
 

@@ -170,6 +170,179 @@ Public Structure sEDSDXSObject
     ''' <remarks>Valid only for Line Objects</remarks>
     Public Line As sLine2D
 
+    ''' <summary>
+    ''' Reads the object until inEndTag. RefPoint is an X, Y, Z attribute line, each LineBar and
+    ''' PointBar an attribute line of its bar collection, Point and Line attribute lines of their
+    ''' coordinates, and Area a node of Point3D lines.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aVals() As Double
+        Dim aNLine As Integer = 0, aNPoint As Integer = 0
+        ReDim LineBars(0)
+        ReDim PointBars(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "SectObjID" : SectObjID = inFile.ValString
+                Case "ObjectType" : ObjectType = inFile.ValString
+                Case "ShapeType"
+                    Try
+                        ShapeType = CType([Enum].Parse(GetType(ADIBeamSectionTypes), inFile.ValString), ADIBeamSectionTypes)
+                    Catch ex As Exception
+                        ShapeType = ADIBeamSectionTypes.Rectangular
+                    End Try
+                Case "DimX" : DimX = inFile.ValDouble
+                Case "DimY" : DimY = inFile.ValDouble
+                Case "DimD" : DimD = inFile.ValDouble
+                Case "NBars" : NBars = inFile.ValInteger
+                Case "NBarsX" : NBarsX = inFile.ValInteger
+                Case "NBarsY" : NBarsY = inFile.ValInteger
+                Case "BarTheta" : BarTheta = inFile.ValDouble
+                Case "Cover" : Cover = inFile.ValDouble
+                Case "BarSpacing" : BarSpacing = inFile.ValDouble
+                Case "CornerBarSize" : CornerBarSize = inFile.ValString
+                Case "EdgeBarSize" : EdgeBarSize = inFile.ValString
+                Case "RefPoint"
+                    aVals = inFile.AttributesDouble(",")
+                    RefPoint.X = aVals(1)
+                    RefPoint.Y = aVals(2)
+                    RefPoint.Z = aVals(3)
+                Case "LineBar"
+                    aNLine += 1
+                    ReDim Preserve LineBars(aNLine)
+                    LineBars(aNLine) = New sEDLineBars(inFile.AttributesPairString(","))
+                Case "PointBar"
+                    aNPoint += 1
+                    ReDim Preserve PointBars(aNPoint)
+                    PointBars(aNPoint) = New sEDPointBar(inFile.AttributesPairString(","))
+                Case "Point" : Point = New sPoint2D(inFile.AttributesDouble(","))
+                Case "Line" : Line = New sLine2D(inFile.AttributesDouble(","))
+                Case "Area" : Area = ReadAreaObjectFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Callouts for this object's bars that lie inside inPg (section coordinates): one call for the
+    ''' object, a dot at each such bar, its text the bar count and designation.
+    ''' </summary>
+    Public Function GenerateRebarCallsInPlanWithinPolygon(ByVal inPg As sPolygon2D) As sLineDotCalls
+        Dim outCalls As New sLineDotCalls(0)
+        Dim aDesig As String = ""
+        Dim aPts As sPoints2D = GetBarPointsWithinPolygon(inPg, aDesig)
+        If aPts.Count > 0 Then
+            Dim aCo As New sCallOut2D(aPts.Count.ToString & "-" & aDesig, aPts.Points(1).X, aPts.Points(1).Y, 6, 6)
+            outCalls.Add(New sLineDotCall(aCo, aPts))
+        End If
+        Return outCalls
+    End Function
+
+    ''' <summary>
+    ''' The same bars seen in the elevation of the wall quad inQuad: each a vertical line over the
+    ''' quad's height, at its distance along the wall. The wall runs along inPg's longest edge,
+    ''' which is measured from the polygon's first point along it; inPg reaches 3 beyond the quad at
+    ''' each end, as GetRebarExtCallInElevationForDetQuad builds it. The callout stands at inYBar of
+    ''' the quad's height.
+    ''' </summary>
+    Public Function GenerateRebarCallsInElevationWithinPlanPolygon(ByVal inPg As sPolygon2D, ByVal inQuad As sEDWallDetQuad, ByVal inYBar As Double) As sLineDotCalls
+        Dim outCalls As New sLineDotCalls(0)
+        Dim aDesig As String = ""
+        Dim aPts As sPoints2D = GetBarPointsWithinPolygon(inPg, aDesig)
+        If aPts.Count > 0 Then
+            Dim aEdges As sLines2D = inPg.GetLines
+            Dim aAxis As sLine2D = aEdges(1)
+            For i As Integer = 2 To aEdges.Count
+                If aEdges(i).Length > aAxis.Length Then aAxis = aEdges(i)
+            Next i
+            Dim aL As Double = aAxis.Length
+            Dim aUX As Double = (aAxis.Pt2.X - aAxis.Pt1.X) / aL
+            Dim aUY As Double = (aAxis.Pt2.Y - aAxis.Pt1.Y) / aL
+            Dim aTMin As Double = Double.MaxValue
+            For i As Integer = 1 To inPg.Points.Count
+                aTMin = Math.Min(aTMin, (inPg.Points(i).X - aAxis.Pt1.X) * aUX + (inPg.Points(i).Y - aAxis.Pt1.Y) * aUY)
+            Next i
+            Dim aB As New sBounds2D(0)
+            inQuad.Quad.UpdateBounds(aB)
+            Dim aPls As New sPolyLines2D(0)
+            Dim aX As Double, aX1 As Double
+            For i As Integer = 1 To aPts.Count
+                aX = aB.MinX - 3 + ((aPts.Points(i).X - aAxis.Pt1.X) * aUX + (aPts.Points(i).Y - aAxis.Pt1.Y) * aUY - aTMin)
+                If i = 1 Then aX1 = aX
+                aPls.Add(New sPolyLine2D(New sLine2D(aX, aB.MinY, aX, aB.MaxY)))
+            Next i
+            Dim aCo As New sCallOut2D(aPts.Count.ToString & "-" & aDesig, aX1, aB.MinY + inYBar * aB.Height, 6, 0)
+            outCalls.Add(New sLineDotCall(aCo, aPls))
+        End If
+        Return outCalls
+    End Function
+
+    ''' <summary>
+    ''' Where this object's bars are and which of them lie inside inPg: a rebar or point object has
+    ''' one bar at Point; a line object has the bars of each LineBar along Line from its cover at
+    ''' its spacing; an area object has NBarsX bars on its bottom and top faces and NBarsY on its
+    ''' sides, Cover in from the area's bounds, corner bars CornerBarSize and the others
+    ''' EdgeBarSize. outDesig is the designation of the first bar found.
+    ''' </summary>
+    Private Function GetBarPointsWithinPolygon(ByVal inPg As sPolygon2D, ByRef outDesig As String) As sPoints2D
+        Dim aAll As New sPoints2D(0)
+        Dim aPt As sPoint2D
+        Select Case ObjectType
+            Case "Rebar", "Rcbar", "Point"
+                aPt = Point
+                aPt.Tag = EdgeBarSize
+                If PointBars IsNot Nothing AndAlso PointBars.GetUpperBound(0) > 0 Then aPt.Tag = PointBars(1).Desig
+                aAll.Add(aPt)
+            Case "Line"
+                Dim aL As Double = Line.Length
+                If LineBars IsNot Nothing And aL > 0 Then
+                    For k As Integer = 1 To LineBars.GetUpperBound(0)
+                        If LineBars(k).Spacing > 0 Then
+                            Dim aD As Double = LineBars(k).Cover
+                            Do While aD <= aL - LineBars(k).Cover
+                                aPt = Line.GetPointAtDistanceFromP1(aD)
+                                aPt.Tag = LineBars(k).Desig
+                                aAll.Add(aPt)
+                                aD += LineBars(k).Spacing
+                            Loop
+                        End If
+                    Next k
+                End If
+            Case "Area"
+                Dim aB As New sBounds2D(0)
+                Area.UpdateBounds(aB)
+                Dim aX1 As Double = aB.MinX + Cover, aX2 As Double = aB.MaxX - Cover
+                Dim aY1 As Double = aB.MinY + Cover, aY2 As Double = aB.MaxY - Cover
+                Dim aNX As Integer = Math.Max(NBarsX, 2), aNY As Integer = Math.Max(NBarsY, 2)
+                For i As Integer = 1 To aNX
+                    For Each aY As Double In New Double() {aY1, aY2}
+                        aPt = New sPoint2D(aX1 + (aX2 - aX1) * (i - 1) / (aNX - 1), aY)
+                        If i = 1 Or i = aNX Then aPt.Tag = CornerBarSize Else aPt.Tag = EdgeBarSize
+                        aAll.Add(aPt)
+                    Next
+                Next i
+                For j As Integer = 2 To aNY - 1
+                    For Each aX As Double In New Double() {aX1, aX2}
+                        aPt = New sPoint2D(aX, aY1 + (aY2 - aY1) * (j - 1) / (aNY - 1))
+                        aPt.Tag = EdgeBarSize
+                        aAll.Add(aPt)
+                    Next
+                Next j
+        End Select
+        Dim outPts As New sPoints2D(0)
+        For i As Integer = 1 To aAll.Count
+            aPt = aAll.Points(i)
+            If inPg.CheckPointInside(aPt) Then
+                If outDesig = "" Then outDesig = aPt.Tag
+                aPt.Dia = cApp.RebarSet.Dia(aPt.Tag)
+                outPts.Add(aPt)
+            End If
+        Next i
+        Return outPts
+    End Function
+
     Private Function ReadAreaObjectFromXML(ByVal inFile As cXMLFile, ByVal inEndTag As String) As sPolygon2D
         Dim Count As Integer = 10
         Dim outObject As sPolygon2D = New sPolygon2D(Count)
@@ -228,6 +401,32 @@ Public Structure sEDSDSection
     ''' <remarks></remarks>
     Public Sub UpdateBounds(ByRef inB As sBounds2D)
     End Sub
+    ''' <summary>
+    ''' Reads the section until inEndTag: LocalRefPoint (an X, Y, Z attribute line) and its
+    ''' EDSDXSObject nodes, which set XSObjCount.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aVals() As Double
+        XSObjCount = 0
+        ReDim XSObjects(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "LocalRefPoint"
+                    aVals = inFile.AttributesDouble(",")
+                    LocalRefPoint.X = aVals(1)
+                    LocalRefPoint.Y = aVals(2)
+                    LocalRefPoint.Z = aVals(3)
+                Case "EDSDXSObject"
+                    XSObjCount += 1
+                    ReDim Preserve XSObjects(XSObjCount)
+                    XSObjects(XSObjCount).ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
     ''' <summary>
     ''' Generates the Rebar calls arrows for the section within the inpg structural member
     ''' </summary>
@@ -338,6 +537,35 @@ Public Structure sEDWallObject
             Me.AreaObj.Thickness = value
         End Set
     End Property
+
+    ''' <summary>
+    ''' Reads the wall's area until inEndTag (ids, story, thickness and mid-plane, as sEDAreaObj
+    ''' reads them) and takes from the mid-plane its plan line (between the two points farthest
+    ''' apart in plan), its base level and its height.
+    ''' </summary>
+    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aB As New sBounds3D(0)
+        Dim aPts As sGMPoints
+        Dim aMax As Double = -1, aD As Double
+        AreaObj.ReadFromXML(inFile, inEndTag)
+        ModelID = AreaObj.ModelID
+        IDName = AreaObj.IDName
+        StoryID = AreaObj.StoryID
+        AreaObj.MidPlane.UpdateBounds3D(aB, CoordinateTypes.Model)
+        ZOffset = aB.MinZ
+        Height = aB.MaxZ - aB.MinZ
+        aPts = AreaObj.MidPlane.Points
+        For i As Integer = 1 To aPts.Count
+            For j As Integer = i + 1 To aPts.Count
+                aD = (aPts(i).Model.X - aPts(j).Model.X) ^ 2 + (aPts(i).Model.Y - aPts(j).Model.Y) ^ 2
+                If aD > aMax Then
+                    aMax = aD
+                    CLine = New sLine2D(aPts(i).Model.X, aPts(i).Model.Y, aPts(j).Model.X, aPts(j).Model.Y)
+                End If
+            Next j
+        Next i
+        Return True
+    End Function
 
 End Structure 'sEDWallObject
 
@@ -498,6 +726,53 @@ Public Structure sEDWallObjects
         End If 'nPts>2
 
     End Function
+    ''' <summary>
+    ''' Makes the wall panels. On each story, walls that share a point, lie in one plane and are
+    ''' about as thick (see GetConnectedList) form one panel, sized from its walls. Panels are
+    ''' numbered in the order of their first wall.
+    ''' </summary>
+    Public Function GenerateWallPanels() As sEDWallPanels
+        Dim outPanels As New sEDWallPanels(0)
+        Dim n As Integer = Me.Count()
+        Dim isUsed(n) As Boolean
+        Dim i, j, k, m As Integer
+        For i = 1 To n
+            If Not isUsed(i) Then
+                Dim aStory As Integer = Me.Items(i).StoryID
+                Dim aList(0) As Integer
+                Dim aCnt As Integer = 0
+                For j = i To n
+                    If Not isUsed(j) AndAlso Me.Items(j).StoryID = aStory Then
+                        aCnt += 1
+                        ReDim Preserve aList(aCnt)
+                        aList(aCnt) = j
+                        isUsed(j) = True
+                    End If
+                Next j
+                Dim isJoined(aCnt) As Boolean
+                For k = 1 To aCnt
+                    If Not isJoined(k) Then
+                        isJoined(k) = True
+                        Dim aConList As String = Str(aList(k))
+                        Call GetConnectedList(aList, aConList, k, isJoined, True)
+                        Dim aIDs() As Integer = ParseListToArray(aConList)
+                        Dim aPanel As New sEDWallPanel("", aStory)
+                        For m = 1 To UBound(aIDs)
+                            aPanel.WallObjects.Add(Me.Items(aIDs(m)))
+                        Next m
+                        aPanel.GenerateSize()
+                        outPanels.Add(aPanel)
+                    End If
+                Next k
+            End If
+        Next i
+        n = outPanels.Count()
+        For i = 1 To n
+            outPanels.Items(i).IDName = FormatSeqNumber("", i, n)
+        Next i
+        Return outPanels
+    End Function
+
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         ' Items starts with slots 0 to 10 and grows to ten past the count when full. Only the
         ' end tag trims it, so the collection must be closed by inEndTag for Count() to equal

@@ -716,6 +716,12 @@ Public Structure sSDTendonCallsInPlan
   End Function
   '------------------------
 End Structure
+''' <summary>
+''' Tendons that share one plan call: similar tendons whose chords run in the same direction band.
+''' </summary>
+Public Structure sSDTendonCallGroup
+  Public Tendons As sSDTendons
+End Structure
 Public Structure sSDTendonCallGroups
   Public Items() As sSDTendonCallGroup
   Public Sub New(ByVal inCount As Integer)

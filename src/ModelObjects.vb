@@ -522,6 +522,34 @@ Public Structure sSDSlabOutline
             .WriteNodeEnd(Me.XMLTag, inTabs)
         End With
     End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, and the RCMaterialProps node the waffle outlines read.
+    ''' A SectionType name that does not parse gives Regular.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ModelID" : ModelID = inFile.ValString
+                Case "GroupID" : GroupID = inFile.ValInteger
+                Case "Caption" : Caption = inFile.ValString
+                Case "SectionType"
+                    Try
+                        SectionType = CType([Enum].Parse(GetType(ADISlabSectionTypes), inFile.ValString), ADISlabSectionTypes)
+                    Catch ex As Exception
+                        SectionType = ADISlabSectionTypes.Regular
+                    End Try
+                Case "SectionID" : SectionID = inFile.ValString
+                Case "Thickness" : Thickness = inFile.ValDouble
+                Case "OffsetZ" : OffsetZ = inFile.ValDouble
+                Case "RCMaterialProps" : MatProps.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "MidPlane" : MidPlane.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
 #Region "operators"
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
         Dim aRet As ObjectCompareResults = ObjectCompareResults.None

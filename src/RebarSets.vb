@@ -20,7 +20,7 @@ Public Structure sRebarCSI
     Public Area As Double           'in square in
     Public Diameter As Double       ' in nominal diameter in
     Public UnitType As Integer      ' 0= in's, 1=mm 2=no good units (u in name)
-    Public RType As RebarSetTypesCSI
+    Public RType As RebarSetTypesZENLELIX
     Public Function Duplicate() As sRebarCSI
         Dim obj As New sRebarCSI
         obj.Name = Me.Name
@@ -31,7 +31,7 @@ Public Structure sRebarCSI
         Duplicate = obj
     End Function
 End Structure
-Public Structure sRebarSetCSI
+Public Structure sRebarSetZENLELIX
     Public BarSizes() As sRebarCSI
     Public NumberBarSizes As Integer
     Public NumberBarTypes As Integer

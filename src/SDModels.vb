@@ -142,6 +142,65 @@ Public Structure sSDRCWall
         End If
         GetPolygonsInElevation = aPs
     End Function
+    ''' <summary>
+    ''' The wall cut by a vertical section along inLine: one polygon per piece of the line inside the
+    ''' wall in plan, with X measured along inLine from Pt1 and Y the wall's height range (below or
+    ''' above ZOffset, as in GetPolygonsInPlan). A line that misses the wall gives an empty set.
+    ''' </summary>
+    Public Function GetPolygonsInSection(ByVal inLine As sLine2D) As sPolygons2D
+        Dim aAng As Double = inLine.AngleDeg()
+        Dim aPs As sPolygons2D = GetPolygonsInPlan()
+        Dim aB As New sBounds2D(0.0)
+        Dim aZ1 As Double, aZ2 As Double
+        aPs.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
+        aPs.Rotate(aAng)
+        aPs.UpdateBounds(aB)
+        GetPolygonsInSection = New sPolygons2D(0)
+        If aB.MaxX > 0 And aB.MinX < inLine.Length() And aB.MinY < 0 And aB.MaxY > 0 Then
+            If Location = WallColLocationTypes.Below Then
+                aZ1 = ZOffset - Height
+                aZ2 = ZOffset
+            Else
+                aZ1 = ZOffset
+                aZ2 = ZOffset + Height
+            End If
+            Dim aCut As sLines2D = aPs(1).ClipLine(New sLine2D(aB.MinX - 10.0, 0, aB.MaxX + 10.0, 0))
+            GetPolygonsInSection = New sPolygons2D(aCut.Count)
+            For i As Integer = 1 To aCut.Count
+                GetPolygonsInSection.Polygons(i).MakeFromLineAlongX(aCut(i), aZ1, aZ2, False)
+            Next i
+        End If
+    End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aList() As String
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ModelID" : ModelID = inFile.ValString
+                Case "IDName" : IDName = inFile.ValString
+                Case "Caption" : Caption = inFile.ValString
+                Case "GroupID" : GroupID = inFile.ValInteger
+                Case "Tag" : Tag = inFile.ValString
+                Case "Height" : Height = inFile.ValDouble
+                Case "Thickness" : Thickness = inFile.ValDouble
+                Case "Location" : Location = [Enum].Parse(GetType(WallColLocationTypes), inFile.ValString)
+                Case "Pt1"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt1.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt1.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "Pt2"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
     '***************************
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         With inFile
@@ -354,7 +413,7 @@ Public Structure sSDRCWalls
             ' after the clamp.
             If aP.MinX < -inMaxSupWid Then aP.MinX = -inMaxSupWid
             If aP.MaxX > aLen + inMaxSupWid Then aP.MaxX = aLen + inMaxSupWid
-            GetSupportsAlongLine.Supports(i) = New sSDBeamSupport(aP.MinX, aP.MidX(), aP.MaxX, BeamSupportTypes.Wall)
+            GetSupportsAlongLine.Item(i) = New sSDBeamSupport(aP.MinX, aP.MidX(), aP.MaxX, BeamSupportTypes.Wall)
         Next i
     End Function
     '***************************
@@ -503,6 +562,44 @@ Public Structure sSDRCColumn
 
         GetXsOffsetPoint = New sPoint2D(ActualX, ActualY)
     End Function
+    ''' <summary>
+    ''' The column seen in elevation along inLine, when it stands in front of the line within
+    ''' inViewDepth: X along inLine from Pt1, Y from -Height to 0 for a column below the plan and 0
+    ''' to Height for one above.
+    ''' </summary>
+    Public Function GetPolygonsInElevation(ByVal inLine As sLine2D, ByVal inViewDepth As Double) As sPolygons2D
+        If Location = WallColLocationTypes.Below Then
+            Return mDetailingETABS.GetPolygonsInElevationFromPlan(GetPolygonsInPlan(), inLine, inViewDepth, -Height, 0)
+        Else
+            Return mDetailingETABS.GetPolygonsInElevationFromPlan(GetPolygonsInPlan(), inLine, inViewDepth, 0, Height)
+        End If
+    End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aList() As String
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ModelID" : ModelID = inFile.ValString
+                Case "IDName" : IDName = inFile.ValString
+                Case "Caption" : Caption = inFile.ValString
+                Case "GroupID" : GroupID = inFile.ValInteger
+                Case "Tag" : Tag = inFile.ValString
+                Case "Height" : Height = inFile.ValDouble
+                Case "Location" : Location = [Enum].Parse(GetType(WallColLocationTypes), inFile.ValString)
+                Case "Center"
+                    aList = inFile.AttributesPairString(",")
+                    Center.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    Center.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "SDBeamXS" : XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
     '***************************
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         With inFile
@@ -635,7 +732,7 @@ Public Structure sSDRCColumns
             Dim aP As New sBounds2D(0.0)
             aPs(i).UpdateBounds(aP)
             ' Column supports are not clamped to the line length.
-            GetSupportsAlongLine.Supports(i) = New sSDBeamSupport(aP.MinX, aP.MidX(), aP.MaxX, BeamSupportTypes.Column)
+            GetSupportsAlongLine.Item(i) = New sSDBeamSupport(aP.MinX, aP.MidX(), aP.MaxX, BeamSupportTypes.Column)
         Next i
     End Function
 
@@ -681,6 +778,24 @@ Public Structure sSDXSBarSlots
     Public Slots As sPoints2D
     Private myNRow As Integer, myNCol As Integer
 
+    ''' <summary>
+    ''' Bar slots in inNCol rows along X, over a length inL centred on the origin and no farther
+    ''' apart than inMaxSpc. The rows are as far apart as the slots in a row.
+    ''' </summary>
+    Public Sub New(ByVal inL As Double, ByVal inNCol As Integer, ByVal inMaxSpc As Double)
+        Dim aSp As Double
+        Dim k As Integer = 0
+        myNRow = Math.Max(2, CInt(Math.Ceiling(inL / inMaxSpc)) + 1)
+        myNCol = Math.Max(1, inNCol)
+        aSp = inL / (myNRow - 1)
+        Slots = New sPoints2D(myNRow * myNCol)
+        For j As Integer = 1 To myNCol
+            For i As Integer = 1 To myNRow
+                k += 1
+                Slots.Points(k) = New sPoint2D(-inL / 2 + (i - 1) * aSp, (j - (myNCol + 1) / 2) * aSp)
+            Next i
+        Next j
+    End Sub
     Public Sub FlipAboutX()
         Slots.FlipAboutX()
     End Sub

@@ -118,6 +118,31 @@ Public Structure sSDSlabDsnPoints
     End Sub
 
     ''' <summary>
+    ''' Reads DesignPoint items until inEndTag: a DesignPoint attribute line (Dist, AsB, AsT, AsBMin,
+    ''' AsTMin) or a DesignPoint node, which the point reads itself.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim mCount As Integer = 0
+        ReDim Items(0)
+        Do While inFile.EOF() = False
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "DesignPoint"
+                    mCount = mCount + 1
+                    ReDim Preserve Items(mCount)
+                    If inFile.GetLineType = XMLLineTypes.Attributes Then
+                        Items(mCount) = New sSDSlabDsnPoint(inFile.AttributesPairString(","))
+                    Else
+                        Items(mCount).ReadFromXML(inFile, inFile.TagTextEnd)
+                    End If
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>
     ''' One profile point per design point, indexed from 1, with the required steel taken from the
     ''' top.
     ''' </summary>

@@ -197,6 +197,27 @@ Public Structure sEDBraceHRS : Implements IComparable
   End Function
 
   ' <*******************************************************************************> 
+  ' Function   : ReadFromXML
+  ' Purpose    : Reads the brace until inEndTag: ids, story, centre line and section
+  ' <******************************************************************************* >
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    While Not inFile.EOF()
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "ModelID", "ObjectID" : ModelID = inFile.ValInteger
+        Case "IDName" : IDName = inFile.ValString
+        Case "Caption" : Caption = inFile.ValString
+        Case "StoryID" : StoryID = inFile.ValInteger
+        Case "CLine" : CLine = New sLine3D(inFile.AttributesDouble(","))
+        Case "SDBeamXS" : XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case inEndTag
+          Exit While
+      End Select
+    End While
+    Return True
+  End Function
+
+  ' <*******************************************************************************> 
   ' Function   : GetPolygonsInPlan 
   ' Purpose    : Returns section polygons moved to the brace location
   ' <******************************************************************************* >
@@ -286,6 +307,25 @@ Public Structure sEDBracesHRS
       Items(ub + i) = inObjs(i)
     Next
   End Sub
+  ' <*******************************************************************************> 
+  ' Function   : GetMembIDsAlongPolyline
+  ' Purpose    : Braces lying along inPL in plan (both ends on it), as member ids from 1
+  ' <******************************************************************************* >
+  Public Function GetMembIDsAlongPolyline(ByVal inPL As sPolyLine2D) As sEDMemberID()
+    Dim gIDs(0) As sEDMemberID
+    Dim cnt As Integer = 0
+    Dim sTol As Double = cApp.Tol.PointMerge * 100
+    For i As Integer = 1 To Count()
+      Dim gLine As sLine2D = Items(i).CLine.ToLine2D
+      If mDetailingETABS.CheckPointOnPolyline(inPL, gLine.Pt1, sTol) And mDetailingETABS.CheckPointOnPolyline(inPL, gLine.Pt2, sTol) Then
+        cnt += 1
+        ReDim Preserve gIDs(cnt)
+        gIDs(cnt) = New sEDMemberID(i, MemberTypes.Frame, DetMaterialTypes.HRS, Items(i).StoryID)
+      End If
+    Next
+    Return gIDs
+  End Function
+
   ' <*******************************************************************************> 
   ' Function   : ReadFromXML
   ' Purpose    : Reads data 
@@ -585,6 +625,57 @@ Public Structure sTMCommands
   Public Function Count() As Integer
     If Items Is Nothing Then Return 0
     Return Items.GetUpperBound(0)
+  End Function
+
+  ''' <summary>
+  ''' Reads one item per inItemTag attribute line (ID, caption, description) until inEndTag.
+  ''' </summary>
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inItemTag As String, ByVal inEndTag As String) As Boolean
+    Dim cnt As Integer
+
+    ReDim Items(0)
+    cnt = 0
+    While Not inFile.EOF()
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case inItemTag
+          cnt += 1
+          ReDim Preserve Items(cnt)
+          Items(cnt) = New sTMItem(inFile.AttributesString(","))
+        Case inEndTag
+          Exit While
+      End Select
+    End While
+    Return True
+  End Function
+End Structure
+''' <summary>
+''' A tool band: its name, caption and the commands it holds, in order.
+''' </summary>
+Public Structure sTMBand
+  Public IDName As String
+  Public Caption As String
+  Public Commands As sTMCommands
+
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Dim cnt As Integer = 0
+    ReDim Commands.Items(0)
+    While Not inFile.EOF()
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "IDName"
+          IDName = inFile.ValString
+        Case "Caption"
+          Caption = inFile.ValString
+        Case "TmCommand"
+          cnt += 1
+          ReDim Preserve Commands.Items(cnt)
+          Commands.Items(cnt) = New sTMItem(inFile.AttributesString(","))
+        Case inEndTag
+          Exit While
+      End Select
+    End While
+    Return True
   End Function
 End Structure
 Public Structure sTMBands

@@ -81,6 +81,64 @@ Public Structure sEDBeamsRC
             End Select
         Loop
     End Function
+    ''' <summary>
+    ''' Joins the beams of each story that meet end to end in line into continuous beams, as
+    ''' sSDRCBeams.GetContinuousBeams does, and gives each its story. Stories come in the order
+    ''' their first beam appears; the continuous beams are numbered over all stories.
+    ''' </summary>
+    Public Function GenerateContBeams() As sSDRCContBeams
+        Dim outBeams As New sSDRCContBeams(0)
+        Dim n As Integer = Me.Count()
+        Dim isDone(n) As Boolean
+        Dim i As Integer, j As Integer, k As Integer
+        For i = 1 To n
+            If Not isDone(i) Then
+                Dim tStory As Integer = Items(i).StoryID
+                Dim tBeams As New sSDRCBeams(0)
+                Dim tCount As Integer = 0
+                For j = i To n
+                    If Not isDone(j) AndAlso Items(j).StoryID = tStory Then
+                        isDone(j) = True
+                        tCount += 1
+                        ReDim Preserve tBeams.Items(tCount)
+                        tBeams.Items(tCount) = Items(j).ToSDRCBeam()
+                    End If
+                Next j
+                Dim tConts As sSDRCContBeams = tBeams.GetContinuousBeams()
+                For k = 1 To tConts.Count()
+                    tConts.Items(k).StoryID = tStory
+                Next k
+                outBeams.Add(tConts)
+            End If
+        Next i
+        n = outBeams.Count()
+        For k = 1 To n
+            outBeams.Items(k).IDName = cApp.FormatSeqNumber("", k, n)
+            outBeams.Items(k).Caption = cApp.FormatSeqNumber("CB-", k, n)
+        Next k
+        Return outBeams
+    End Function
+End Structure
+''' <summary>
+''' One bar of a cross section: its designation, position, diameter and area.
+''' </summary>
+Public Structure sEDPointRebar
+    Public Desig As String
+    Public Location As sPoint2D
+    Public Dia As Double
+    Public Area As Double
+    Public Sub New(ByVal inDesig As String, ByVal inX As Double, ByVal inY As Double)
+        Desig = inDesig
+        Location = New sPoint2D(inX, inY)
+    End Sub
+End Structure
+''' <summary>
+''' A row of bars of one designation along a line of a cross section.
+''' </summary>
+Public Structure sEDLineRebar
+    Public Desig As String
+    Public CLine As sLine2D
+    Public NBars As Integer
 End Structure
 Public Structure sEDPointRebars
     Public Rebars() As sEDPointRebar

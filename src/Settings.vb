@@ -223,6 +223,220 @@ Public Structure sViewOptions
       End If
       inFile.WriteNodeEnd(Me.XMLTag, inTabs)
    End Function
+
+   ''' <summary>
+   ''' Fills Layers with the distinct layer names of the items, in order of first use and all
+   ''' selected, and LayerColors (1-based like Layers, so both have the same upper bound) with the
+   ''' AutoCAD colour number nearest to the screen line colour of the first item on each layer.
+   ''' </summary>
+   Public Sub GenerateLayerList()
+      Dim tLayers As New sSelectableList(0)
+      Dim tColors(0) As String
+      Dim tName As String
+      Dim tFound As Boolean
+      Dim n As Integer = 0
+      For i As Integer = 1 To Me.Count
+         tName = Me.Items(i).LayerName
+         If tName <> "" Then
+            tFound = False
+            For j As Integer = 1 To n
+               If tLayers.Items(j).Value = tName Then
+                  tFound = True
+                  Exit For
+               End If
+            Next
+            If Not tFound Then
+               n += 1
+               tLayers.Add(tName, True, "")
+               ReDim Preserve tColors(n)
+               tColors(n) = NearestACADColor(Me.Items(i).DrawProps.LineColor).ToString
+            End If
+         End If
+      Next
+      Me.Layers = tLayers
+      Me.LayerColors = tColors
+   End Sub
+
+   ''' <summary>
+   ''' Returns the AutoCAD colour number 1 to 9 closest in RGB to inColor. Number 7 draws black on
+   ''' a white sheet, so black maps to 7.
+   ''' </summary>
+   Private Shared Function NearestACADColor(ByVal inColor As Color) As Integer
+      Dim tRGB(,) As Integer = {{0, 0, 0}, {255, 0, 0}, {255, 255, 0}, {0, 255, 0}, {0, 255, 255}, _
+                                {0, 0, 255}, {255, 0, 255}, {0, 0, 0}, {128, 128, 128}, {192, 192, 192}}
+      Dim tBest As Integer = 7
+      Dim tBestDist As Double = Double.MaxValue
+      Dim tDist As Double
+      For k As Integer = 1 To 9
+         tDist = (CInt(inColor.R) - tRGB(k, 0)) ^ 2 + (CInt(inColor.G) - tRGB(k, 1)) ^ 2 + (CInt(inColor.B) - tRGB(k, 2)) ^ 2
+         If tDist < tBestDist Then
+            tBestDist = tDist
+            tBest = k
+         End If
+      Next
+      Return tBest
+   End Function
+End Structure
+
+''' <summary>
+''' One entry of the view options: how the items with display tag DispTag are drawn on screen
+''' (DrawProps, TextDraw) and printed (PrintProps, TextPrint), their arrow heads, layer and
+''' category. Only entries with Alive set are real entries.
+''' </summary>
+Public Structure sViewOption
+   Public DispTag As String
+   Public Caption As String
+   Public LayerName As String
+   Public Category As ObjViewCategories
+   Public Visible As Boolean
+   Public Alive As Boolean
+   Public Edited As Boolean
+   Public HasLine As Boolean
+   Public HasFill As Boolean
+   Public HasText As Boolean
+   Public HasArrows As Boolean
+   Public DrawProps As sDrawProperties
+   Public PrintProps As sDrawProperties
+   Public TextDraw As sTextProperties
+   Public TextPrint As sTextProperties
+   Public Arrow1 As sArrowHead
+   Public Arrow2 As sArrowHead
+
+   ''' <summary>
+   ''' Writes one ViewOption node. Edited is written only when set; the draw, text and arrow
+   ''' settings go on attribute lines.
+   ''' </summary>
+   Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+      With inFile
+         .WriteNodeStart("ViewOption", inTabs)
+         .WriteValueLine("DispTag", Me.DispTag, inTabs + 1)
+         .WriteValueLine("Caption", Me.Caption, inTabs + 1)
+         .WriteValueLine("LayerName", Me.LayerName, inTabs + 1)
+         .WriteValueLine("Category", Me.Category.ToString, inTabs + 1)
+         .WriteValueLine("Visible", Me.Visible.ToString, inTabs + 1)
+         If Me.Edited Then .WriteValueLine("Edited", Me.Edited.ToString, inTabs + 1)
+         .WriteValueLine("HasLine", Me.HasLine.ToString, inTabs + 1)
+         .WriteValueLine("HasFill", Me.HasFill.ToString, inTabs + 1)
+         .WriteValueLine("HasText", Me.HasText.ToString, inTabs + 1)
+         .WriteValueLine("HasArrows", Me.HasArrows.ToString, inTabs + 1)
+      End With
+      WriteDrawPropsToXML("DrawProps", Me.DrawProps, inFile, inTabs + 1)
+      WriteDrawPropsToXML("PrintProps", Me.PrintProps, inFile, inTabs + 1)
+      WriteTextPropsToXML("TextDraw", Me.TextDraw, inFile, inTabs + 1)
+      WriteTextPropsToXML("TextPrint", Me.TextPrint, inFile, inTabs + 1)
+      Me.Arrow1.WriteToXML("Arrow1", inFile, inTabs + 1)
+      Me.Arrow2.WriteToXML("Arrow2", inFile, inTabs + 1)
+      inFile.WriteNodeEnd("ViewOption", inTabs)
+      Return True
+   End Function
+
+   ''' <summary>
+   ''' Reads what WriteToXML writes, up to inEndTag or /ViewOption. An entry read from a file is
+   ''' Alive.
+   ''' </summary>
+   Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+      Do Until inFile.EOF
+         inFile.ReadNextLine()
+         Select Case inFile.TagText
+            Case "DispTag" : Me.DispTag = inFile.ValString
+            Case "Caption" : Me.Caption = inFile.ValString
+            Case "LayerName" : Me.LayerName = inFile.ValString
+            Case "Category"
+               Me.Category = CType([Enum].Parse(GetType(ObjViewCategories), inFile.ValString), ObjViewCategories)
+            Case "Visible" : Me.Visible = inFile.ValBool
+            Case "Edited" : Me.Edited = inFile.ValBool
+            Case "HasLine" : Me.HasLine = inFile.ValBool
+            Case "HasFill" : Me.HasFill = inFile.ValBool
+            Case "HasText" : Me.HasText = inFile.ValBool
+            Case "HasArrows" : Me.HasArrows = inFile.ValBool
+            Case "DrawProps" : Me.DrawProps = DrawPropsFromAttrPairList(inFile.AttributesPairString(","), Me.DrawProps)
+            Case "PrintProps" : Me.PrintProps = DrawPropsFromAttrPairList(inFile.AttributesPairString(","), Me.PrintProps)
+            Case "TextDraw" : Me.TextDraw = TextPropsFromAttrPairList(inFile.AttributesPairString(","), Me.TextDraw)
+            Case "TextPrint" : Me.TextPrint = TextPropsFromAttrPairList(inFile.AttributesPairString(","), Me.TextPrint)
+            Case "Arrow1" : Me.Arrow1.FromAttrPairList(inFile.AttributesPairString(","))
+            Case "Arrow2" : Me.Arrow2.FromAttrPairList(inFile.AttributesPairString(","))
+            Case inEndTag, "/ViewOption"
+               Me.Alive = True
+               Return True
+         End Select
+      Loop
+      Return False
+   End Function
+
+   Private Shared Sub WriteDrawPropsToXML(ByVal inTag As String, ByVal inProps As sDrawProperties, _
+                                          ByRef inFile As cXMLFile, ByVal inTabs As Integer)
+      inFile.WriteAttributeLine(inTag, inTabs, _
+                                "Color", cApp.ColorARGBToStr(inProps.LineColor), _
+                                "Width", cApp.DblToStr(inProps.LineWidth), _
+                                "Style", inProps.LineStyle.ToString, _
+                                "Filled", inProps.Filled.ToString, _
+                                "Fill", cApp.ColorARGBToStr(inProps.FillColor1), _
+                                "Outlined", inProps.Outlined.ToString, _
+                                "Visible", inProps.Visible.ToString, _
+                                "Textured", inProps.Textured.ToString, _
+                                "Texture", inProps.TextureFile)
+   End Sub
+
+   Private Shared Function DrawPropsFromAttrPairList(ByVal inList() As String, ByVal inProps As sDrawProperties) As sDrawProperties
+      inProps.LineColor = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Color", ""))
+      inProps.LineWidth = cXMLFile.FindDblAttrFromPairList(inList, "Width", 1.0)
+      inProps.LineStyle = CType([Enum].Parse(GetType(Drawing2D.DashStyle), _
+                          cXMLFile.FindStrAttrFromPairList(inList, "Style", "Solid")), Drawing2D.DashStyle)
+      inProps.Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
+      inProps.FillColor1 = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Fill", ""))
+      inProps.Outlined = cXMLFile.FindBoolAttrFromPairList(inList, "Outlined", True)
+      inProps.Visible = cXMLFile.FindBoolAttrFromPairList(inList, "Visible", True)
+      inProps.Textured = cXMLFile.FindBoolAttrFromPairList(inList, "Textured", False)
+      inProps.TextureFile = cXMLFile.FindStrAttrFromPairList(inList, "Texture", "")
+      Return inProps
+   End Function
+
+   Private Shared Sub WriteTextPropsToXML(ByVal inTag As String, ByVal inProps As sTextProperties, _
+                                          ByRef inFile As cXMLFile, ByVal inTabs As Integer)
+      inFile.WriteAttributeLine(inTag, inTabs, _
+                                "Font", inProps.FontName, _
+                                "Size", cApp.DblToStr(inProps.Size), _
+                                "Color", cApp.ColorARGBToStr(inProps.Color), _
+                                "Bold", inProps.Bold.ToString, _
+                                "Italic", inProps.Italic.ToString, _
+                                "Caps", inProps.AllCaps.ToString, _
+                                "HAlign", inProps.HAlign.ToString, _
+                                "VAlign", inProps.VAlign.ToString, _
+                                "Visible", inProps.Visible.ToString)
+   End Sub
+
+   Private Shared Function TextPropsFromAttrPairList(ByVal inList() As String, ByVal inProps As sTextProperties) As sTextProperties
+      inProps.FontName = cXMLFile.FindStrAttrFromPairList(inList, "Font", "Arial")
+      inProps.Size = cXMLFile.FindDblAttrFromPairList(inList, "Size", 10.0)
+      inProps.Color = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Color", ""))
+      inProps.Bold = cXMLFile.FindBoolAttrFromPairList(inList, "Bold", False)
+      inProps.Italic = cXMLFile.FindBoolAttrFromPairList(inList, "Italic", False)
+      inProps.AllCaps = cXMLFile.FindBoolAttrFromPairList(inList, "Caps", False)
+      inProps.HAlign = CType([Enum].Parse(GetType(HorAlignTypes), _
+                       cXMLFile.FindStrAttrFromPairList(inList, "HAlign", "FullAuto")), HorAlignTypes)
+      inProps.VAlign = CType([Enum].Parse(GetType(VerAlignTypes), _
+                       cXMLFile.FindStrAttrFromPairList(inList, "VAlign", "FullAuto")), VerAlignTypes)
+      inProps.Visible = cXMLFile.FindBoolAttrFromPairList(inList, "Visible", True)
+      Return inProps
+   End Function
+End Structure
+
+''' <summary>
+''' How a viewer projects the model (ProjType, ViewPlane) and the basic sizes, in inches on the
+''' sheet, of its text, arrows and lines.
+''' </summary>
+Public Structure sViewSettings
+   Public ProjType As ProjectionTypes
+   Public ViewPlane As ViewPlanes
+   Public TextSizeInInch As Double
+   Public ArrowSizeInInch As Double
+   Public LineThicknessInInch As Double
+
+   Public Sub SetBasicSizes(ByVal inTextSize As Double, ByVal inArrowSize As Double, ByVal inLineWidth As Double)
+      Me.TextSizeInInch = inTextSize
+      Me.ArrowSizeInInch = inArrowSize
+      Me.LineThicknessInInch = inLineWidth
+   End Sub
 End Structure
 
 
@@ -472,6 +686,74 @@ Public Structure sArrowHead
       ' enum name.
       inFile.WriteAttributeLine(inTag, inTabs, "HeadType", Me.HeadType.ToString, "Filled", Me.Filled.ToString, "Sx", Me.ScaleX.ToString, "Sy", Me.ScaleY.ToString, "Leader", Me.ShowLeader.ToString)
    End Function
+
+   ''' <summary>
+   ''' Draws the head with its tip on inPoint. As in cGraphicViewerGDI.DrawLineMarker, the head is
+   ''' built in device units with its body along -X (along +X when isLeftSide) and then turned by
+   ''' inAngle degrees on the device. Its length and width are the basic arrow size times ScaleX and
+   ''' ScaleY. Closed heads are filled with inColor when Filled is set.
+   ''' </summary>
+   Public Sub Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI, ByVal inPoint As sPoint2D, _
+                     ByVal isLeftSide As Boolean, ByVal inAngle As Double, ByVal inColor As Color, _
+                     ByVal inPen As Pen, ByVal inBrush As Brush)
+      If Me.HeadType = ArrowHeadTypes.None Then Exit Sub
+      Dim L As Single = CSng(cApp.GetBasicArrowSize() * Me.ScaleX)
+      Dim H As Single = CSng(cApp.GetBasicArrowSize() * Me.ScaleY)
+      If Not isLeftSide Then L = -L
+      Dim lOpen() As PointF = Nothing
+      Dim lClosed() As PointF = Nothing
+      Select Case Me.HeadType
+         Case ArrowHeadTypes.Simple
+            lOpen = New PointF() {New PointF(L, -H / 2), New PointF(0, 0), New PointF(L, H / 2)}
+         Case ArrowHeadTypes.SimpleShort
+            lOpen = New PointF() {New PointF(L / 2, -H / 2), New PointF(0, 0), New PointF(L / 2, H / 2)}
+         Case ArrowHeadTypes.Triangle
+            lClosed = New PointF() {New PointF(L, -H / 2), New PointF(0, 0), New PointF(L, H / 2)}
+         Case ArrowHeadTypes.TriangleShort
+            lClosed = New PointF() {New PointF(L / 2, -H / 2), New PointF(0, 0), New PointF(L / 2, H / 2)}
+         Case ArrowHeadTypes.HalfUp
+            lClosed = New PointF() {New PointF(L, -H / 2), New PointF(0, 0), New PointF(L, 0)}
+         Case ArrowHeadTypes.HalfDn
+            lClosed = New PointF() {New PointF(L, H / 2), New PointF(0, 0), New PointF(L, 0)}
+         Case ArrowHeadTypes.Parallel
+            lOpen = New PointF() {New PointF(L, -H / 2), New PointF(0, -H / 2), New PointF(0, H / 2), New PointF(L, H / 2)}
+         Case ArrowHeadTypes.Slash
+            lOpen = New PointF() {New PointF(-H / 2, H / 2), New PointF(H / 2, -H / 2)}
+         Case ArrowHeadTypes.BackSlash
+            lOpen = New PointF() {New PointF(-H / 2, -H / 2), New PointF(H / 2, H / 2)}
+         Case ArrowHeadTypes.Tick
+            lOpen = New PointF() {New PointF(0, -H / 2), New PointF(0, H / 2)}
+         Case ArrowHeadTypes.Square
+            lClosed = New PointF() {New PointF(-H / 2, -H / 2), New PointF(H / 2, -H / 2), _
+                                    New PointF(H / 2, H / 2), New PointF(-H / 2, H / 2)}
+      End Select
+
+      Dim lOldTransform As Drawing2D.Matrix = inPaper.Transform
+      Dim lPt As PointF = inViewer.ProjectedToDevice(inPoint)
+      Dim lXF As New Drawing2D.Matrix()
+      lXF.Translate(lPt.X, lPt.Y)
+      lXF.Rotate(CSng(inAngle))
+      inPaper.Transform = lXF
+      If Me.HeadType = ArrowHeadTypes.Circle Then
+         If Me.Filled Then
+            Using lFill As New SolidBrush(inColor)
+               inPaper.FillEllipse(lFill, -H / 2, -H / 2, H, H)
+            End Using
+         End If
+         inPaper.DrawEllipse(inPen, -H / 2, -H / 2, H, H)
+      ElseIf Not lClosed Is Nothing Then
+         If Me.Filled Then
+            Using lFill As New SolidBrush(inColor)
+               inPaper.FillPolygon(lFill, lClosed)
+            End Using
+         End If
+         inPaper.DrawPolygon(inPen, lClosed)
+      ElseIf Not lOpen Is Nothing Then
+         inPaper.DrawLines(inPen, lOpen)
+      End If
+      inPaper.Transform = lOldTransform
+      lXF.Dispose()
+   End Sub
 End Structure
 
 

@@ -42,7 +42,7 @@ Partial Public Structure sEDWallDetQuad
     ''' </summary>
     Private Structure sEDBarCallData: Public L As Double, X As Double, Y As Double, CoX As Double, CoY As Double, CoDx As Double, CoDy As Double, Alive As Boolean, Desig As String, Dia As Double, ShapeCode As RebarShapeCodes, ShapeEnd1 As RebarEndCodes, ShapeEnd2 As RebarEndCodes, FlipY As Boolean, Flip As FlipAxisTypes, Angle As Double
         Public Sub New(ByVal inL As Double, ByVal inX As Double, ByVal inY As Double, ByVal inCoX As Double, ByVal inCoY As Double, ByVal inCoDx As Double, ByVal inCoDy As Double)
-            Me = New sEDBarCallData(): L = inL: X = inX: Y = inY: CoX = inCoX: CoY = inCoY: CoDx = inCoDx: CoDy = inCoDy
+            L = inL: X = inX: Y = inY: CoX = inCoX: CoY = inCoY: CoDx = inCoDx: CoDy = inCoDy
         End Sub
         Public Sub AssignBarShapeData(ByVal inDesig As String, ByVal inDia As Double, ByVal inShape As RebarShapeCodes, ByVal inFlip As FlipAxisTypes)
             Desig = inDesig: Dia = inDia: ShapeCode = inShape: Flip = inFlip
@@ -51,6 +51,139 @@ Partial Public Structure sEDWallDetQuad
             Desig = inDesig: Dia = inDia: ShapeCode = inShape: ShapeEnd1 = inEnd1: ShapeEnd2 = inEnd2: Flip = inFlip
         End Sub
     End Structure
+
+    ''' <summary>
+    ''' A quad with its steel ratio, bar designation, bar area and bar direction (0 horizontal, 90
+    ''' vertical). Its three edges start Closed.
+    ''' </summary>
+    Public Sub New(ByVal inAstTot As Double, ByVal inBarDesig As String, ByVal inBarArea As Double, ByVal inDirection As Double)
+        AstTot = inAstTot
+        BarDesig = inBarDesig
+        BarArea = inBarArea
+        Direction = inDirection
+        Edges = New sEDWallPanelEdges(3)
+    End Sub
+
+    ''' <summary>
+    ''' Spacing of the quad's bars on each face: the bar area over half the steel per unit length
+    ''' (AstTot times Thickness), so that both faces together carry AstTot.
+    ''' </summary>
+    Private Function GetBarSpacing() As Double
+        Return BarArea / (AstTot * Thickness / 2)
+    End Function
+
+    ''' <summary>
+    ''' One call: a bar drawn from inX1, inY1 to inX2, inY2 with its face tag, called out with inText
+    ''' from the bar's middle.
+    ''' </summary>
+    Private Function MakeBarLineCall(ByVal inText As String, ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double, ByVal inFace As String) As sLineDotCall
+        Dim aPls As New sPolyLines2D(1)
+        aPls(1) = New sPolyLine2D(New sLine2D(inX1, inY1, inX2, inY2))
+        aPls.PLines(1).Tag = inFace
+        Dim aCo As New sCallOut2D(inText, (inX1 + inX2) / 2, (inY1 + inY2) / 2, 6, 6)
+        Return New sLineDotCall(aCo, aPls)
+    End Function
+
+    ''' <summary>
+    ''' The vertical bars of a uniformly designed pier quad in elevation: as many on a face as the
+    ''' uniform plan layout puts there (AstTot over the quad's length and thickness, at least two),
+    ''' spread evenly from 2 in from each side over the quad's height, with one callout at inYBar of
+    ''' the quad's width.
+    ''' </summary>
+    Public Function GenRebarCallsForVerticalBarsInElevationForPierUniform(ByVal inYBar As Double) As sEDRebarExtCall
+        Dim aBounds As New sBounds2D(0)
+        Dim aEndOffset As Double = 2
+        Dim aCount As Integer
+        Dim aSp As Double, aX As Double
+        Dim aPls As New sPolyLines2D(0)
+        Dim aCalls As New sLineDotCalls(0)
+        Quad.UpdateBounds(aBounds)
+        aCount = Math.Max(2, CInt(Math.Ceiling((AstTot * aBounds.Width * Thickness / 2) / BarArea)))
+        aSp = (aBounds.Width - 2 * aEndOffset) / (aCount - 1)
+        For i As Integer = 1 To aCount
+            aX = aBounds.MinX + aEndOffset + (i - 1) * aSp
+            aPls.Add(New sPolyLine2D(New sLine2D(aX, aBounds.MinY, aX, aBounds.MaxY)))
+            aPls.PLines(aPls.Count).Tag = "NF"
+        Next i
+        Dim aCo As New sCallOut2D(aCount.ToString & "-" & BarDesig, aBounds.MinX + inYBar * aBounds.Width, aBounds.MidY, 6, 6)
+        aCalls.Add(New sLineDotCall(aCo, aPls))
+        Dim outCall As New sEDRebarExtCall
+        outCall.Calls = aCalls
+        Return outCall
+    End Function
+
+    ''' <summary>
+    ''' The horizontal bars of a pier quad in elevation, laid out as in plan (the bars of
+    ''' GenerateHorizontalRebarDataInPlanBothEnds): each bar a line over its length at inYBar of the
+    ''' quad's height, tagged NF or FF by the face it lies on, with one callout giving the bar and
+    ''' its spacing.
+    ''' </summary>
+    Public Function GenRebarCallsForHorizontalBarsInElevationForPierUsingPlanLayout(ByVal inYBar As Double) As sEDRebarExtCall
+        Dim aBounds As New sBounds2D(0)
+        Dim aBars As sEDWallDetQuad.sEDBarCallData()
+        Dim aY As Double, aX1 As Double, aX2 As Double
+        Dim aPls As New sPolyLines2D(0)
+        Dim aCalls As New sLineDotCalls(0)
+        Quad.UpdateBounds(aBounds)
+        aBars = GenerateHorizontalRebarDataInPlanBothEnds()
+        aY = aBounds.MinY + inYBar * aBounds.Height
+        For i As Integer = 1 To aBars.GetUpperBound(0)
+            ' Bars of the end edge were mirrored (FlipY) and run back from their X.
+            If aBars(i).FlipY Then
+                aX1 = aBars(i).X - aBars(i).L
+                aX2 = aBars(i).X
+            Else
+                aX1 = aBars(i).X
+                aX2 = aBars(i).X + aBars(i).L
+            End If
+            aPls.Add(New sPolyLine2D(New sLine2D(aBounds.MinX + aX1, aY, aBounds.MinX + aX2, aY)))
+            If aBars(i).Y < 0 Then aPls.PLines(aPls.Count).Tag = "NF" Else aPls.PLines(aPls.Count).Tag = "FF"
+        Next i
+        If aPls.Count > 0 Then
+            Dim aText As String = BarDesig & " @ " & cApp.WorkUnits.ConvertUnitAndFormatNumber(GetBarSpacing(), DataTypes.RebarSpacing)
+            Dim aCo As New sCallOut2D(aText, aBounds.MidX, aY, 6, 6)
+            aCalls.Add(New sLineDotCall(aCo, aPls))
+        End If
+        Dim outCall As New sEDRebarExtCall
+        outCall.Calls = aCalls
+        Return outCall
+    End Function
+
+    ''' <summary>
+    ''' The bars of a spandrel quad in elevation. A horizontal quad (Direction 0) shows its bottom
+    ''' bars (BarsEdge1) and top bars (BarsEdge2) one unit in from its bottom and top, and its side
+    ''' bars as one line at inYBar of its height called out with their spacing. A vertical quad shows
+    ''' its bars at their spacing across its width, one unit in from top and bottom, called out at
+    ''' inYBar of its width.
+    ''' </summary>
+    Public Function GenerateRebarCallsInElevationForSpandral(ByVal inYBar As Double) As sEDRebarExtCall
+        Dim aBounds As New sBounds2D(0)
+        Dim aCover As Double = 1
+        Dim aCalls As New sLineDotCalls(0)
+        Dim aText As String
+        Quad.UpdateBounds(aBounds)
+        aText = BarDesig & " @ " & cApp.WorkUnits.ConvertUnitAndFormatNumber(GetBarSpacing(), DataTypes.RebarSpacing)
+        If Direction = 90 Then
+            Dim aCount As Integer = Math.Max(2, CInt(Math.Floor(aBounds.Width / GetBarSpacing())) + 1)
+            Dim aSp As Double = aBounds.Width / (aCount - 1)
+            Dim aX As Double
+            Dim aPls As New sPolyLines2D(0)
+            For i As Integer = 1 To aCount
+                aX = aBounds.MinX + (i - 1) * aSp
+                aPls.Add(New sPolyLine2D(New sLine2D(aX, aBounds.MinY + aCover, aX, aBounds.MaxY - aCover)))
+                aPls.PLines(aPls.Count).Tag = "NF"
+            Next i
+            aCalls.Add(New sLineDotCall(New sCallOut2D(aText, aBounds.MinX + inYBar * aBounds.Width, aBounds.MidY, 6, 6), aPls))
+        Else
+            aCalls.Add(MakeBarLineCall(BarsEdge1, aBounds.MinX, aBounds.MinY + aCover, aBounds.MaxX, aBounds.MinY + aCover, "FF"))
+            aCalls.Add(MakeBarLineCall(BarsEdge2, aBounds.MinX, aBounds.MaxY - aCover, aBounds.MaxX, aBounds.MaxY - aCover, "FF"))
+            Dim aY As Double = aBounds.MinY + inYBar * aBounds.Height
+            aCalls.Add(MakeBarLineCall(aText, aBounds.MinX, aY, aBounds.MaxX, aY, "NF"))
+        End If
+        Dim outCall As New sEDRebarExtCall
+        outCall.Calls = aCalls
+        Return outCall
+    End Function
 
     Public Function GenerateRebarCallsInElevation(ByVal inYBar As Double) As sEDRebarExtCall
         Dim aBarCalls As sEDRebarExtCall
@@ -89,7 +222,7 @@ Partial Public Structure sEDWallDetQuad
         Dim iSect As Integer = 0
         Try
             iSect = WallSectID
-            Dim aModel As New sEDModel : aModel = GetSDModel()
+            Dim aModel As New sEDModel : aModel = cAppDet.DetModel.GetSDModel()
             Dim aSect As sEDWallSection : aSect = aModel.WallSections(iSect)
             ' A WallSectID that does not convert to an index, or any other failure, leaves the
             ' default result. No error is raised.
@@ -645,7 +778,7 @@ Partial Public Structure sEDWallDetQuad
         Dim iSect As Integer = 0
         Try
             iSect = WallSectID
-            Dim aModel As New sEDModel : aModel = GetSDModel()
+            Dim aModel As New sEDModel : aModel = cAppDet.DetModel.GetSDModel()
             Dim aSect As sEDWallSection
             aSect = aModel.WallSections(iSect)
             ' As in elevation, any failure here returns an empty result.
@@ -681,7 +814,6 @@ End Structure
 
 Public Structure sEDWallDetQuads
     Sub New(ByVal inCount As Integer)
-        Me = New sEDWallDetQuads
         ReDim Items(inCount)
     End Sub
     Public Items() As sEDWallDetQuad

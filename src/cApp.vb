@@ -95,7 +95,7 @@ Public Class cApp
     Public Shared DesignCodeSteel As cDesignCodeSteel
     Public Shared RebarSet As cRebarSetZENLELIX
     Public Shared CurrentUnitsType As WorkUnitTypes
-    Public Shared CurrentRebarType As RebarSetTypes
+    Public Shared CurrentRebarType As RebarSetTypesZENLELIX
     Public Shared AppColors() As System.Drawing.Color
     Public Shared CurrentPaperCordForOneInch As Double
     Public Shared CurrentTextSizeInInch As Double
@@ -1237,7 +1237,9 @@ Public Class cApp
         ByVal inMsg As String, ByVal inAction As ExceptionActions)
 
         ' ForRelease takes precedence and shows only inMsg, dropping the message ID. Otherwise, a
-        ' dialog appears only for the ShowMessage actions or when ForTesting is set.
+        ' dialog appears only for the ShowMessage actions or when ForTesting is set. The log
+        ' actions also add the message to the activity log.
+        LogException(inEx, inMsgID, inMsg, inAction)
         If ForRelease Then
             ShowErrorMessage(inEx, inMsg)
         ElseIf inAction = ExceptionActions.ShowMessage Or _
@@ -1254,6 +1256,7 @@ Public Class cApp
     Public Shared Sub HandleException(ByVal inEx As System.Exception, ByVal inMsgID As String, _
     ByVal inMsg As String, ByVal inAction As ExceptionActions, ByVal inLevel As ExceptionLevels)
 
+        LogException(inEx, inMsgID, inMsg, inAction)
         If ForRelease Then
             ShowErrorMessage(inEx, inMsg)
         ElseIf inAction = ExceptionActions.ShowMessage Or _
@@ -1266,9 +1269,34 @@ Public Class cApp
 
     End Sub
 
+    ''' <summary>
+    ''' For AddToLog and ShowMessageAndLog, adds inMsg to ActivityLog as a failed activity under
+    ''' the current one (as a new top activity when there is none), described by the message ID
+    ''' and the exception's message. Nothing is logged while ActivityLog is not set.
+    ''' </summary>
+    Private Shared Sub LogException(ByVal inEx As System.Exception, ByVal inMsgID As String, _
+        ByVal inMsg As String, ByVal inAction As ExceptionActions)
+
+        If inAction <> ExceptionActions.AddToLog And inAction <> ExceptionActions.ShowMessageAndLog Then Exit Sub
+        If ActivityLog Is Nothing Then Exit Sub
+        Dim tDesc As String = inMsgID
+        If Not inEx Is Nothing Then tDesc = tDesc & ": " & inEx.Message
+        Dim tAct As cActivity
+        If ActivityLog.CurrentActivity Is Nothing Then
+            tAct = ActivityLog.ActivityStart(inMsg)
+            tAct.Description = tDesc
+        Else
+            tAct = ActivityLog.AddToCurrent(inMsg, tDesc)
+        End If
+        tAct.ChangeStatus(FunctionResponse.NotOK)
+
+    End Sub
+
     Private Shared Sub ShowErrorMessage(ByVal inEx As System.Exception, ByVal inMsg As String)
 
-        Dim ExName As String = inEx.GetType.ToString
+        ' Some callers report a failed check with no exception, which gets the generic message.
+        Dim ExName As String = ""
+        If Not inEx Is Nothing Then ExName = inEx.GetType.ToString
         ' The type is matched by its exact name, so derived exception types get the generic
         ' message.
         Select Case ExName

@@ -238,6 +238,42 @@ Partial Public Class cAppDet
     End Function
 
     ''' <summary>
+    ''' Reads back what WriteStateToXML writes: the drawing ID, the zoom window, the preference
+    ''' values, the view options and the default drawing setup. It reads up to inEndTag, so it may
+    ''' start before or after the AppDetailing start tag.
+    ''' </summary>
+    Public Shared Function ReadStateFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "CurrDrawingID"
+                    CurrDrawingID = inFile.ValInteger
+                Case "CurrZoomWindow"
+                    Dim tAttrs() As String = inFile.AttributesPairString(",")
+                    CurrZoomWindow.MinX = cXMLFile.FindDblAttrFromPairList(tAttrs, "X1", 0)
+                    CurrZoomWindow.MinY = cXMLFile.FindDblAttrFromPairList(tAttrs, "Y1", 0)
+                    CurrZoomWindow.MaxX = cXMLFile.FindDblAttrFromPairList(tAttrs, "X2", 0)
+                    CurrZoomWindow.MaxY = cXMLFile.FindDblAttrFromPairList(tAttrs, "Y2", 0)
+                Case PrefSets.XMLTag
+                    PrefSets.ReadValuesFromXML(inFile, "/" & PrefSets.XMLTag)
+                Case "ViewOptions"
+                    ' ViewOptions is a property holding a structure, so the options are read into a
+                    ' copy that is then stored back.
+                    Dim tOpts As sViewOptions = cApp.ViewOptions
+                    tOpts.ReadFromXML(inFile, "/ViewOptions")
+                    cApp.ViewOptions = tOpts
+                Case "DefDrawingSetup"
+                    PrefMain.Drg.Setup.ReadFromXML(inFile, "/DefDrawingSetup")
+                Case inEndTag
+                    Return True
+            End Select
+        Loop
+        Return False
+
+    End Function
+
+    ''' <summary>
     ''' Each prefix ends with "-" so the caller can append the rest of the file name. A language
     ''' other than the three listed yields "". No separator is inserted after ResurcePath.
     ''' </summary>

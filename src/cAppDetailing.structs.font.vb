@@ -303,4 +303,12 @@ Public Structure sDetAppActivation
 
     End Function
 
+    ''' <summary>
+    ''' Loads the preference sets for this activation's detailing standard and rebar set from the
+    ''' program's preference files into cAppDet.PrefSets, which must already exist.
+    ''' </summary>
+    Public Sub InitialzePreferences()
+        cAppDet.PrefSets.InitializeFromSystemFiles(Me)
+    End Sub
+
 End Structure

@@ -42,7 +42,7 @@ Public Structure sDOItemUnits
     Public Stress As BasicUnitTypes
     Public Moment As BasicUnitTypes  'only in FTIn
 
-    Public Function UpdateFromPrefs() As FunctionResponse Implements iDetPrefStructure.UpdateFromPrefs
+    Public Function UpdateFromPrefs() As FunctionResponse
         Length = FindUnitType(DetDimensionUnitMain.Length)
         XSSize = FindUnitType(DetDimensionUnitMain.Sections)
         BarSpacing = FindUnitType(DetDimensionUnitMain.BarSpacing)
@@ -163,6 +163,58 @@ Public Structure sDOItemUnits
     Public Sub InitializeForStandards(ByVal inStandards As DetStandards) Implements iDetPrefStructure.InitializeForStandards
 
     End Sub
+End Structure
+
+''' <summary>
+''' Factors from one set of item units to another, one per kind of quantity (value in the target
+''' units = value * factor). cWorkUnitsZENLELIX computes them.
+''' </summary>
+Public Structure sDOUnitFactors
+    Public Length As Double
+    Public XSSize As Double
+    Public RebarDia As Double
+    Public BarSpacing As Double
+    Public AreaSteel As Double
+    Public Stress As Double
+    Public Moment As Double
+    Public Area As Double
+    Public BarLength As Double
+    Public Volume As Double
+    Public Weight As Double
+    Public BarDim As Double
+    Public AstPerL As Double
+    Public Force As Double
+    Public BOQLength As Double
+    Public BOQArea As Double
+    Public BOQVol As Double
+    Public BOQWeight As Double
+    Public BOQWPerL As Double
+    Public BOQWPerA As Double
+    Public BOQWPerV As Double
+End Structure
+
+''' <summary>
+''' Model to drawing units, drawing to model units, and unit system A to B (for a change of the
+''' main units).
+''' </summary>
+Public Structure sDOUnitConvertors
+    Public ModelToDrg As sDOUnitFactors
+    Public DrgToModel As sDOUnitFactors
+    Public FromAToB As sDOUnitFactors
+End Structure
+
+''' <summary>
+''' Decimal places per length unit and digit grouping for displayed numbers.
+''' </summary>
+Public Structure sDODecimalDisplay
+    Public DecimalDigitM As Integer
+    Public DecimalDigitCM As Integer
+    Public DecimalDigitMM As Integer
+    Public DecimalDigitFt As Integer
+    Public DecimalDigitIn As Integer
+    Public UseGroup As Boolean
+    Public GroupDigit As Integer
+    Public GroupSymb As String
 End Structure
 
 ''' <summary>
@@ -314,6 +366,54 @@ Partial Public Structure sDODrawingSetup
         ' argument is needed to run this initialization from the present work units.
         InitializeForUnits(cApp.WorkUnits.PresentUnits)
 
+    End Sub
+
+    ''' <summary>
+    ''' Sets the sheet and scale lists, sheet size and basic text, symbol and line sizes for a unit
+    ''' code (eDataBaseUnits): codes 1 to 4 are US, any other is metric. Sizes are held in inches
+    ''' either way, as cAppDet.SetDetUnitsDefaults sets them.
+    ''' </summary>
+    Public Sub InitializeForUnits(ByVal inUnitCode As Integer)
+        Select Case inUnitCode
+            Case 1, 2, 3, 4
+                DrgUnits = "in"
+                DrgSizeUnits = "in"
+                DrgSizesID = 3 'ANSI Engineering
+                DrgSizeID = 4 'D
+                DrgScalesID = 3 'US Architectural
+                DrgScaleID = 3 '1/8''=1'-0''
+                ScaleFactor = 96
+                BasicTextH = 0.12
+                BasicSymbH = 0.06
+                BasicLineTh = 0.008
+                Margins.Left = 0.75
+                Margins.Right = 0.75
+                Margins.Top = 0.75
+                Margins.Bottom = 0.75
+                TitleBlockWid = 4.5
+                TitleBlockHt = 1.5
+            Case Else
+                DrgUnits = "mm"
+                DrgSizeUnits = "mm"
+                DrgSizesID = 2 'Metric (ISO)
+                DrgSizeID = 4 'A1
+                DrgScalesID = 2 'Metric
+                DrgScaleID = 6 '1:100
+                ScaleFactor = 100
+                BasicTextH = 3 / 25.4
+                BasicSymbH = 1.5 / 25.4
+                BasicLineTh = 0.25 / 25.4
+                Margins.Left = 20 / 25.4
+                Margins.Right = 20 / 25.4
+                Margins.Top = 20 / 25.4
+                Margins.Bottom = 20 / 25.4
+                TitleBlockWid = 12 / 2.54
+                TitleBlockHt = 4 / 2.54
+        End Select
+        ShowBorder = True
+        ShowTitleBlock = True
+        DrgNoPrefix = "S-"
+        XMLTag = "DrawingSetup"
     End Sub
 
     ''' <summary>

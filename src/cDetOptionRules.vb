@@ -291,6 +291,24 @@ Public Structure sDOBarCurtailRulesSpan
     '
 End Structure ' for Beam Detailing, curtailment locations for each end of beam
 '
+' curtailment rules of a beam: top and bottom bars
+Public Structure sDOBarCurtailRulesBeam
+    Public TopBars As sDOBarCurtailRulesSpan
+    Public BotBars As sDOBarCurtailRulesSpan
+End Structure
+'
+' curtailment rules of slab strips: column and middle strips, without and with drop panels (WDP)
+Public Structure sDOBarCurtailRulesSlabStrip
+    Public ColTop As sDOBarCurtailRulesSpan
+    Public ColBot As sDOBarCurtailRulesSpan
+    Public MidTop As sDOBarCurtailRulesSpan
+    Public MidBot As sDOBarCurtailRulesSpan
+    Public ColTopWDP As sDOBarCurtailRulesSpan
+    Public ColBotWDP As sDOBarCurtailRulesSpan
+    Public MidTopWDP As sDOBarCurtailRulesSpan
+    Public MidBotWDP As sDOBarCurtailRulesSpan
+End Structure
+'
 Public Structure sDOBarSelectRuleBeam
     '
     Public MinSizeM As String ' smallest bar size

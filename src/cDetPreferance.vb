@@ -122,7 +122,7 @@ Partial Public Class cDetPreferance
 
     Public Function GetPrefValue(ByVal inEnum As String, ByVal inOldVal As Object) As Object
         Dim outVal As Object
-        ' This is the same lookup as PrefValue. inOldVal is returned when no node in the subtree
+        ' This is the same lookup as Item. inOldVal is returned when no node in the subtree
         ' supplies a value.
         If Me.GetEnumCode = inEnum Then
             outVal = myValue
@@ -139,7 +139,7 @@ Partial Public Class cDetPreferance
         End If
     End Function
 
-    Default Public Property PrefValue(ByVal inEnum As String) As Object
+    Default Public Property Item(ByVal inEnum As String) As Object
         Get
             ' Lookup checks this node first, then the children depth-first, and the first
             ' non-Nothing value wins. With duplicate codes the earlier node shadows the later
@@ -168,6 +168,31 @@ Partial Public Class cDetPreferance
             Next
         End Set
     End Property
+
+    ''' <summary>
+    ''' Item(inEnum) as text; Nothing when no node has the code.
+    ''' </summary>
+    Public Function ValueS(ByVal inEnum As String) As String
+        Return CStr(Item(inEnum))
+    End Function
+    ''' <summary>
+    ''' Item(inEnum) as a Boolean; False when no node has the code.
+    ''' </summary>
+    Public Function ValueB(ByVal inEnum As String) As Boolean
+        Return CBool(Item(inEnum))
+    End Function
+    ''' <summary>
+    ''' Item(inEnum) as a Double; 0 when no node has the code.
+    ''' </summary>
+    Public Function ValueD(ByVal inEnum As String) As Double
+        Return CDbl(Item(inEnum))
+    End Function
+    ''' <summary>
+    ''' Item(inEnum) as an Integer; 0 when no node has the code.
+    ''' </summary>
+    Public Function ValueI(ByVal inEnum As String) As Integer
+        Return CInt(Item(inEnum))
+    End Function
 
     Public Property CurrentControl(ByVal inEnum As String) As Control
         Get
@@ -344,6 +369,23 @@ Partial Public Class cDetPreferance
 
     End Function
 
+
+    ''' <summary>
+    ''' Writes this preference into the table from row inRow: its caption in column inLevel and,
+    ''' when it holds a value, the value in the column after. Its children follow on the next rows,
+    ''' one column further in. inRow ends on the next free row; rows past the table are dropped.
+    ''' </summary>
+    Public Sub UpdateTextTable(ByRef inTable As sTextTable, ByRef inRow As Integer, ByVal inCol As Integer, ByVal inLevel As Integer)
+        If inRow > inTable.NRows() Or inLevel + 1 > inTable.NCols() Then Exit Sub
+        inTable.Text(inRow, inLevel).Text = Me.Caption
+        If GetEnumCode() <> "" And Not (myValue Is Nothing) Then
+            inTable.Text(inRow, inLevel + 1).Text = myValue
+        End If
+        inRow += 1
+        For ct As Integer = 0 To myPrefs.Count - 1
+            myPrefs(ct).UpdateTextTable(inTable, inRow, inCol, inLevel + 1)
+        Next
+    End Sub
 
     Public Sub UpdateTableRowCount(ByRef inCount As Integer)
         If Me.IsAvailable = True Then
@@ -1585,9 +1627,9 @@ Partial Public Class cDetPreferance
                         If detPref.DataType = DataTypes.RebarDia Then
                             enumVal = cApp.RebarSet.FindMatchingDesig(enumVal)
                         End If
-                        ' This writes through PrefValue, so every node in the subtree with this
+                        ' This writes through Item, so every node in the subtree with this
                         ' enum code receives the value.
-                        Me.PrefValue(enumStr) = enumVal
+                        Me.Item(enumStr) = enumVal
 
                     Catch ex As Exception
 

@@ -90,6 +90,27 @@ Public Class cDetailedModel
         End Set
     End Property
 
+    ''' <summary>
+    ''' Item and DetailedSubModel are the names the callers use for the same slot as SubModel.
+    ''' </summary>
+    Public Property Item(ByVal inID As DetModelTypes) As cDetailedSubModel
+        Get
+            Return SubModel(inID)
+        End Get
+        Set(ByVal Value As cDetailedSubModel)
+            SubModel(inID) = Value
+        End Set
+    End Property
+
+    Public Property DetailedSubModel(ByVal inID As DetModelTypes) As cDetailedSubModel
+        Get
+            Return SubModel(inID)
+        End Get
+        Set(ByVal Value As cDetailedSubModel)
+            SubModel(inID) = Value
+        End Set
+    End Property
+
     Public Function SubModelCount() As Integer
         If mySubModels IsNot Nothing Then
             Return mySubModels.GetUpperBound(0)

@@ -29,7 +29,7 @@ Partial Public Class cDetailingPrefSet
     Public Function UpdateForUnitChangeAToB() As FunctionResponse
         Dim MaxPref As Integer = myPrefs.Count()
         For i As Integer = 0 To MaxPref - 1
-            Return myPrefs.Item(i).UpdateForUnitChangeAToB
+            myPrefs.Item(i).UpdateForUnitChangeAToB()
         Next
     End Function
     Public Function UpdateForRebarSetChange() As FunctionResponse

@@ -105,7 +105,7 @@ Public Class cDetailingPrefSets
         FileList(DetPrefOptsMain.DetDimensionUnitMain) = "DimensionUnits.CSFD"
         FileList(DetPrefOptsMain.DetProjectInfo) = "ProjectInformation.CSFD"
         FileList(DetPrefOptsMain.DetDimensionFormatMetric) = "UnitFormatsCombined.CSFD"
-        FileList(DetPrefOptsMain.DetViewPlaceOptions) = "ViewPlaceOptions.CSFD"
+        FileList(DetPrefOptsMain.DetViewPlaceOptsMain) = "ViewPlaceOptions.CSFD"
 
 
         For I = 1 To FileList.GetUpperBound(0)
@@ -199,7 +199,7 @@ Public Class cDetailingPrefSets
 
         FileList(DetPrefOptsMain.DetDimensionUnitMain) = "DimensionUnits.CSFD"
         FileList(DetPrefOptsMain.DetProjectInfo) = "ProjectInformation.CSFD"
-        FileList(DetPrefOptsMain.DetViewPlaceOptions) = "ViewPlaceOptions.CSFD"
+        FileList(DetPrefOptsMain.DetViewPlaceOptsMain) = "ViewPlaceOptions.CSFD"
         FileList(DetPrefOptsMain.DetDimensionFormatMetric) = "UnitFormatsCombined.CSFD"
 
 

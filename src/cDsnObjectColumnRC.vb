@@ -76,7 +76,7 @@ Partial Public Class cDsnObjectColumnRC
 
         With aTbl
 
-            .DefineColumn(1, 0.2, "")
+            .DefineColumn(1, 0.2, "", HorAlignTypes.Left)
 
             .DefineRow(1, 0.12, VerAlignTypes.Mid, "", "Section", "Summary")
             .SetRowFormat(1, Color.Black, Color.FromArgb(100, 200, 200, 200), 9, True, False, VerAlignTypes.Mid, True, 40)
@@ -452,6 +452,20 @@ Partial Public Class cDsnObjectColumnRC
 
         ' Only bars are returned, and the ties stay in myTiePlines.
         Return localRebars
+    End Function
+    '*****************************************************************************************************
+    ''' <summary>
+    ''' Typical elevation of the column for the report page: its outline seen along a line just in
+    ''' front of its base, from its base up to its height.
+    ''' </summary>
+    Private Function GenViewElevationTypical() As sView2D
+        Dim aView As New sView2D("Typical Elevation")
+        Dim aBase As sPoint2D = myADI.CLine.Pt1.ToPoint2D()
+        Dim aLine As New sLine2D(aBase.X - 100, aBase.Y - 1, aBase.X + 100, aBase.Y - 1)
+        Dim aPgs As sPolygons2D = myADI.GetPolygonsInElevation(aLine, 24)
+        aPgs.AssignDispTag(RCDetViewItems.ColumnEle.ToString)
+        aView.Areas.Add(aPgs)
+        Return aView
     End Function
     '*****************************************************************************************************
     Private Function AddTieBar(ByVal inTie As sGMPline, ByVal inDx As Double, ByVal inDy As Double, ByVal inRz As Double) As Boolean

@@ -345,6 +345,58 @@ Partial Public Structure sEDWallSection
     End Function
 
     ''' <summary>
+    ''' Reads the section until inEndTag. ObjTypeList and ObjIDList are comma lists; the reference
+    ''' points are X, Y, Z attribute lines; the two section designer sections are nodes.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aVals() As Double
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : IDName = inFile.ValString
+                Case "ModelID" : ModelID = inFile.ValString
+                Case "StoryID" : StoryID = inFile.ValInteger
+                Case "PierID" : PierID = inFile.ValInteger
+                Case "SpandID" : SpandID = inFile.ValInteger
+                Case "ObjTypeList" : ObjTypeList = ConvertStringToArray(inFile.ValString)
+                Case "ObjIDList" : ObjIDList = ConvertStringToArray(inFile.ValString)
+                Case "DesignType"
+                    Try
+                        DesignType = CType([Enum].Parse(GetType(WallDesignTypes), inFile.ValString), WallDesignTypes)
+                    Catch ex As Exception
+                        DesignType = WallDesignTypes.Uniform
+                    End Try
+                Case "ToBeDesigned" : ToBeDesigned = inFile.ValBool
+                Case "Seismic" : Seismic = inFile.ValBool
+                Case "TotAstRTop" : TotAstRTop = inFile.ValDouble
+                Case "TotAstRBot" : TotAstRBot = inFile.ValDouble
+                Case "TotAstRShearH" : TotAstRShearH = inFile.ValDouble
+                Case "TotAstRShearV" : TotAstRShearV = inFile.ValDouble
+                Case "CornerBarDesig" : CornerBarDesig = inFile.ValString
+                Case "CornerBarArea" : CornerBarArea = inFile.ValDouble
+                Case "SideBarDesig" : SideBarDesig = inFile.ValString
+                Case "SideBarArea" : SideBarArea = inFile.ValDouble
+                Case "SideBarS" : SideBarS = inFile.ValDouble
+                Case "RefPointTop"
+                    aVals = inFile.AttributesDouble(",")
+                    RefPointTop.X = aVals(1)
+                    RefPointTop.Y = aVals(2)
+                    RefPointTop.Z = aVals(3)
+                Case "RefPointBot"
+                    aVals = inFile.AttributesDouble(",")
+                    RefPointBot.X = aVals(1)
+                    RefPointBot.Y = aVals(2)
+                    RefPointBot.Z = aVals(3)
+                Case "SDSectionTop" : SDSectionTop.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDSectionBot" : SDSectionBot.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>
     ''' Returns the bottom section's rebar callouts found in plan near the quad, in the quad's local
     ''' frame.
     ''' </summary>

@@ -63,6 +63,19 @@ Partial Public Class cGrEntTable
 
     End Sub
 
+    '********************************* New
+    Public Sub New(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inW As Double, ByVal inH As Double, ByVal inRows As Integer, ByVal inCols As Integer, ByVal inShowBorder As Boolean, ByVal inShowHGrid As Boolean, ByVal inShowVGrid As Boolean, Optional ByVal inBorderSides As String = "1111", Optional ByVal inAllCap As Boolean = False)
+
+        Call InitializeState()
+
+        ' The table is laid out in the rectangle inX0, inY0, inW, inH with inRows by inCols cells.
+        myTable = New sTextTable(inX0, inY0, inW, inH, inRows, inCols, inShowBorder, inShowHGrid, inShowVGrid, inBorderSides)
+        Me.UseAllCapText = inAllCap
+
+        myViews = New cGrViews2D()
+
+    End Sub
+
     '********************************* InitializeState
     Private Function InitializeState() As FunctionResponse
         ' Initailize abilty to write values to table
@@ -131,6 +144,19 @@ Partial Public Class cGrEntTable
         Me.myTable.Cols(inID).Width = inW
         Me.myTable.Cols(inID).Caption.Text = inCap
     End Sub
+    '********************************* DefineRow
+    Public Sub DefineRow(ByVal inID As Integer, ByVal inH As Double, ByVal inAlign As VerAlignTypes, ByVal ParamArray inTexts() As String)
+        ' Texts fill columns 1, 2, ... of the row in order; the table grows to hold the row.
+        Call Me.myTable.DefineRow(inID, inH, inAlign, inTexts)
+    End Sub
+
+    '********************************* DefineRow
+    Public Sub DefineRow(ByVal inID As Integer, ByVal inH As Double, ByVal inAlign As VerAlignTypes, ByVal inNoLine As Boolean, ByVal inTexts() As String)
+        ' inNoLine leaves out the grid line of the row, so a label row and the value row below it
+        ' read as one box.
+        Call Me.DefineRow(inID, inH, inAlign, inTexts)
+        Me.myTable.Rows(inID).NoLine = inNoLine
+    End Sub
     '********************************* AddNewCellView
     Public Function AddNewCellView(ByVal inRow1 As Integer, ByVal inRow2 As Integer, ByVal inCol1 As Integer, ByVal inCol2 As Integer) As cGrView2DCell
         ' Add a new view to cell
@@ -164,11 +190,29 @@ Partial Public Class cGrEntTable
 
 
     '********************************* CellText
-    Default Public ReadOnly Property CellText(ByVal inRow As Integer, ByVal inCol As Integer) As String
+    Default Public Property CellText(ByVal inRow As Integer, ByVal inCol As Integer) As String
         Get
             CellText = myTable.Text(inRow, inCol).Text
         End Get
+        Set(ByVal Value As String)
+            Call Me.SetCellText(inRow, inCol, Value)
+        End Set
     End Property
+    '********************************* Cell
+    Public Property Cell(ByVal inRow As Integer, ByVal inCol As Integer) As String
+        Get
+            Cell = myTable.Text(inRow, inCol).Text
+        End Get
+        Set(ByVal Value As String)
+            Call Me.SetCellText(inRow, inCol, Value)
+        End Set
+    End Property
+    '********************************* SetCellText
+    Public Sub SetCellText(ByVal inRow As Integer, ByVal inCol As Integer, ByVal inText As String)
+        ' AllCaps follows the table setting, as in CellFormat.
+        myTable.Text(inRow, inCol).Text = inText
+        myTable.Text(inRow, inCol).Fmt.AllCaps = Me.myAllCap
+    End Sub
     '********************************* CellText
     Default Public Property CellText(ByVal inIDName As String) As String
         Get

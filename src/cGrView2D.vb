@@ -26,6 +26,16 @@ Public Class cGrView2D
   Private myTempBaseViewID As String
   Private myGrEnts As cGraphicEntities
 
+  Public Sub New()
+    MyBase.New()
+    ClassCode = "GrView2D"
+    ClassName = "GrView2D"
+    XMLTag = "GrView2D"
+    myView = New sView2D("")
+    myGrEnts = New cGraphicEntities
+    myViewClips = New cGrViews2D
+  End Sub
+
 #End Region
 
 #Region " Class Properties "
@@ -231,7 +241,7 @@ Public Class cGrView2D
   ''' The getter returns the first non-empty text found across the tables, or Nothing when none has
   ''' it. The setter writes the cell in every table.
   ''' </summary>
-  Public Property TableCellText(ByVal inCellIDName As String) As String
+  Default Public Property TableCellText(ByVal inCellIDName As String) As String
     Get
       Dim vText As String
       For ii As Integer = 1 To myView.Tables.Count
@@ -246,7 +256,7 @@ Public Class cGrView2D
     End Set
   End Property
 
-  Public Property TableCellText(ByVal inTabID As String, ByVal inRow As Integer, ByVal inCol As Integer) As String
+  Default Public Property TableCellText(ByVal inTabID As String, ByVal inRow As Integer, ByVal inCol As Integer) As String
     Get
       Dim vText As String
       For ii As Integer = 1 To myView.Tables.Count
@@ -803,6 +813,21 @@ Public Class cGrView2D
       MyBase.ProjectedBounds = Value
     End Set
   End Property
+  ''' <summary>
+  ''' Draws the view items and the drawn entities; DrawViewFirst puts the view items underneath. A
+  ''' selected view shows its outline.
+  ''' </summary>
+  Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    If myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
+    myGrEnts.Draw2D(inPaper, inViewer)
+    If Not myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
+    If Selected Then
+      Dim vOutline As sRectangle2D = myView.Outline
+      vOutline.DrawProps = New sDrawProperties(Color.Blue, 1)
+      vOutline.Draw2D(inPaper, inViewer)
+    End If
+    Return True
+  End Function
   Public Overrides Sub OnMouseMove(ByRef inArgs As sMouseMovement, ByVal inDrawMode As GrViewerModes)
     If Me.Selected And Me.Moveable Then
       Dim vDx As Double = inArgs.DeltaX

@@ -70,8 +70,67 @@ Public Class cRebarSetZENLELIX
     End Sub
 
 
+    ''' <summary>
+    ''' Reads every set of a rebar table file into one sRebarSetZENLELIX and makes setName the
+    ''' current set; a name not in the file leaves the first set current. The layout is the one
+    ''' cRebarSet reads: the number of sets, a caption and a sample per set, then per set its name,
+    ''' its bar count and per bar two numbers, a name, the designation, diameter (in), area (sq in)
+    ''' and weight. Bar types are numbered by the place of their set in the file, from 1. A file
+    ''' that cannot be read raises "Resource Files Not Found.".
+    ''' </summary>
     Public Function InitializeFromFile(ByRef File1 As String, ByRef setName As String) As Boolean
+        Dim tSet As New sRebarSetZENLELIX
+        Dim fNum As Integer
+        Dim i, j, k, n, nBars As Integer
+        Dim itemName As String = ""
+        Dim tDummy As Integer
+        Dim tWeight As Double
 
+        On Error GoTo L0
+        fNum = FreeFile()
+        FileOpen(fNum, File1, OpenMode.Input)
+
+        Input(fNum, k)
+        tSet.NumberBarTypes = k
+        ReDim tSet.BarSizeTypes(k)
+        ReDim tSet.BarSamples(k)
+        ReDim tSet.BarSizeTypeUnit(k)
+        For i = 1 To k
+            Input(fNum, tSet.BarSizeTypes(i))
+            Input(fNum, tSet.BarSamples(i))
+        Next
+        ReDim tSet.BarSizes(0)
+        n = 0
+        j = 0
+        While Not EOF(fNum)
+            j = j + 1
+            Input(fNum, itemName)
+            Input(fNum, nBars)
+            ReDim Preserve tSet.BarSizes(n + nBars)
+            For i = 1 To nBars
+                n = n + 1
+                Input(fNum, tDummy)
+                Input(fNum, tDummy)
+                Input(fNum, itemName)
+                Input(fNum, tSet.BarSizes(n).Name)
+                Input(fNum, tSet.BarSizes(n).Diameter)
+                Input(fNum, tSet.BarSizes(n).Area)
+                Input(fNum, tWeight)
+                tSet.BarSizes(n).RType = j
+                tSet.BarSizes(n).Alive = True
+            Next
+        End While
+        FileClose(fNum)
+        On Error GoTo 0
+        tSet.NumberBarSizes = n
+        tSet.TotalBarSizes = n
+
+        InitializeFromZENLELIXRebarSet(tSet, 1)
+        ChangeRebarSet(setName)
+        Return True
+L0:
+        FileClose(fNum)
+        Throw New Exception("Resource Files Not Found.")
     End Function
 
     Public Function ChangeRebarSet(ByVal inSetName As String) As Boolean
@@ -202,6 +261,26 @@ Public Class cRebarSetZENLELIX
 
             End If
 
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Rebar, Rbar and Item are the names callers also use for Index: the 1-based position of a
+    ''' designation in the current set.
+    ''' </summary>
+    Public ReadOnly Property Rebar(ByVal inDesig As String) As Integer
+        Get
+            Return Me(inDesig)
+        End Get
+    End Property
+    Public ReadOnly Property Rbar(ByVal inDesig As String) As Integer
+        Get
+            Return Me(inDesig)
+        End Get
+    End Property
+    Public ReadOnly Property Item(ByVal inDesig As String) As Integer
+        Get
+            Return Me(inDesig)
         End Get
     End Property
 

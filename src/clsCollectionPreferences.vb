@@ -30,7 +30,7 @@ Public Class cDetPreferences
     End Sub
 
 
-    Public ReadOnly Property Item(ByVal Index As Integer) As cDetPreferance
+    Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As cDetPreferance
         Get
             Return CType(List.Item(Index), cDetPreferance)
         End Get
@@ -286,7 +286,7 @@ Public Class cWinControls
         End If
     End Sub
 
-    Public ReadOnly Property Item(ByVal Index As Integer) As Control
+    Default Public Shadows ReadOnly Property Item(ByVal Index As Integer) As Control
         Get
             Return CType(List.Item(Index), Control)
         End Get

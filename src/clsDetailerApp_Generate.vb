@@ -254,6 +254,35 @@ Public Structure sEDModel
   End Sub
 
   ''' <summary>
+  ''' Reads the ETABS model until inEndTag: each collection node goes to its own reader. Openings
+  ''' are slab outlines under their own node. The continuous beams, stacks, panels, groups and
+  ''' frames are not read; GenerateAdditionalObjets makes them.
+  ''' </summary>
+  Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Do Until inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "GridSystems2D" : GridSystems.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDStorys" : Storys.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDSlabOutlines" : Slabs.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDOpenings" : Openings.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDBeamsRC" : BeamsRC.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDColumnsRC" : ColumnsRC.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDWallObjects" : WallObjs.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDWallSections" : WallSections.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDWallPiers" : WallPiers.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDWallSpands" : WallSpands.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDBeamsHRS" : BeamsHRS.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDColumnsHRS" : ColumnsHRS.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "EDBracesHRS" : BracesHRS.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case inEndTag
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function
+
+  ''' <summary>
   ''' For a master group this returns the largest StoryID among the master and the groups listed
   ''' as similar to it. For any other group it returns the group's own StoryID.
   ''' </summary>
@@ -816,6 +845,27 @@ Public Structure sEDStorys
     End Set
   End Property
 
+  ''' <summary>
+  ''' One story per EDStory attribute line (Index, Name, Z, H), until inEndTag. A story goes to the
+  ''' slot of its Index, so StoryIDs of the members find it.
+  ''' </summary>
+  Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Dim tStory As sEDStory
+    ReDim Items(0)
+    Do Until inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "EDStory"
+          tStory = New sEDStory(inFile.AttributesPairString(","))
+          If tStory.Index > Count() Then ReDim Preserve Items(tStory.Index)
+          Items(tStory.Index) = tStory
+        Case inEndTag
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function
+
 
 End Structure
 
@@ -935,13 +985,13 @@ Public Structure sEDSlabOutline
     ToSDSlabOutLine = New sSDSlabOutline
     ToSDSlabOutLine.Thickness = AreaObj.Thickness
     ToSDSlabOutLine.ModelID = ModelID.ToString()
-    ToSDSlabOutLine.MidPlane = AreaObj.MidPlane.ToPolygon2D(ut.CoordinateTypes.Model)
+    ToSDSlabOutLine.MidPlane = AreaObj.MidPlane.ToPolygon2D(CoordinateTypes.Model)
   End Function
 
   Function ToSDOpeningOutLine() As sSDOpeningOutline
     ToSDOpeningOutLine = New sSDOpeningOutline
     ToSDOpeningOutLine.ModelID = ModelID.ToString()
-    ToSDOpeningOutLine.MidPlane = AreaObj.MidPlane.ToPolygon2D(ut.CoordinateTypes.Model)
+    ToSDOpeningOutLine.MidPlane = AreaObj.MidPlane.ToPolygon2D(CoordinateTypes.Model)
   End Function
 
 

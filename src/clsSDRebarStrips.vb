@@ -556,6 +556,39 @@ Public Structure sSDRebarStrip
 
     End Sub
 
+    ''' <summary>
+    ''' Gives every segment its Outline: the band from Pt1 to Pt2, WLeft to the left of the centre
+    ''' line and WRight to its right, cut to the outline of the slab under the middle of the
+    ''' centre line when there is one.
+    ''' </summary>
+    Public Sub GenerateSegmentsOutline(ByVal inSlabs As sSDSlabOutlines)
+        For I As Integer = 1 To Segments.Count
+            With Segments.Items(I)
+                Dim L As sLine2D = .GetCLine
+                Dim Len As Double = L.Length
+                If Len > 0 Then
+                    ' Unit normal pointing to the left of the centre line.
+                    Dim NX As Double = -(.Pt2.Y - .Pt1.Y) / Len
+                    Dim NY As Double = (.Pt2.X - .Pt1.X) / Len
+                    Dim Pts(5) As sPoint2D
+                    Pts(1) = New sPoint2D(.Pt1.X - NX * .Pt1.WRight, .Pt1.Y - NY * .Pt1.WRight)
+                    Pts(2) = New sPoint2D(.Pt2.X - NX * .Pt2.WRight, .Pt2.Y - NY * .Pt2.WRight)
+                    Pts(3) = New sPoint2D(.Pt2.X + NX * .Pt2.WLeft, .Pt2.Y + NY * .Pt2.WLeft)
+                    Pts(4) = New sPoint2D(.Pt1.X + NX * .Pt1.WLeft, .Pt1.Y + NY * .Pt1.WLeft)
+                    Pts(5) = Pts(1)
+                    .Outline = New sPolygon2D(Pts)
+                    For J As Integer = 1 To inSlabs.Count
+                        If inSlabs(J).MidPlane.CheckPointInside(L.GetMidPoint) Then
+                            Dim Clip As sPolygons2D = inSlabs(J).MidPlane.ClipPolygon(.Outline)
+                            If Clip.Count > 0 Then .Outline = Clip(1)
+                            Exit For
+                        End If
+                    Next J
+                End If
+            End With
+        Next I
+    End Sub
+
     Public Function CheckCrossesBounds(ByVal inBounds As sBounds2D) As Boolean
         'Check all dist points are in | cross bounds
         For I As Integer = 1 To Segments.Count

@@ -935,6 +935,8 @@ End Enum
 Public Enum GrEntityTypes
     sLine2D = 0
     sPoint2D = 1
+    sPolyLine2D = 2
+    sPolygon2D = 3
 End Enum
 
 Public Enum GridBubleLocations

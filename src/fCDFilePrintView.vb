@@ -453,7 +453,7 @@ Public Class fCDFilePrintView
                         drgScaleToUse = 1 / (CDbl(str) / 100)
                     Else
                         'Deal with paperspace scale. Only a prefined subset of scales are used.
-                        drgScaleToUse = cAppDet.DrgScales.Item(currDrgScalesID + 1).Items.Item(currDrgScale + 1).Factor
+                        drgScaleToUse = cAppDet.DrgScales.Item(currDrgScalesID + 1).Items(currDrgScale + 1).Factor
                     End If
                     'now reset all the scales in the page to this,
                     'move vertically down by 0.5 inch

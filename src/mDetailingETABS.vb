@@ -618,4 +618,71 @@ Module mDetailingETABS
         ' index, which is the lower segment number.
         Return inPt(K)
     End Function
+
+    ''' <summary>
+    ''' Reads an area's mid-plane as sGMArea.WriteToXML writes it: IDName, DispTag, MemberTag,
+    ''' PointCount and one attribute line per point (X, Y, Z in order), until inEndTag.
+    ''' </summary>
+    Public Function ReadMidPlaneFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As sGMArea
+        Dim outArea As sGMArea
+        Dim PtCount As Integer = 0
+        outArea.Points = New sGMPoints(0)
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : outArea.IDName = inFile.ValString
+                Case "DispTag" : outArea.DispTag = inFile.ValString
+                Case "MemberTag" : outArea.MembTag = inFile.ValString
+                Case "PointCount"
+                Case inEndTag
+                    Exit Do
+                Case Else
+                    If inFile.GetLineType = XMLLineTypes.Attributes Then
+                        PtCount += 1
+                        ReDim Preserve outArea.Points.Points(PtCount)
+                        outArea.Points.Points(PtCount) = New sGMPoint(inFile.AttributesDouble(","))
+                    End If
+            End Select
+        Loop
+        Return outArea
+    End Function
+
+    ''' <summary>
+    ''' True when inPt lies on a segment of inPL within inTol.
+    ''' </summary>
+    Friend Function CheckPointOnPolyline(ByVal inPL As sPolyLine2D, ByVal inPt As sPoint2D, ByVal inTol As Double) As Boolean
+        For i As Integer = 1 To inPL.Points.Count - 1
+            Dim aSeg As New sLine2D(inPL.Points(i), inPL.Points(i + 1))
+            If aSeg.IsPointOnLine(inPt, inTol) Then Return True
+        Next i
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Elevation of a member seen along inLine, from its plan polygons (which this moves). X is
+    ''' measured along inLine from Pt1 and Y runs from inZ1 to inZ2, one strip between each pair of
+    ''' visible X points of the first polygon. The member must reach over the line's length and lie
+    ''' partly in front of it, within inViewDepth; otherwise the set is empty.
+    ''' </summary>
+    Friend Function GetPolygonsInElevationFromPlan(ByVal inPlan As sPolygons2D, ByVal inLine As sLine2D, ByVal inViewDepth As Double, _
+                                                   ByVal inZ1 As Double, ByVal inZ2 As Double) As sPolygons2D
+        Dim aB As New sBounds2D(0.0)
+        Dim outPgs As New sPolygons2D(0)
+        If inPlan.Count() > 0 Then
+            inPlan.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
+            inPlan.Rotate(inLine.AngleDeg())
+            inPlan.UpdateBounds(aB)
+            If aB.MaxX > 0 And aB.MinX < inLine.Length() And aB.MaxY > 0 And aB.MinY < inViewDepth Then
+                Dim aPts As sPoints2D = inPlan(1).GetVisiblePointsOnXAxis()
+                Dim aCount As Integer = aPts.Count()
+                If aCount > 1 Then
+                    outPgs = New sPolygons2D(aCount - 1)
+                    For i As Integer = 1 To aCount - 1
+                        outPgs.Polygons(i).MakeFromLineAlongX(New sLine2D(aPts(i), aPts(i + 1)), inZ1, inZ2, False)
+                    Next i
+                End If
+            End If
+        End If
+        Return outPgs
+    End Function
 End Module

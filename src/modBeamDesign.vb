@@ -61,8 +61,8 @@ Public Structure sSDOpeningOutlines
                     End If
                     With GetMarkLines
                         LlCnt += 2
-                        .Item(LlCnt - 1) = New sLine2D(Items(i).MidPlane.Points(P1Ix), Items(i).MidPlane.Points(P2Ix))
-                        .Item(LlCnt) = New sLine2D(Items(i).MidPlane.Points(P3Ix), Items(i).MidPlane.Points(p4Ix))
+                        .Lines(LlCnt - 1) = New sLine2D(Items(i).MidPlane.Points(P1Ix), Items(i).MidPlane.Points(P2Ix))
+                        .Lines(LlCnt) = New sLine2D(Items(i).MidPlane.Points(P3Ix), Items(i).MidPlane.Points(p4Ix))
                         If inShrink <> 0 Then
                             .Lines(LlCnt - 1).ExpandShrink(inShrink, inShrink, isRelative)
                             .Lines(LlCnt).ExpandShrink(inShrink, inShrink, isRelative)
@@ -99,7 +99,7 @@ Public Structure sSDOpeningOutlines
         Dim i As Integer, j As Integer, TestPt As sPoint2D
         For i = 1 To ClipAndGetLinesOutside.Count
             ClipAndGetLinesOutside.Lines(i).Alive = True
-            TestPt = ClipAndGetLinesOutside.Item(i).GetMidPoint
+            TestPt = ClipAndGetLinesOutside.Lines(i).GetMidPoint
             For j = 1 To Count()
                 ' Tests against every outline, including small ones that GetOutLines skipped, so a
                 ' piece inside any opening is dropped.
@@ -183,6 +183,60 @@ Public Structure sSDBeamSupports
         For i = 1 To InCount
             Items(OldCount + i) = inVal.Item(i)
         Next i
+    End Sub
+    ''' <summary>
+    ''' Adds a support line at each distance of inDists (1-based, e.g. the peaks of the top steel)
+    ''' that no support already covers within inTol. The added supports have no width and are
+    ''' typed FromAst; they are appended, so Sort afterwards.
+    ''' </summary>
+    Public Sub CheckAndAdditionalLines(ByVal inDists() As Double, ByVal inTol As Double)
+        If inDists Is Nothing Then Exit Sub
+        For i As Integer = 1 To inDists.GetUpperBound(0)
+            Dim aCovered As Boolean = False
+            For j As Integer = 1 To Count()
+                If inDists(i) >= Items(j).X1 - inTol And inDists(i) <= Items(j).X2 + inTol Then
+                    aCovered = True
+                    Exit For
+                End If
+            Next j
+            If Not aCovered Then Add(New sSDBeamSupport(inDists(i), inDists(i), inDists(i), BeamSupportTypes.FromAst))
+        Next i
+    End Sub
+    ''' <summary>
+    ''' Expects supports sorted by X0. When no support face reaches within inTol of the start (0)
+    ''' or of the end (inLength), a support of no width is put there, first or last, so the spans
+    ''' run the full length.
+    ''' </summary>
+    Public Sub CheckAndAddEndSupports(ByVal inTol As Double, ByVal inLength As Double)
+        Dim aAtStart As Boolean = False, aAtEnd As Boolean = False
+        For i As Integer = 1 To Count()
+            If Items(i).X1 <= inTol Then aAtStart = True
+            If Items(i).X2 >= inLength - inTol Then aAtEnd = True
+        Next i
+        If Not aAtStart Then InsertFirst(New sSDBeamSupport(0, 0, 0, BeamSupportTypes.None))
+        If Not aAtEnd Then Add(New sSDBeamSupport(inLength, inLength, inLength, BeamSupportTypes.None))
+    End Sub
+    ''' <summary>
+    ''' As CheckAndAddEndSupports, but for strips the support centres decide: a strip end with no
+    ''' support centre within inTol gets an end support of no width.
+    ''' </summary>
+    Public Sub CheckAndAddEndSupportsForStrips(ByVal inTol As Double, ByVal inLength As Double)
+        Dim aAtStart As Boolean = False, aAtEnd As Boolean = False
+        For i As Integer = 1 To Count()
+            If Items(i).X0 <= inTol Then aAtStart = True
+            If Items(i).X0 >= inLength - inTol Then aAtEnd = True
+        Next i
+        If Not aAtStart Then InsertFirst(New sSDBeamSupport(0, 0, 0, BeamSupportTypes.None))
+        If Not aAtEnd Then Add(New sSDBeamSupport(inLength, inLength, inLength, BeamSupportTypes.None))
+    End Sub
+    Private Sub InsertFirst(ByVal inVal As sSDBeamSupport)
+        Dim Cnt As Integer = Count()
+        Dim ts(Cnt + 1) As sSDBeamSupport
+        ts(1) = inVal
+        For i As Integer = 1 To Cnt
+            ts(i + 1) = Items(i)
+        Next i
+        Items = ts
     End Sub
     ''' <summary>
     ''' Returns the right face plus tol for the first support whose face is within tol of inDist, or
@@ -282,10 +336,10 @@ Public Structure sSDBeamSupports
         ' them.
         ToLines2D = New sLines2D(Cnt * 4)
         For i As Integer = 1 To Cnt
-            LCnt += 2 : ToLines2D.Item(LCnt - 1) = New sLine2D(Items(i).X1, inY1, Items(i).X1, inY2)
-            ToLines2D.Item(LCnt) = New sLine2D(Items(i).X2, inY1, Items(i).X2, inY2)
-            LCnt += 2 : ToLines2D.Item(LCnt - 1) = New sLine2D(Items(i).X1, inY1, Items(i).X2, inY2)
-            ToLines2D.Item(LCnt) = New sLine2D(Items(i).X2, inY1, Items(i).X1, inY2)
+            LCnt += 2 : ToLines2D.Lines(LCnt - 1) = New sLine2D(Items(i).X1, inY1, Items(i).X1, inY2)
+            ToLines2D.Lines(LCnt) = New sLine2D(Items(i).X2, inY1, Items(i).X2, inY2)
+            LCnt += 2 : ToLines2D.Lines(LCnt - 1) = New sLine2D(Items(i).X1, inY1, Items(i).X2, inY2)
+            ToLines2D.Lines(LCnt) = New sLine2D(Items(i).X2, inY1, Items(i).X1, inY2)
         Next i
     End Function
 End Structure
@@ -350,7 +404,7 @@ Public Structure sSDBeamSpans
         Dim Cnt As Integer = Count()
         ToLines2D = New sLines2D(Cnt)
         For i As Integer = 1 To Cnt
-            ToLines2D.Item(i) = New sLine2D(Items(i).X01, inY0, Items(i).X02, inY0)
+            ToLines2D.Lines(i) = New sLine2D(Items(i).X01, inY0, Items(i).X02, inY0)
         Next i
     End Function
     Public Function ToLines2D(ByVal inY0 As Double, ByVal inShrink As Double, ByVal isRelative As Boolean) As sLines2D
@@ -358,7 +412,7 @@ Public Structure sSDBeamSpans
         ToLines2D = New sLines2D(Cnt)
         For i As Integer = 1 To Cnt
             ' Spans are drawn center to center of supports, not over the clear length.
-            ToLines2D.Item(i) = New sLine2D(Items(i).X01, inY0, Items(i).X02, inY0)
+            ToLines2D.Lines(i) = New sLine2D(Items(i).X01, inY0, Items(i).X02, inY0)
             ToLines2D.Lines(i).ExpandShrink(inShrink, inShrink, isRelative)
         Next i
     End Function
@@ -516,5 +570,24 @@ Public Structure sSDBeamDesignPoints
             Next i
             .WriteNodeEnd(inTag, inTabs)
         End With
+    End Function
+    ''' <summary>
+    ''' Reads back the DesignPoint lines WriteToXML writes, until inEndTag.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim Cnt As Integer = 0
+        ReDim Items(0)
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "DesignPoint"
+                    Cnt += 1
+                    ReDim Preserve Items(Cnt)
+                    Items(Cnt) = New sSDBeamDesignPoint(inFile.AttributesPairString(","))
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
     End Function
 End Structure

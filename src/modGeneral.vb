@@ -660,18 +660,13 @@ Module modGeneral
 #End Region
 
     Public Sub InitializeDPIScale()
-        ' These are the GetDeviceCaps indices for logical pixels per inch. Dividing by 96, the
-        ' 100% scale, means 144 dpi gives 1.5.
-        Dim LOGPIXELSX As Integer = 88
-        Dim LOGPIXELSY As Integer = 90
-
-        Dim hDC As Integer
-
-        ' GetDC(0) returns the screen DC, which must be released below.
-        hDC = GetDC(0)
-        dpi_ScaleX = GetDeviceCaps(hDC, LOGPIXELSX) / 96
-        dpi_ScaleY = GetDeviceCaps(hDC, LOGPIXELSY) / 96
-        ReleaseDC(0, hDC)
+        ' The scale is the screen's logical pixels per inch divided by 96, the 100% scale, so 144
+        ' dpi gives 1.5. A Graphics on the screen (window handle 0) gives the dpi on Windows and
+        ' under Mono alike, where the user32/gdi32 calls do not exist.
+        Using g As Graphics = Graphics.FromHwnd(IntPtr.Zero)
+            dpi_ScaleX = g.DpiX / 96
+            dpi_ScaleY = g.DpiY / 96
+        End Using
 
     End Sub
 

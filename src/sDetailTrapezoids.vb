@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 ''' Items are kept from index 1 and slot 0 stays unused, so the array's upper bound is the item
 ''' count.
 ''' </summary>
-Structure sDetailTrapezoids
+Public Structure sDetailTrapezoids
     Public Items() As sDetailTrapezoid
     Public XMLTag As String
     '----------------------------------------------------

@@ -101,7 +101,7 @@ Public Structure sEDBeamHRS : Implements IComparable
     tPolys.Rotate(90) ' puts the flanges on the up and down or y
     ' The visible points of the first rotated polygon split the section into strips. n points
     ' give n - 1 strips.
-    tPtsX = tPolys.Item(1).GetVisiblePointsOnXAxis
+    tPtsX = tPolys.Polygons(1).GetVisiblePointsOnXAxis
     tLen = tPtsX.Count
     ' Replaces the section polygons with the strips. There is no Preserve, so the old shapes are
     ' dropped.
@@ -117,6 +117,41 @@ Public Structure sEDBeamHRS : Implements IComparable
   End Function 'GetPolygonsInElevation
 
 #End Region '   Generate a polygon with just the XS in Elevation in True Space
+
+#Region " Read From XML "
+  ''' <summary>
+  ''' Reads the beam until inEndTag. CLine is one attribute line (X1, Y1, Z1, X2, Y2, Z2, as
+  ''' sLine3D.WriteToXML writes it) and the section an SDBeamXS node.
+  ''' </summary>
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Do While Not inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "ModelID", "ObjectID" : Me.ModelID = inFile.ValInteger
+        Case "IDName" : Me.IDName = inFile.ValString
+        Case "Caption" : Me.Caption = inFile.ValString
+        Case "StoryID" : Me.StoryID = inFile.ValInteger
+        Case "CLine" : Me.CLine = New sLine3D(inFile.AttributesDouble(","))
+        Case "Offset1" : Me.Offset1 = inFile.ValDouble
+        Case "Offset2" : Me.Offset2 = inFile.ValDouble
+        Case "SDBeamXS" : Me.XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "IsComposite" : Me.IsComposite = inFile.ValBool
+        Case "CompXS" : Me.CompXS = inFile.ValString
+        Case "CompFy" : Me.CompFy = inFile.ValDouble
+        Case "StudLayout" : Me.StudLayout = inFile.ValString
+        Case "StudDia" : Me.StudDia = inFile.ValDouble
+        Case "Camber" : Me.Camber = inFile.ValDouble
+        Case "ReacLeft" : Me.ReacLeft = inFile.ValDouble
+        Case "ReacRight" : Me.ReacRight = inFile.ValDouble
+        Case "CompRatio" : Me.CompRatio = inFile.ValDouble
+        Case "Shored" : Me.Shored = inFile.ValBool
+        Case inEndTag
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function 'ReadFromXML
+#End Region 'Read From XML
 
 #Region "Icomparable "
   '''<summary>

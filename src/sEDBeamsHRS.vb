@@ -145,6 +145,25 @@ Public Structure sEDBeamsHRS
     Next i
   End Sub ' AssignIDName
 
+  ''' <summary>
+  ''' The beams lying along inPL in plan (both ends on it, within a hundred point-merge
+  ''' tolerances), as member ids numbered from 1; the id is the beam's index here.
+  ''' </summary>
+  Public Function GetMembIDsAlongPolyline(ByVal inPL As sPolyLine2D) As sEDMemberID()
+    Dim tIDs(0) As sEDMemberID
+    Dim tCnt As Integer = 0
+    Dim tTol As Double = cApp.Tol.PointMerge * 100
+    For i As Integer = 1 To Me.Count
+      Dim tLine As sLine2D = Me.Items(i).CLine.ToLine2D
+      If mDetailingETABS.CheckPointOnPolyline(inPL, tLine.Pt1, tTol) And mDetailingETABS.CheckPointOnPolyline(inPL, tLine.Pt2, tTol) Then
+        tCnt += 1
+        ReDim Preserve tIDs(tCnt)
+        tIDs(tCnt) = New sEDMemberID(i, MemberTypes.Beam, DetMaterialTypes.HRS, Me.Items(i).StoryID)
+      End If
+    Next i
+    Return tIDs
+  End Function 'GetMembIDsAlongPolyline
+
 #Region " Read From XML "
   Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
     Dim tInitCnt As Integer = 10

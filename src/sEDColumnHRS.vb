@@ -76,6 +76,36 @@ Public Structure sEDColumnHRS : Implements System.IComparable
 
 #End Region '   Generate a polygon with just the XS in Plan in True Space
 
+  ''' <summary>
+  ''' The column seen in elevation along inLine (X along the line from Pt1, Y from 0 up to its
+  ''' height), when it stands partly in front of the line within inViewDepth.
+  ''' </summary>
+  Public Function GetPolygonsInElevation(ByVal inLine As sLine2D, ByVal inViewDepth As Double) As sPolygons2D
+    Return mDetailingETABS.GetPolygonsInElevationFromPlan(Me.GetPolygonsInPlan(), inLine, inViewDepth, 0, Me.Height)
+  End Function 'GetPolygonsInElevation
+
+  ''' <summary>
+  ''' Reads the column until inEndTag: ids, story, CLine attribute line, XSAngle and the
+  ''' SDBeamXS section node.
+  ''' </summary>
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Do While Not inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "ModelID", "ObjectID" : Me.ModelID = inFile.ValInteger
+        Case "IDName" : Me.IDName = inFile.ValString
+        Case "Caption" : Me.Caption = inFile.ValString
+        Case "StoryID" : Me.StoryID = inFile.ValInteger
+        Case "CLine" : Me.CLine = New sLine3D(inFile.AttributesDouble(","))
+        Case "XSAngle" : Me.XSAngle = inFile.ValDouble
+        Case "SDBeamXS" : Me.XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case inEndTag
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function 'ReadFromXML
+
 #Region "       Icomparable "
   ''' <summary>
   ''' Same rule as the beam comparison: None or PartailMatch, where PartailMatch needs equal

@@ -94,9 +94,98 @@ Public Structure sEDColumnRC
         Return tPolygons
     End Function
 
+    ''' <summary>
+    ''' The column seen in elevation along inLine (X along the line from Pt1, Y from 0 up to its
+    ''' height), when it stands partly in front of the line within inViewDepth.
+    ''' </summary>
+    Public Function GetPolygonsInElevation(inLine As sLine2D, inViewDepth As Double) As sPolygons2D
+        Return mDetailingETABS.GetPolygonsInElevationFromPlan(GetPolygonsInPlan(), inLine, inViewDepth, 0, Height())
+    End Function
+
+#End Region
+
+#Region " Read From XML "
+
+    ''' <summary>
+    ''' Reads the column until inEndTag: ids, story, CLine attribute line (X1, Y1, Z1, X2, Y2, Z2),
+    ''' XSAngle, and the section, material, rebar layout and design point nodes.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ModelID", "ObjectID" : ModelID = inFile.ValInteger
+                Case "IDName" : IDName = inFile.ValString
+                Case "Caption" : Caption = inFile.ValString
+                Case "StoryID" : StoryID = inFile.ValInteger
+                Case "CLine" : CLine = New sLine3D(inFile.AttributesDouble(","))
+                Case "XSAngle" : XSAngle = inFile.ValDouble
+                Case "SDBeamXS" : XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "RCMaterialProps" : MatProps.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "EDXSRebarLayout" : RebarLayout.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "EDRCColDesignPoints" : DesignPts.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
 #End Region
 
 #Region " Column Layout Generations "
+
+    ''' <summary>
+    ''' Lays out the bars and ties of this column from RebarLayout and the section, centred on the
+    ''' column axis: the bars into RebarLayout.PointBars and EleBarExts (straight bars the height of
+    ''' the column, placed by their section position), the ties into the tie polylines and
+    ''' TieBarExts, the section callouts into the rebar calls, and the tie captions. Bars sit
+    ''' MatProps.CoverB in from the faces and ties half a unit outside them. A circular section
+    ''' takes its bar list from BarsAlongX.
+    ''' </summary>
+    Public Function GenerateBarsInXS() As FunctionResponse
+        Dim cover As Double = MatProps.CoverB
+        Dim bars As sEDPointRebars
+        Dim r As Integer
+
+        myPointCalls = New sLineDotCalls(0)
+        myTiePlines = New sPolyLines2D(0)
+        TieBarExts = New sRebarExtents(0)
+        EleBarExts = New sRebarExtents(0)
+        If XSection.SectionType = ADIBeamSectionTypes.Circular Then
+            bars = GenerateCircularRebarLayout(XSection.Depth - 2 * cover, RebarLayout.XBarList)
+        Else
+            Dim lx As Double = XSection.BotB - 2 * cover
+            Dim ly As Double = XSection.Depth - 2 * cover
+            bars = GenerateRectangularRebarLayout(lx, ly, RebarLayout.XBarList, RebarLayout.YBarList, RebarLayout.CornerBars)
+            ' The layout starts at the first corner bar and the ties at the tie's corner; both are
+            ' moved onto the centred section.
+            bars.Move(-lx / 2, -ly / 2)
+            myPointCalls.Move(-lx / 2, -ly / 2)
+            Dim rtie As sRectangle2D = XSection.GetStirrupRect(cover - 0.5, cover - 0.5, cover - 0.5)
+            myTiePlines.Move(rtie.X1, rtie.Y1)
+            TieBarExts.Move(rtie.X1, rtie.Y1, 0.0)
+        End If
+        RebarLayout.PointBars = bars
+
+        Dim barL As Double = Height()
+        For r = 1 To bars.Count()
+            bars.Rebars(r).Dia = cApp.RebarSet.Dia(bars(r).Desig)
+            bars.Rebars(r).Area = cApp.RebarSet.Area(bars(r).Desig)
+            Dim barShape As New sRebarShape(bars(r).Desig, bars(r).Dia)
+            barShape.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Cut, barL)
+            ' The bar runs along local X, the column axis; its section position is Y, and X goes
+            ' in the origin's Z slot (as GetCalloutInSection reads it).
+            Dim barExt As New sRebarExtentSingle(barShape, 0.0, bars(r).Location.Y, bars(r).Location.X)
+            barExt.X1 = 0.0
+            barExt.X2 = barL
+            EleBarExts.Add(barExt)
+        Next r
+
+        TransBarCapMid = GetTransBarDesig("Mid") & " @ " & cApp.WorkUnits.ConvertUnitAndFormatNumber(GetTransBarSpacing("Mid"), DataTypes.RebarSpacing)
+        TransBarCapEnds = GetTransBarDesig("Ends") & " @ " & cApp.WorkUnits.ConvertUnitAndFormatNumber(GetTransBarSpacing("Ends"), DataTypes.RebarSpacing)
+        Return FunctionResponse.OK
+    End Function
 
     ''' <summary>
     ''' Returns bars in slot order: corners 1-4, bottom X face, top X face, left Y face, right Y

@@ -89,6 +89,24 @@ Public Structure sEDColumnsHRS
     Next i
   End Sub '(inDec)
 
+  ''' <summary>
+  ''' The columns standing on inPL in plan (within a hundred point-merge tolerances), as member
+  ''' ids numbered from 1; the id is the column's index here.
+  ''' </summary>
+  Public Function GetMembIDsAlongPolyline(ByVal inPL As sPolyLine2D) As sEDMemberID()
+    Dim tIDs(0) As sEDMemberID
+    Dim tCnt As Integer = 0
+    Dim tTol As Double = cApp.Tol.PointMerge * 100
+    For i As Integer = 1 To Me.Count
+      If mDetailingETABS.CheckPointOnPolyline(inPL, Me.Items(i).CLine.Pt1.ToPoint2D, tTol) Then
+        tCnt += 1
+        ReDim Preserve tIDs(tCnt)
+        tIDs(tCnt) = New sEDMemberID(i, MemberTypes.Column, DetMaterialTypes.HRS, Me.Items(i).StoryID)
+      End If
+    Next i
+    Return tIDs
+  End Function 'GetMembIDsAlongPolyline
+
 #Region " Read From XML "
   Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
     Dim tInitCnt As Integer = 10

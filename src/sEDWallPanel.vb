@@ -112,6 +112,36 @@ Partial Public Structure sEDWallPanel 'RC Wall Panel (Pier, Sprandel, Beams)
     Me.MaxThickness = inMax
   End Function
 
+  ''' <summary>
+  ''' Bounds of the panel's wall objects in the panel's elevation frame, the frame of
+  ''' GetPolygonsInElevation before its shift to 0,0. Also keeps, for FindThicknessAtPoint, the
+  ''' bounds of each object measured from the lower-left corner of these bounds, with the
+  ''' object's thickness in Near.
+  ''' </summary>
+  Public Function ComputeLocalBounds() As sBounds2D
+    Dim B As New sBounds2D(0.0)
+    Dim iMax As Integer = Me.WallObjects.Count()
+    Dim iObj As Integer
+    ReDim myThicknessBounds(iMax)
+    If iMax > 0 Then
+      Dim pl As sPlane = Me.WallObjects.Item(1).AreaObj.MidPlane.ToPlane()
+      Dim R As sMatrix = mVectors.GetMatrixForVectorToGlobalZ(pl.UnitNormal)
+      For iObj = 1 To iMax
+        Dim objGm As sGMArea = Me.WallObjects.Item(iObj).AreaObj.MidPlane.Duplicate()
+        objGm.Move(-Me.CLine.Pt1.X, -Me.CLine.Pt1.Y, -Me.ZOffset)
+        objGm.TransformByMatrix(R)
+        myThicknessBounds(iObj) = New sBounds2D(0.0)
+        objGm.UpdateBounds2D(myThicknessBounds(iObj), CoordinateTypes.Model)
+        B.Update(myThicknessBounds(iObj))
+      Next iObj
+      For iObj = 1 To iMax
+        myThicknessBounds(iObj).Move(-B.MinX, -B.MinY)
+        myThicknessBounds(iObj).Near = Me.WallObjects.Item(iObj).Thickness
+      Next iObj
+    End If
+    Return B
+  End Function
+
   Public Function FindThicknessAtPoint(ByVal inPt As sPoint2D) As Double
     'Computes the thickness at a given plan location
     Dim iMax As Integer

@@ -65,6 +65,71 @@ Public Structure sEDWallPanels
         Next
     End Sub
     ''' <summary>
+    ''' Sets the three edges of every panel. At its start and at its end the edge is Continuous when
+    ''' another panel of the story carries on from there on the same line and about as thick
+    ''' (within 1), Junction when one meets it there otherwise, and Closed when none does. Above,
+    ''' it is Continuous when a panel of the story above stands on the same line, else Closed. An
+    ''' edge keeps the other panel's name, line, thickness and offset.
+    ''' </summary>
+    Public Function EstablishEdgeConnectivity() As FunctionResponse
+        For I As Integer = 1 To Count()
+            Items(I).Edges = New sEDWallPanelEdges(3)
+            Items(I).Edges.Item(WallEdgeLocations.AtStart) = FindEdgeAtPoint(I, Items(I).CLine.Pt1)
+            Items(I).Edges.Item(WallEdgeLocations.AtEnd) = FindEdgeAtPoint(I, Items(I).CLine.Pt2)
+            Items(I).Edges.Item(WallEdgeLocations.Above) = FindEdgeAbove(I)
+        Next
+        Return FunctionResponse.OK
+    End Function
+    Private Function FindEdgeAtPoint(ByVal inID As Integer, ByVal inPt As sPoint2D) As sEDWallPanelEdge
+        Dim outEdge As New sEDWallPanelEdge(WallPanelEdgeTypes.Closed, "", New sLine2D, 0, 0)
+        For J As Integer = 1 To Count()
+            If J <> inID AndAlso Items(J).StoryID = Items(inID).StoryID Then
+                With Items(J)
+                    If .CLine.IsPointOnLine(inPt, cApp.Tol.PointMerge * 100) Then
+                        outEdge = New sEDWallPanelEdge(WallPanelEdgeTypes.Junction, .IDName, .CLine, .MaxThickness, .TOffset)
+                        If (inPt.CheckOnPoint(.CLine.Pt1) Or inPt.CheckOnPoint(.CLine.Pt2)) And _
+                           Items(inID).CLine.IsSameRayAsLine(.CLine) And Math.Abs(.MaxThickness - Items(inID).MaxThickness) <= 1 Then
+                            outEdge.EdgeType = WallPanelEdgeTypes.Continuous
+                            Exit For
+                        End If
+                    End If
+                End With
+            End If
+        Next
+        Return outEdge
+    End Function
+    Private Function FindEdgeAbove(ByVal inID As Integer) As sEDWallPanelEdge
+        Dim outEdge As New sEDWallPanelEdge(WallPanelEdgeTypes.Closed, "", New sLine2D, 0, 0)
+        For J As Integer = 1 To Count()
+            If Items(J).StoryID = Items(inID).StoryID + 1 AndAlso Items(inID).CLine.IsSameRayAsLine(Items(J).CLine) Then
+                outEdge = New sEDWallPanelEdge(WallPanelEdgeTypes.Continuous, Items(J).IDName, Items(J).CLine, Items(J).MaxThickness, Items(J).TOffset)
+                Exit For
+            End If
+        Next
+        Return outEdge
+    End Function
+    ''' <summary>
+    ''' Lists, for every panel, the panels of its story whose lines cross or touch its own line at
+    ''' an angle, with their line, thickness, height range and distance along this panel's line.
+    ''' </summary>
+    Public Function GenerateConnectivityForCrossPanels() As FunctionResponse
+        Dim aPts() As sPoint2D
+        For I As Integer = 1 To Count()
+            Items(I).CrossPanels = New sEDWallPanelCrossings(0)
+            For J As Integer = 1 To Count()
+                If J <> I AndAlso Items(J).StoryID = Items(I).StoryID AndAlso Not Items(I).CLine.IsSameRayAsLine(Items(J).CLine) Then
+                    ReDim aPts(0)
+                    If Items(I).CLine.CheckIntersectionWithLine(Items(J).CLine, aPts) = LineLineChecks.Intersect Then
+                        Items(I).CrossPanels.Add(New sEDWallPanelCross(Items(J).IDName, Items(J).CLine, Items(J).MaxThickness, _
+                                                                      Items(J).ZOffset, Items(J).ZOffset + Items(J).Height, _
+                                                                      Items(I).CLine.Pt1.DistanceFromPoint(aPts(1))))
+                    End If
+                End If
+            Next
+        Next
+        Return FunctionResponse.OK
+    End Function
+    ''' <summary>
     ''' Panels whose centre lines share an end point or intersect end up in one group, and the
     ''' joining is transitive. With inCheckStory, a touching panel on another storey stays out
     ''' and starts its own group.

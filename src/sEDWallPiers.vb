@@ -1,6 +1,13 @@
 Option Compare Text
 
 ''' <summary>
+''' A wall pier of the model, known by its name. Wall sections point to it by its index (PierID).
+''' </summary>
+Public Structure sEDWallPier
+    Public IDName As String
+End Structure
+
+''' <summary>
 ''' Holds piers in a 1-based list. Slot 0 is unused, and an out-of-range index reads as empty.
 ''' </summary>
 Public Structure sEDWallPiers

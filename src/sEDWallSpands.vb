@@ -1,6 +1,14 @@
 Option Compare Text
 
 ''' <summary>
+''' A wall spandrel of the model, known by its name. Wall sections point to it by its index
+''' (SpandID).
+''' </summary>
+Public Structure sEDWallSpand
+    Public IDName As String
+End Structure
+
+''' <summary>
 ''' Holds spandrels in a 1-based list. Slot 0 is unused, and an out-of-range index reads as empty.
 ''' </summary>
 Public Structure sEDWallSpands

@@ -474,7 +474,7 @@ Public Structure sLine2D
     End Sub
 
 
-    Public Function ToVector() As Microsoft.DirectX.Vector2
+    Public Function ToVector() As Vector2
         Return Vector2.Subtract(Me.Pt2.ToVector2, Me.Pt1.ToVector2)
     End Function
 

@@ -12,7 +12,7 @@ Imports System.Drawing
 #Region "Line2D"
 ''' <summary>Array collection of 2D line2D objects ( array of sLine2Ds )</summary>
 ''' <remarks>Implements iGraphicEntities2D</remarks>
-Partial Structure sLines2D
+Partial Public Structure sLines2D
 	Implements iGraphicEntities2D
 	''' <summary> List of sLine2D </summary>
 	Public Lines() As sLine2D

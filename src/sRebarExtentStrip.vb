@@ -16,7 +16,7 @@ Public Structure sRebarExtentStrip
   Private myType As String
   Private myHideInExts As Boolean
 
-  Public CLine As mVectors.sLine3D
+  Public CLine As sLine3D
   Public NumbBarsTot As Integer
   Public Bar1X1 As Double
   Public Bar1X2 As Double
@@ -93,7 +93,7 @@ Public Structure sRebarExtentStrip
         Exit Function
       ElseIf inY > inQuad.Quad.Points.Coordinates(1).Y And inY < inQuad.Quad.Points.Coordinates(2).Y Then
         'On right side of quad.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(1), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(1), _
             inQuad.Quad.Points.Coordinates(2))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         ' lOffset is how far the bar start sits beyond the bounds minimum. It is kept only where
@@ -116,14 +116,14 @@ Public Structure sRebarExtentStrip
         Exit Function
       ElseIf inY < inQuad.Quad.Points.Coordinates(1).Y And inY > inQuad.Quad.Points.Coordinates(4).Y Then
         'On left above CLine.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(1), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(1), _
             inQuad.Quad.Points.Coordinates(4))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         GetBarStartForAllBarsinQuad = lValue
         Exit Function
       ElseIf inY > inQuad.Quad.Points.Coordinates(2).Y And inY < inQuad.Quad.Points.Coordinates(3).Y Then
         'On left below CLine.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(2), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(2), _
             inQuad.Quad.Points.Coordinates(3))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         GetBarStartForAllBarsinQuad = lValue
@@ -132,7 +132,7 @@ Public Structure sRebarExtentStrip
     Else
       ' Four-point outlines take the smallest X where the bar line crosses an edge; with no
       ' crossing, the result stays at Single.MaxValue.
-      Dim lLines As mVectors.sLines2D = inQuad.Quad.GetLines
+      Dim lLines As sLines2D = inQuad.Quad.GetLines
       Dim lBar As New sLine2D(inX1, inY, inX2, inY)
       lBar.ExpandShrink(5, 5, True)
       Dim lShortest As Double = Single.MaxValue
@@ -162,7 +162,7 @@ Public Structure sRebarExtentStrip
         Exit Function
       ElseIf inY > inQuad.Quad.Points.Coordinates(4).Y And inY < inQuad.Quad.Points.Coordinates(3).Y Then
         'On right side of quad.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(4), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(4), _
             inQuad.Quad.Points.Coordinates(3))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         Select Case inQuad.ContAtEnd
@@ -183,21 +183,21 @@ Public Structure sRebarExtentStrip
         Exit Function
       ElseIf inY < inQuad.Quad.Points.Coordinates(4).Y And inY > inQuad.Quad.Points.Coordinates(1).Y Then
         'On left above CLine.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(1), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(1), _
             inQuad.Quad.Points.Coordinates(4))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         GetBarEndForAllBarsinQuad = lValue
         Exit Function
       ElseIf inY > inQuad.Quad.Points.Coordinates(3).Y And inY < inQuad.Quad.Points.Coordinates(2).Y Then
         'On left below CLine.
-        Dim lRightLine As New mVectors.sLine2D(inQuad.Quad.Points.Coordinates(2), _
+        Dim lRightLine As New sLine2D(inQuad.Quad.Points.Coordinates(2), _
             inQuad.Quad.Points.Coordinates(3))
         Dim lValue As Double = lRightLine.GetXForY(inY)
         GetBarEndForAllBarsinQuad = lValue
         Exit Function
       End If
     Else
-      Dim lLines As mVectors.sLines2D = inQuad.Quad.GetLines
+      Dim lLines As sLines2D = inQuad.Quad.GetLines
       Dim lBar As New sLine2D(inX1, inY, inX2, inY)
       lBar.ExpandShrink(5, 5, True)
       Dim lLongest As Double = -Single.MaxValue
@@ -214,9 +214,9 @@ Public Structure sRebarExtentStrip
   End Function
 
 
-  Public Function GetPlanCLine() As mVectors.sLine2D
+  Public Function GetPlanCLine() As sLine2D
 
-    GetPlanCLine = New mVectors.sLine2D(CLine.Pt1.ToPoint2D, CLine.Pt2.ToPoint2D)
+    GetPlanCLine = New sLine2D(CLine.Pt1.ToPoint2D, CLine.Pt2.ToPoint2D)
   End Function
 
   Public Property FlipX() As Boolean Implements iRebarExtent.FlipX

@@ -235,6 +235,62 @@ Partial Public Structure sSDModel
         Return lRet
     End Function
 
+#Region " Generate Additional Objects "
+    ''' <summary>
+    ''' Builds the continuous beams from the beams that meet end to end, gives each the columns on
+    ''' its line and the walls it crosses, marks where it runs in slab, and sets its end offsets.
+    ''' Similar continuous beams are then grouped; CBGroups holds one master per group.
+    ''' </summary>
+    Public Function GenerateAdditionalObjets() As FunctionResponse
+        ' Columns join a beam when their centre lies within this distance of its centre line.
+        Dim lColTol As Double = 6
+        Dim lK As Integer
+
+        Me.ContBeams = Me.Beams.GetContinuousBeams
+        For lK = 1 To Me.ContBeams.Count
+            Me.ContBeams.Items(lK).FindAndAddColumns(Me.Columns, lColTol)
+            Me.ContBeams.Items(lK).FindAndAddWalls(Me.Walls)
+            Me.ContBeams.Items(lK).UpdateXSRangeForSlabs(Me)
+        Next
+        Me.ContBeams.ComputeEndOffsets()
+        Me.CBGroups = Me.ContBeams.GroupSimilarBeams()
+        Return FunctionResponse.OK
+    End Function
+
+    ''' <summary>
+    ''' A slab object for one outline (a footing, say): the outline itself, with the openings,
+    ''' waffles, grids, continuous beams, columns, walls, strips and tendons of this model that lie
+    ''' within its plan bounds.
+    ''' </summary>
+    Public Function GetSubSlabObject(ByVal inSlab As sSDSlabOutline) As sSDSlabObject
+        Dim lRet As New sSDSlabObject
+        Dim lB As New sBounds2D(0)
+        Dim lK As Integer
+
+        inSlab.UpdateBounds(lB)
+        lRet.GroupID = inSlab.GroupID
+        lRet.Caption = inSlab.Caption
+        lRet.StoryID = 1
+        lRet.Slabs = New sSDSlabOutlines(1)
+        lRet.Slabs.Items(1) = inSlab.Duplicate
+        lRet.Openings = New sSDOpeningOutlines(0)
+        For lK = 1 To Me.Openings.Count
+            If lB.CheckPointInside(Me.Openings(lK).MidPlane.Centroid) Then lRet.Openings.Add(Me.Openings(lK).Duplicate)
+        Next
+        lRet.Waffles = New sSDWaffleOutlines(0)
+        For lK = 1 To Me.Waffles.Count
+            If lB.CheckPointInside(Me.Waffles(lK).MidPlane.Centroid) Then lRet.Waffles.Add(Me.Waffles(lK).Duplicate)
+        Next
+        lRet.GridSystems = Me.GetGridSystems(lB)
+        lRet.ContBeams = Me.GetContBeams(lB)
+        lRet.Columns = Me.GetColumns(lB)
+        lRet.Walls = Me.GetWalls(lB)
+        lRet.RebarStrips = Me.GetRebarStrips(lB)
+        lRet.Tendons = Me.GetTendons(lB)
+        Return lRet
+    End Function
+#End Region
+
 #Region "Assigning IDName"
 
 
@@ -380,7 +436,7 @@ Partial Public Structure sSDModel
 
         Try
 
-            Dim lDblTol As Double = cApp.Tol.PointMerge()
+            Dim lDblTol As Double = cApp.Tol.PointMerge
             Dim lSame As Boolean
             Dim lJ1 As Integer
 

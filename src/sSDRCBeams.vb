@@ -198,6 +198,39 @@ Public Structure sSDRCBeam
             .WriteNodeEnd(inTag, inTabs)
         End With
     End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes. Design point distances are measured again from Pt1.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aList() As String
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ModelID" : ModelID = inFile.ValString
+                Case "Caption" : Caption = inFile.ValString
+                Case "OffsetZ" : OffsetZ = inFile.ValDouble
+                Case "NotDesigned" : NoDesign = inFile.ValBool
+                Case "Pt1"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt1.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt1.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "Pt2"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "CurveSegment"
+                    CLine.CurveSegment.ReadFromXML(inFile, inFile.TagTextEnd)
+                    CLine.HasCurve = True
+                Case "RCMaterialProps" : MatProps.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDBeamXS" : XSection.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDBeamDesignPoints" : DesignPts.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    ComputeDesignPointDist()
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
     Private Function ComputeDesignPointDist() As Boolean
         Dim J As Integer
         Dim aCnt As Integer
@@ -222,7 +255,6 @@ Public Structure sSDRCBeams
     Public Sub New(ByVal inCount As Integer)
         ' Items are 1-based. ReDim(inCount) gives inCount + 1 slots, slot 0 is unused, and Count
         ' returns inCount.
-        Me = New sSDRCBeams
         ReDim Items(inCount)
     End Sub
     Public Function Count() As Integer

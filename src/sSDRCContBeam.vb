@@ -59,10 +59,10 @@ Partial Public Structure sSDRCContBeam
         ' its slot, and any other ModelID must be integer text for CInt.
         ReDim aIDs(aCount)
         For i = 1 To aCount
-            aBmBs = Beams.Item(i)
+            aBmBs = Beams(i)
             If aBmBs.ModelID = "" Then
             Else
-                aIDs(i) = CInt(Beams.Item(i).ModelID)
+                aIDs(i) = CInt(Beams(i).ModelID)
             End If
         Next i
         GetModelIDs = aIDs
@@ -229,7 +229,7 @@ Partial Public Structure sSDRCContBeam
                 Select Case XSRange(ai).XS.SectionType
                     Case ADIBeamSectionTypes.Rectangular
                         aPolys = New sPolygons2D(1)
-                        aB = XSRange(ai).XS.BotB()
+                        aB = XSRange(ai).XS.BotB
                         ' A zero bottom width falls back to the top width.
                         If aB = 0 Then aB = XSRange(ai).XS.TopB
                         If Beams.Count() = 1 And Beams(1).CLine.HasCurve Then
@@ -251,8 +251,8 @@ Partial Public Structure sSDRCContBeam
                     Case ADIBeamSectionTypes.Tee, ADIBeamSectionTypes.LSection
                         aPolys = New sPolygons2D(1)
                         ' Tee and L sections draw only the bottom width in plan.
-                        aB = XSRange(ai).XS.BotB()
-                        aT = XSRange(ai).XS.BotB()
+                        aB = XSRange(ai).XS.BotB
+                        aT = XSRange(ai).XS.BotB
 
                         If Beams.Count() = 1 And Beams(1).CLine.HasCurve Then
                             Dim aPoints As sPoints2D = Beams(1).CLine.CurveSegment.GetGeneratedPoints(aMeshLen)
@@ -295,6 +295,49 @@ Partial Public Structure sSDRCContBeam
         aPolys2.Rotate(-aAng)
         aPolys2.Move(CLine.Pt1.X, CLine.Pt1.Y)
         Return aPolys2
+    End Function
+
+    ''' <summary>
+    ''' Plan faces of the beam, one pair per section range, built like GetWebPolygonsInPlan: the
+    ''' soffit, BotB wide at OffsetZ - Depth, and the top, the wider of TopB and BotB at OffsetZ
+    ''' (an upturn gives its top width at OffsetZ and its web at OffsetZ + Depth - TopT). A top face
+    ''' whose middle lies inside one of inSlabOls is left out, as the slab covers it there.
+    ''' </summary>
+    Public Function GetPolygonsInPlan(ByVal inSlabOls As sSDSlabOutlines) As sPolygons2D
+        Dim aPolys As New sPolygons2D(0)
+        Dim aAng As Double = CLine.AngleDeg
+        Dim aCount As Integer = 0
+        If XSRange IsNot Nothing Then aCount = XSRange.GetUpperBound(0)
+        For ai As Integer = 1 To aCount
+            Dim aSBt As Double = 0, aEBt As Double = 0
+            If ai = 1 Then aSBt = StartOffset
+            If ai = aCount Then aEBt = EndOffset
+            With XSRange(ai)
+                Dim aX1 As Double = .X1 - aSBt
+                Dim aL As Double = .Length + aSBt + aEBt
+                Dim aB As Double = .XS.BotB
+                Dim aT As Double = Math.Max(.XS.TopB, aB)
+                Dim aZBot As Double = OffsetZ - .XS.Depth
+                If .XS.SectionType = ADIBeamSectionTypes.Upturn Then
+                    aT = .XS.TopB
+                    aZBot = OffsetZ + .XS.Depth - .XS.TopT
+                End If
+                Dim aFace As New sPolygon2D(New sRectangle2D(aX1, -aB / 2, aL, aB))
+                aFace.LevelZ = aZBot
+                aPolys.Add(aFace)
+                Dim aMid As New sLine2D(aX1, 0, aX1 + aL, 0)
+                aMid.Rotate(-aAng)
+                aMid.Move(CLine.Pt1.X, CLine.Pt1.Y)
+                If Not inSlabOls.CheckPointInsideAny(aMid.GetMidPoint) Then
+                    aFace = New sPolygon2D(New sRectangle2D(aX1, -aT / 2, aL, aT))
+                    aFace.LevelZ = OffsetZ
+                    aPolys.Add(aFace)
+                End If
+            End With
+        Next ai
+        aPolys.Rotate(-aAng)
+        aPolys.Move(CLine.Pt1.X, CLine.Pt1.Y)
+        Return aPolys
     End Function
 
     Public Function GetPolygonsInSection(ByVal inLine As sLine2D, ByVal inSlabOls As sSDSlabOutlines) As sPolygons2D
@@ -715,6 +758,81 @@ Partial Public Structure sSDRCContBeam
             SimilarCLines.WriteToXML(inFile, inTabs + 1)
             .WriteNodeEnd(Me.XMLTag, inTabs)
         End With
+    End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aList() As String
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : IDName = inFile.ValString
+                Case "Caption" : Caption = inFile.ValString
+                Case "StoryID" : StoryID = inFile.ValInteger
+                Case "GroupID" : GroupID = inFile.ValInteger
+                Case "OffsetZ" : OffsetZ = inFile.ValDouble
+                Case "Offset1" : Offset1 = inFile.ValDouble
+                Case "Offset2" : Offset2 = inFile.ValDouble
+                Case "StartOffset" : StartOffset = inFile.ValDouble
+                Case "EndOffset" : EndOffset = inFile.ValDouble
+                Case "IsMaster" : IsMaster = inFile.ValBool
+                Case "MasterID" : MasterID = inFile.ValString
+                Case "SimilarList" : SimilarList = inFile.ValString
+                Case "PT1"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt1.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt1.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "PT2"
+                    aList = inFile.AttributesPairString(",")
+                    CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "MatProps" : MatProps.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "DsnPoints" : DesignPts.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "SDRCBeams" : Beams.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "ColsUpper" : UpperCols.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "ColsLower" : LowerCols.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "WallsUpper" : UpperWalls.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "WallsLower" : LowerWalls.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case "XSRange" : ReadXSRangeFromXML(inFile, inFile.TagTextEnd)
+                Case "SimilarCLines" : SimilarCLines.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+    ''' <summary>
+    ''' Reads back what WriteXSRangeToXML writes: Count, then for each range X1 (which starts it),
+    ''' X2, its slab pieces with their alive flags, and its section.
+    ''' </summary>
+    Private Function ReadXSRangeFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim aRange As Integer = 0, aLine As Integer = 0
+        Dim aVals() As Double
+        ReDim XSRange(0)
+        Do Until inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Count" : ReDim XSRange(inFile.ValInteger)
+                Case "X1"
+                    aRange += 1
+                    If aRange > XSRange.GetUpperBound(0) Then ReDim Preserve XSRange(aRange)
+                    XSRange(aRange).X1 = inFile.ValDouble
+                Case "X2" : XSRange(aRange).X2 = inFile.ValDouble
+                Case "InSlabCount"
+                    XSRange(aRange).InSlabLins = New sLines2D(inFile.ValInteger)
+                    aLine = 0
+                Case "InSlabLine"
+                    aLine += 1
+                    aVals = inFile.AttributesDouble(",")
+                    XSRange(aRange).InSlabLins.Lines(aLine) = New sLine2D(aVals(1), aVals(2), aVals(3), aVals(4))
+                Case "LinIsAlive" : XSRange(aRange).InSlabLins.Lines(aLine).Alive = inFile.ValBool
+                Case "XSection" : XSRange(aRange).XS.ReadFromXML(inFile, inFile.TagTextEnd)
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
     End Function
     Private Function WriteXSRangeToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         Dim aCount As Integer, aLCount As Integer, aLine As sLine2D

@@ -15,6 +15,10 @@ Public Structure sVector3
         DxV3 = inV3
     End Sub
 
+    Public Sub New(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double)
+        DxV3 = New Vector3(CSng(inX), CSng(inY), CSng(inZ))
+    End Sub
+
     Public Property X() As Single
         Get
             Return DxV3.X
