@@ -434,6 +434,16 @@ Public Class cDetBaseView
     Me.myGrEnts = New cGraphicEntities
     XMLTag = "DetBaseView"
   End Sub
+
+  ''' <summary>
+  ''' A view of the whole detailed object (framing and layout plans of a sub model): the view
+  ''' bounds are the object's bounds, with an empty view line and direction.
+  ''' </summary>
+  Public Sub New(ByVal inID As String, ByVal inCap As String, ByVal inType As MemberDetViewTypes, _
+                                    ByVal inScaleX As Double, ByVal inScaleY As Double, _
+                                    ByVal inDetObj As cDetailedObject)
+    Me.New(inID, inCap, inType, inScaleX, inScaleY, inDetObj.Bounds(), inDetObj, New sLine3D, New sPoint3D)
+  End Sub
 #End Region
 
 #Region "Member Methods"
@@ -878,6 +888,42 @@ Public Class cDetBaseView
 
     inFile.WriteNodeEnd(Me.XMLTag, inTabs)
 
+  End Function
+
+  ''' <summary>
+  ''' Reads back what WriteToXML writes, up to inEndTag. The detailed object itself is not in the
+  ''' file: the collection that holds the view points it at its object (DetailedObject). Values
+  ''' written only when set keep their defaults when absent.
+  ''' </summary>
+  Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Do Until inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "IDName" : Me.IDName = inFile.ValString
+        Case "Caption" : Me.Caption = inFile.ValString
+        Case "DetObjID" : Me.myDetObjID = inFile.ValString
+        Case "DetObjType" : Me.myDetObjType = CType([Enum].Parse(GetType(MemberTypes), inFile.ValString), MemberTypes)
+        Case "DetObjCap" : Me.myDetObjCap = inFile.ValString
+        Case "DetModelType" : Me.myDetModelType = CType([Enum].Parse(GetType(DetModelTypes), inFile.ValString), DetModelTypes)
+        Case "ViewType" : Me.myViewType = CType([Enum].Parse(GetType(MemberDetViewTypes), inFile.ValString), MemberDetViewTypes)
+        Case "ScaleX" : Me.myScaleX = inFile.ValDouble
+        Case "ScaleY" : Me.myScaleY = inFile.ValDouble
+        Case "IDTag" : Me.IDTag = inFile.ValString
+        Case "ViewSubType" : Me.myViewSubType = inFile.ValString
+        Case "IsGenerated" : Me.myIsGenerated = inFile.ValBool
+        Case "IsCurrent" : Me.myIsCurrent = inFile.ValBool
+        Case "IsModified" : Me.myIsModified = inFile.ValBool
+        Case "Tag" : Me.Tag = inFile.ValString
+        Case "ViewLine" : Me.myViewLine = New sLine3D(inFile.AttributesDouble(","))
+        Case "ViewDir" : Me.myViewDir = New sPoint3D(inFile.AttributesDouble(","))
+        Case "ViewBounds" : Me.myViewBounds = New sBounds3D(inFile.AttributesDouble(","))
+        Case "DetObjBounds" : Me.myDetObjBounds = New sBounds3D(inFile.AttributesDouble(","))
+        Case "View2D" : Me.myView2D.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "GREntities" : Me.myGrEnts.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case inEndTag : Exit Do
+      End Select
+    Loop
+    Return True
   End Function
 
 

@@ -13,7 +13,7 @@ Public Class cDetailerSAFE
 
         ' Help and logo paths are set before the base start-up runs, so the base code sees them.
         SpecializeApplication()
-        MyBase.StartApplication()
+        Return MyBase.StartApplication()
 
     End Function
 
@@ -402,7 +402,7 @@ Public Class cDetailerSAFE
             Select Case curtag
                 Case "ObjectBounds"
                     ' compare the model bounds
-                    pBnds = ZENLELIXDetModelDLL.sBounds3D.ConstructFromAtts(inFile.AttributesDouble(","))
+                    pBnds = New sBounds3D(inFile.AttributesDouble(","))
                     For n = 0 To csubModel.DetObjects.Count - 1
                         ' Only master objects are compared, and other beams are left untouched.
                         If csubModel.DetObjects.Item(n).IsMaster = True Then

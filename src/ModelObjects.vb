@@ -121,6 +121,15 @@ Public Structure sGenNoteMatProp
             Return False
         End With
     End Function
+    ''' <summary>
+    ''' The note texts of this material, from index 1: concrete strength, rebar yield strength,
+    ''' stirrup yield strength, and the top and bottom covers.
+    ''' </summary>
+    Public Function GetNoteTexts() As String()
+        Return New String() {"", FormtMatProp("f'c", MatProp.ConcFc), FormtMatProp("fy", MatProp.RebarFy), _
+                             FormtMatProp("fys", MatProp.RebarFys), _
+                             FormtCovers("Top", MatProp.CoverT) & ", " & FormtCovers("Bottom", MatProp.CoverB)}
+    End Function
     Private Function FormtMatProp(ByVal inCap As String, ByVal inVal As Double) As String
         FormtMatProp = inCap & " = " &
                         cApp.WorkUnits.ConvertUnitAndFormatNumber(inVal, DataTypes.Stress)
@@ -167,6 +176,14 @@ Public Structure sGenNoteMatPropList
         ' count. An array holding only index 0 counts as 0.
         Return Items.GetUpperBound(0)
     End Function
+    ''' <summary>
+    ''' Appends the material of member inMembID after the last item.
+    ''' </summary>
+    Public Sub Add(ByVal inMembID As String, ByVal inProp As sMatPropRC)
+        Dim aN As Integer = Count() + 1
+        ReDim Preserve Items(aN)
+        Items(aN) = New sGenNoteMatProp(inMembID, inProp)
+    End Sub
     Public Function Consolidate() As FunctionResponse
         Dim cListCnt As Integer = Count()
         If cListCnt > 1 Then
@@ -247,6 +264,52 @@ Public Structure sGenNotes
         Catch ex As Exception
 
         End Try
+    End Function
+    ''' <summary>
+    ''' The general notes as a table view: after the header, one row per kind of detailed member
+    ''' in MatProps (made by GenerateFromModel), with the concrete, the reinforcement and the covers
+    ''' of its common material (DefVal).
+    ''' </summary>
+    Public Function GenerateView() As cGrView2D
+        Dim aView As New cGrView2D
+        Dim aView2D As New sView2D("General Notes")
+        Dim aRows As Integer = 1
+        Dim aI As Integer
+        If MatProps IsNot Nothing Then
+            For aI = 0 To MatProps.GetUpperBound(0)
+                If MatProps(aI).Count > 0 Then aRows += 1
+            Next
+        End If
+        Dim aTbl As New cGrEntTable(0.0#, 0.0#, 7.0#, aRows * 0.3, aRows, 4, True, True, True, "1111", False)
+        aTbl.HeaderLines = 1
+        With aTbl
+            .Caption = "General Notes"
+            .DefineColumn(1, 1.5, "Members", HorAlignTypes.Left)
+            .DefineColumn(2, 1.5, "Concrete", HorAlignTypes.Left)
+            .DefineColumn(3, 2.0, "Reinforcement", HorAlignTypes.Left)
+            .DefineColumn(4, 2.0, "Cover", HorAlignTypes.Left)
+            .DefineRow(1, 0.5, VerAlignTypes.Mid, "Members", "Concrete", "Reinforcement", "Cover")
+        End With
+        aRows = 1
+        If MatProps IsNot Nothing Then
+            For aI = 0 To MatProps.GetUpperBound(0)
+                If MatProps(aI).Count > 0 Then
+                    Dim aTexts() As String = MatProps(aI).DefVal.GetNoteTexts()
+                    aRows += 1
+                    aTbl.DefineRow(aRows, 0.3, VerAlignTypes.Mid, MatProps(aI).Caption, aTexts(1), aTexts(2) & ", " & aTexts(3), aTexts(4))
+                End If
+            Next
+        End If
+        aView2D.Tables.Add(aTbl.TextTable)
+        aView2D.UpdateEntitiesList()
+        aView2D.ComputeBounds()
+        With aView
+            .MemberType = MemberTypes.SubModel
+            .ViewType = MemberDetViewTypes.Table
+            .View2D = aView2D
+            .IsCurrent = True
+        End With
+        Return aView
     End Function
 End Structure
 

@@ -303,8 +303,8 @@ Public Structure sViewOption
    Public Arrow2 As sArrowHead
 
    ''' <summary>
-   ''' Writes one ViewOption node. Edited is written only when set; the draw, text and arrow
-   ''' settings go on attribute lines.
+   ''' Writes one ViewOption node. Edited is written only when set; the draw properties go in
+   ''' DrawProps and PrintProps nodes, the text and arrow settings on attribute lines.
    ''' </summary>
    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
       With inFile
@@ -320,10 +320,14 @@ Public Structure sViewOption
          .WriteValueLine("HasText", Me.HasText.ToString, inTabs + 1)
          .WriteValueLine("HasArrows", Me.HasArrows.ToString, inTabs + 1)
       End With
-      WriteDrawPropsToXML("DrawProps", Me.DrawProps, inFile, inTabs + 1)
-      WriteDrawPropsToXML("PrintProps", Me.PrintProps, inFile, inTabs + 1)
-      WriteTextPropsToXML("TextDraw", Me.TextDraw, inFile, inTabs + 1)
-      WriteTextPropsToXML("TextPrint", Me.TextPrint, inFile, inTabs + 1)
+      inFile.WriteNodeStart("DrawProps", inTabs + 1)
+      Me.DrawProps.WriteToXML(inFile, inTabs + 2)
+      inFile.WriteNodeEnd("DrawProps", inTabs + 1)
+      inFile.WriteNodeStart("PrintProps", inTabs + 1)
+      Me.PrintProps.WriteToXML(inFile, inTabs + 2)
+      inFile.WriteNodeEnd("PrintProps", inTabs + 1)
+      Me.TextDraw.WriteToXML("TextDraw", inFile, inTabs + 1)
+      Me.TextPrint.WriteToXML("TextPrint", inFile, inTabs + 1)
       Me.Arrow1.WriteToXML("Arrow1", inFile, inTabs + 1)
       Me.Arrow2.WriteToXML("Arrow2", inFile, inTabs + 1)
       inFile.WriteNodeEnd("ViewOption", inTabs)
@@ -349,10 +353,10 @@ Public Structure sViewOption
             Case "HasFill" : Me.HasFill = inFile.ValBool
             Case "HasText" : Me.HasText = inFile.ValBool
             Case "HasArrows" : Me.HasArrows = inFile.ValBool
-            Case "DrawProps" : Me.DrawProps = DrawPropsFromAttrPairList(inFile.AttributesPairString(","), Me.DrawProps)
-            Case "PrintProps" : Me.PrintProps = DrawPropsFromAttrPairList(inFile.AttributesPairString(","), Me.PrintProps)
-            Case "TextDraw" : Me.TextDraw = TextPropsFromAttrPairList(inFile.AttributesPairString(","), Me.TextDraw)
-            Case "TextPrint" : Me.TextPrint = TextPropsFromAttrPairList(inFile.AttributesPairString(","), Me.TextPrint)
+            Case "DrawProps" : Me.DrawProps = ReadDrawPropsFromXML(inFile, "/DrawProps")
+            Case "PrintProps" : Me.PrintProps = ReadDrawPropsFromXML(inFile, "/PrintProps")
+            Case "TextDraw" : Me.TextDraw.FromAttrPairList(inFile.AttributesPairString(","))
+            Case "TextPrint" : Me.TextPrint.FromAttrPairList(inFile.AttributesPairString(","))
             Case "Arrow1" : Me.Arrow1.FromAttrPairList(inFile.AttributesPairString(","))
             Case "Arrow2" : Me.Arrow2.FromAttrPairList(inFile.AttributesPairString(","))
             Case inEndTag, "/ViewOption"
@@ -363,61 +367,18 @@ Public Structure sViewOption
       Return False
    End Function
 
-   Private Shared Sub WriteDrawPropsToXML(ByVal inTag As String, ByVal inProps As sDrawProperties, _
-                                          ByRef inFile As cXMLFile, ByVal inTabs As Integer)
-      inFile.WriteAttributeLine(inTag, inTabs, _
-                                "Color", cApp.ColorARGBToStr(inProps.LineColor), _
-                                "Width", cApp.DblToStr(inProps.LineWidth), _
-                                "Style", inProps.LineStyle.ToString, _
-                                "Filled", inProps.Filled.ToString, _
-                                "Fill", cApp.ColorARGBToStr(inProps.FillColor1), _
-                                "Outlined", inProps.Outlined.ToString, _
-                                "Visible", inProps.Visible.ToString, _
-                                "Textured", inProps.Textured.ToString, _
-                                "Texture", inProps.TextureFile)
-   End Sub
-
-   Private Shared Function DrawPropsFromAttrPairList(ByVal inList() As String, ByVal inProps As sDrawProperties) As sDrawProperties
-      inProps.LineColor = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Color", ""))
-      inProps.LineWidth = cXMLFile.FindDblAttrFromPairList(inList, "Width", 1.0)
-      inProps.LineStyle = CType([Enum].Parse(GetType(Drawing2D.DashStyle), _
-                          cXMLFile.FindStrAttrFromPairList(inList, "Style", "Solid")), Drawing2D.DashStyle)
-      inProps.Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
-      inProps.FillColor1 = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Fill", ""))
-      inProps.Outlined = cXMLFile.FindBoolAttrFromPairList(inList, "Outlined", True)
-      inProps.Visible = cXMLFile.FindBoolAttrFromPairList(inList, "Visible", True)
-      inProps.Textured = cXMLFile.FindBoolAttrFromPairList(inList, "Textured", False)
-      inProps.TextureFile = cXMLFile.FindStrAttrFromPairList(inList, "Texture", "")
-      Return inProps
-   End Function
-
-   Private Shared Sub WriteTextPropsToXML(ByVal inTag As String, ByVal inProps As sTextProperties, _
-                                          ByRef inFile As cXMLFile, ByVal inTabs As Integer)
-      inFile.WriteAttributeLine(inTag, inTabs, _
-                                "Font", inProps.FontName, _
-                                "Size", cApp.DblToStr(inProps.Size), _
-                                "Color", cApp.ColorARGBToStr(inProps.Color), _
-                                "Bold", inProps.Bold.ToString, _
-                                "Italic", inProps.Italic.ToString, _
-                                "Caps", inProps.AllCaps.ToString, _
-                                "HAlign", inProps.HAlign.ToString, _
-                                "VAlign", inProps.VAlign.ToString, _
-                                "Visible", inProps.Visible.ToString)
-   End Sub
-
-   Private Shared Function TextPropsFromAttrPairList(ByVal inList() As String, ByVal inProps As sTextProperties) As sTextProperties
-      inProps.FontName = cXMLFile.FindStrAttrFromPairList(inList, "Font", "Arial")
-      inProps.Size = cXMLFile.FindDblAttrFromPairList(inList, "Size", 10.0)
-      inProps.Color = cApp.StringRGBToColor(cXMLFile.FindStrAttrFromPairList(inList, "Color", ""))
-      inProps.Bold = cXMLFile.FindBoolAttrFromPairList(inList, "Bold", False)
-      inProps.Italic = cXMLFile.FindBoolAttrFromPairList(inList, "Italic", False)
-      inProps.AllCaps = cXMLFile.FindBoolAttrFromPairList(inList, "Caps", False)
-      inProps.HAlign = CType([Enum].Parse(GetType(HorAlignTypes), _
-                       cXMLFile.FindStrAttrFromPairList(inList, "HAlign", "FullAuto")), HorAlignTypes)
-      inProps.VAlign = CType([Enum].Parse(GetType(VerAlignTypes), _
-                       cXMLFile.FindStrAttrFromPairList(inList, "VAlign", "FullAuto")), VerAlignTypes)
-      inProps.Visible = cXMLFile.FindBoolAttrFromPairList(inList, "Visible", True)
-      Return inProps
+   ' Reads the DrawProperties line that sDrawProperties.WriteToXML writes inside a DrawProps or
+   ' PrintProps node, up to the node's end tag inEndTag.
+   Private Shared Function ReadDrawPropsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As sDrawProperties
+      Dim tProps As New sDrawProperties(Color.Black, 1)
+      Do Until inFile.EOF
+         inFile.ReadNextLine()
+         Select Case inFile.TagText
+            Case "DrawProperties" : tProps = New sDrawProperties(inFile.AttributesString(","))
+            Case inEndTag : Exit Do
+         End Select
+      Loop
+      Return tProps
    End Function
 End Structure
 

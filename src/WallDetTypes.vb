@@ -866,7 +866,10 @@ Public Structure sEDWallDetQuads
         Return aBarCalls
     End Function
 
-    Public Function GenerateRebarCallsInPlan(ByVal inZOffset As Double) As sEDRebarExtCall
+    ''' <summary>
+    ''' inZOffset is the plan level in the panel's elevation frame, whose base is 0.
+    ''' </summary>
+    Public Function GenerateRebarCallsInPlan(Optional ByVal inZOffset As Double = 0) As sEDRebarExtCall
         Dim aDQ As Integer = Count()
         Dim aBarCalls As New sEDRebarExtCall
         Dim aBounds As sBounds2D

@@ -91,7 +91,8 @@ Public Class cDetailedModel
     End Property
 
     ''' <summary>
-    ''' Item and DetailedSubModel are the names the callers use for the same slot as SubModel.
+    ''' Item, DetailedSubModel and DetailingSubModel are the names the callers use for the same slot
+    ''' as SubModel.
     ''' </summary>
     Public Property Item(ByVal inID As DetModelTypes) As cDetailedSubModel
         Get
@@ -103,6 +104,15 @@ Public Class cDetailedModel
     End Property
 
     Public Property DetailedSubModel(ByVal inID As DetModelTypes) As cDetailedSubModel
+        Get
+            Return SubModel(inID)
+        End Get
+        Set(ByVal Value As cDetailedSubModel)
+            SubModel(inID) = Value
+        End Set
+    End Property
+
+    Public Property DetailingSubModel(ByVal inID As DetModelTypes) As cDetailedSubModel
         Get
             Return SubModel(inID)
         End Get

@@ -380,11 +380,67 @@ Public Class cDetailedObject
 		End With
 	End Function
 
+	''' <summary>
+	''' Reads back what WriteToXML writes, up to inEndTag or this object's closing tag. Flags that
+	''' are written only when True start False. The bounds written are those of the run that saved
+	''' the object, so they come back as PreviousBounds, which synchronizing matches against the
+	''' current bounds. The base views read are pointed at this object.
+	''' </summary>
+	Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+		Dim I As Integer
+		myIsMaster = False
+		myIsDetailed = False
+		myIsRebarGenerated = False
+		myToBeDetailed = False
+		With inFile
+			Do Until .EOF
+				.ReadNextLine()
+				Select Case .TagText
+					Case "MemberType" : Me.MemberType = CType([Enum].Parse(GetType(MemberTypes), .ValString), MemberTypes)
+					Case "IDName" : Me.IDName = .ValString
+					Case "Caption" : Me.Caption = .ValString
+					Case "IsMaster" : myIsMaster = .ValBool
+					Case "IsDetailed" : myIsDetailed = .ValBool
+					Case "MasterID" : myMasterID = .ValString
+					Case "SequenceID" : mySequenceID = .ValString
+					Case "StoryID" : myStoryID = .ValInteger
+					Case "CapPrev" : myCapPrev = .ValString
+					Case "MatType" : myMatType = CType([Enum].Parse(GetType(DetMaterialTypes), .ValString), DetMaterialTypes)
+					Case "IsRebarGen" : myIsRebarGenerated = .ValBool
+					Case "IsToDetail" : myToBeDetailed = .ValBool
+					Case "ObjectBounds" : myPrevBounds = New sBounds3D(.AttributesDouble(","))
+					Case "SimilarObjects" : ReadSimilarObjectsFromXML(inFile, .TagTextEnd)
+					Case "LocalObjects" : ReadLocalObjectsFromXML(inFile, .TagTextEnd)
+					Case "DetBaseViews"
+						myBaseViews.ReadFromXML(inFile, .TagTextEnd)
+						For I = 0 To myBaseViews.Count - 1
+							myBaseViews.Item(I).DetailedObject = Me
+						Next I
+					Case inEndTag : Exit Do
+					Case "/" & XMLTag : Exit Do
+				End Select
+			Loop
+		End With
+		Return True
+	End Function
+
+	''' <summary>
+	''' Starts an empty rebar schedule, so bar marks are assigned from the first again.
+	''' </summary>
+	Protected Sub InitializeRebarSchedule()
+		myRebarSched = New sRebarSchedule(0)
+	End Sub
+
 	Protected Overridable Sub WriteLocalObjectsToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
 
 	End Sub
 	Protected Overridable Sub ReadLocalObjectsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
-
+		' An object that reads no local objects of its own passes over the node, so that its tags
+		' are not taken for the object's.
+		Do Until inFile.EOF
+			inFile.ReadNextLine()
+			If inFile.TagText = inEndTag Then Exit Do
+		Loop
 	End Sub
 
 	''' <summary>

@@ -15,8 +15,24 @@ Public Class cDetailedProject
 		XMLTag = "DetailedProject"
 	End Sub
 
+	''' <summary>
+	''' Reads the project node (inTag, or the current tag when inTag is empty) of a file SaveToXML
+	''' wrote. NotOK when the file cannot be opened or holds no such node.
+	''' </summary>
 	Public Function LoadFromXML(ByVal inFile As String, ByVal inTag As String) As FunctionResponse
-
+		Dim xFile As New cXMLFile(inFile, OpenMode.Input)
+		Dim tResp As FunctionResponse = FunctionResponse.NotOK
+		If inTag <> "" Then XMLTag = inTag
+		Do Until xFile.EOF
+			xFile.ReadNextLine()
+			If xFile.TagText = XMLTag Then
+				Me.ReadFromXML(xFile, xFile.TagTextEnd)
+				tResp = FunctionResponse.OK
+				Exit Do
+			End If
+		Loop
+		xFile.CloseFile()
+		Return tResp
 	End Function
 
 	Public Function SaveToXML(ByVal inFile As String, ByVal inTag As String) As FunctionResponse
@@ -31,8 +47,39 @@ Public Class cDetailedProject
 		End If
 	End Function
 
+	''' <summary>
+	''' Reads back the sections WriteToXML writes, in any order, up to inEndTag. The preference
+	''' values and view options are read into the project's own sets, which start from the
+	''' application's when the project has none; the model is made of the kind its tag names.
+	''' </summary>
 	Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
-
+		If PrefSets Is Nothing Then PrefSets = cAppDet.PrefSets
+		If ViewOptions.Items Is Nothing Then ViewOptions = cApp.ViewOptions
+		Do Until inFile.EOF
+			inFile.ReadNextLine()
+			Select Case inFile.TagText
+				Case "ZENLELIXDetAppActivation"
+					AppActivation.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case PrefSets.XMLTag
+					PrefSets.ReadValuesFromXML(inFile, inFile.TagTextEnd)
+				Case "ViewOptions"
+					ViewOptions.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case "DefDrawingSetup"
+					PrefMain.Drg.Setup.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case "SAFEDetailingModel"
+					DetModel = New cDetModelSAFE
+					DetModel.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case "ETABSDetailingModel"
+					DetModel = New cDetModelETABS
+					DetModel.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case "Drawings"
+					Drawings = New cDrawings
+					Drawings.ReadFromXML(inFile, inFile.TagTextEnd)
+				Case inEndTag
+					Exit Do
+			End Select
+		Loop
+		Return True
 	End Function
 
 	''' <summary>

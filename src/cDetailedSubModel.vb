@@ -1172,7 +1172,7 @@ WhileEnd:
             Dim tStoryElev As Double
             Dim tTextGap As Double
             Dim tStory As Integer = CType(inView.Tag, Integer)
-            tStoryElev = cAppDet.DetModel.Storys()(tStory).Elevation()
+            tStoryElev = cAppDet.DetModel.Storys()(tStory).Elevation
             tTextGap = cAppDet.PrefMain.Tol.Beams.DrawGapFromCol
             Dim tBPref As sDOPrefBeamHRS
             tBPref = cAppDet.PrefMain.Memb.BeamHRS
@@ -1186,7 +1186,7 @@ WhileEnd:
                     Dim tTxtGap As Double
                     tTxtGap = cAppDet.PrefMain.Drg.Setup.TextLengthInModelUnits(8, 1)
                     Dim tSecN As String
-                    tSecN = tDetBeam.SDBeamObject.XSection.IDName()
+                    tSecN = tDetBeam.SDBeamObject.XSection.IDName
                     Dim tAngle As Double
                     Dim tLength As Double
                     tLength = tLines(tAl).Length
@@ -1505,6 +1505,101 @@ WhileEnd:
 
 
 
+    End Function
+
+    ''' <summary>
+    ''' The RC beams of the view's story (its Tag) as centre lines cut back at the supports like the
+    ''' steel beams, each with its caption (and sequence ID when the preferences ask) along its
+    ''' middle. Returns Nothing when there is no RC beam sub model.
+    ''' </summary>
+    Private Function GenBeamRCFramingView(ByVal inView As cDetBaseView) As sView2D
+        Dim tBeamList As cDetailedSubModel
+        Dim tDrawObjs As cDetailedObjects
+
+        tBeamList = cAppDet.DetModel(DetModelTypes.BeamsRC)
+        If tBeamList Is Nothing Then
+            Exit Function
+        End If
+        Dim tView As New sView2D("Test")
+        tDrawObjs = tBeamList.DetObjects
+        Dim tDBCount As Integer = tDrawObjs.Count
+        Dim tAl As Integer = 0
+        Dim tLines As New sLines2D(tDBCount)
+        Dim tAnnNo As New sAnnotations2D(tDBCount)
+        Dim tStory As Integer = CType(inView.Tag, Integer)
+        Dim tTextGap As Double = cAppDet.PrefMain.Tol.Beams.DrawGapFromCol
+        Dim p As Boolean = cAppDet.PrefMain.Memb.BeamRC.PlanDispSeqID
+        Dim tDetBeam As cDetObjBeamRC
+        Dim tSDBeam As sSDRCContBeam
+        For i As Integer = 0 To tDBCount - 1
+            If tDrawObjs(i).StoryID = tStory Then
+                tAl = tAl + 1
+                tDetBeam = tDrawObjs(i)
+                tSDBeam = tDetBeam.SDBeamObject
+                tLines(tAl) = tSDBeam.CLine
+                Dim tLength As Double = tLines(tAl).Length
+                Dim tOff1 As Double = tSDBeam.Offset1 + tTextGap
+                Dim tOff2 As Double = tSDBeam.Offset2 + tTextGap
+                If tLength > tOff1 + tOff2 + tTextGap * 2 Then
+                    tLines.Lines(tAl).ExpandShrink(-tOff1, -tOff2, False)
+                End If
+                Dim tBeamID As String = tDetBeam.Caption()
+                If p Then
+                    tBeamID = tBeamID & "(" & tDetBeam.SequenceID & ")"
+                End If
+                tAnnNo.Items(tAl) = New sTextBox(tBeamID, tLines(tAl).GetMidPoint, tLines(tAl).AngleDeg, RCDetViewItems.BeamNo.ToString())
+            End If
+        Next
+        ReDim Preserve tLines.Lines(tAl)
+        ReDim Preserve tAnnNo.Items(tAl)
+        tLines.AssignDispTag(RCDetViewItems.BeamFraming.ToString())
+        tView.Lines.Add(tLines)
+        tView.Annotations.Add(tAnnNo)
+        Return tView
+    End Function
+
+    ''' <summary>
+    ''' Every footing's outline in plan (the mid-planes of its slab outlines) with its caption (and
+    ''' sequence ID when the preferences ask) at the middle of its first outline. Returns Nothing
+    ''' when there is no footing sub model.
+    ''' </summary>
+    Private Function GenFootingRCFramingView(ByVal inView As cDetBaseView) As sView2D
+        Dim tFtingList As cDetailedSubModel
+        Dim tDrawObjs As cDetailedObjects
+
+        tFtingList = cAppDet.DetModel(DetModelTypes.Footings)
+        If tFtingList Is Nothing Then
+            Exit Function
+        End If
+        Dim tView As New sView2D("Test")
+        tDrawObjs = tFtingList.DetObjects
+        Dim p As Boolean = cAppDet.PrefMain.Memb.Footing.ShowSeqID
+        Dim tDetFooting As cDetObjFootingRC
+        Dim tSDObj As sSDSlabObject
+        For i As Integer = 0 To tDrawObjs.Count - 1
+            tDetFooting = tDrawObjs(i)
+            tSDObj = tDetFooting.SDSlabObject
+            Dim tCount As Integer = tSDObj.Slabs.Count
+            If tCount > 0 Then
+                Dim tPolys As New sPolygons2D(tCount)
+                For k As Integer = 1 To tCount
+                    tPolys.Polygons(k) = tSDObj.Slabs.Item(k).MidPlane.Duplicate()
+                Next
+                tPolys.AssignDispTag(RCDetViewItems.FootingOL.ToString())
+                tView.Areas.Add(tPolys)
+
+                Dim tCen As sBounds2D = New sBounds2D(0)
+                tSDObj.Slabs.Item(1).MidPlane.UpdateBounds(tCen)
+                Dim tCNam As String = tDetFooting.Caption()
+                If p Then
+                    tCNam = tCNam & "(" & tDetFooting.SequenceID & ")"
+                End If
+                Dim tTB As New sTextBox(tCNam, tCen.GetMidPoint, 0)
+                tTB.DisplayTag = RCDetViewItems.FootingNo.ToString()
+                tView.Annotations.Add(tTB)
+            End If
+        Next
+        Return tView
     End Function
 #End Region
 

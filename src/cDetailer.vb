@@ -91,9 +91,55 @@ Public Class cDetailer
 
 #Region " Running program modes "
 
+    ''' <summary>
+    ''' The program's cycle for a model an analysis program hands over: the model file is read and
+    ''' detailed (RunDetailingFromFile), and the drawings are shown.
+    ''' </summary>
     Public Overridable Function StartApplication() As FunctionResponse
+        Dim tResp As FunctionResponse
 
-        Return Nothing
+        tResp = RunDetailingFromFile()
+        ShowDrawings()
+        Return tResp
+    End Function
+
+    ''' <summary>
+    ''' Reads the model file the activation names (GenerateDetailingModel) and details it. When the
+    ''' activation names a previous detailing (DetAvailable, PreviousDetFile), its drawings are
+    ''' opened and its model is read, and the new detailing is synchronized with them; otherwise it
+    ''' is run new.
+    ''' </summary>
+    Public Function RunDetailingFromFile() As FunctionResponse
+        Dim tResp As FunctionResponse
+
+        tResp = GenerateDetailingModel()
+        If tResp <> FunctionResponse.OK Then Return tResp
+
+        If cAppDet.DetActivation.DetAvailable Then
+            cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
+            Return StartDetailingProcess(ReadPreviousModel(), DetailingRunOpts.OldModelSynchronize)
+        End If
+        Return StartDetailingProcess(Nothing, DetailingRunOpts.NewModelRunNew)
+    End Function
+
+    ''' <summary>
+    ''' The detailed model saved in the previous detailing file (its model node), read into a new
+    ''' model of the same kind as the current one. It stays empty when the file holds no model.
+    ''' </summary>
+    Public Function ReadPreviousModel() As cDetailedModel
+        Dim tPrevM As cDetailedModel = CType(Activator.CreateInstance(cAppDet.DetModel.GetType), cDetailedModel)
+        Dim tMXML As String = cAppDet.DetActivation.GetModelXMLTag()
+        Dim tPrevFile As New cXMLFile(cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
+
+        Do Until tPrevFile.EOF
+            tPrevFile.ReadNextLine()
+            If tPrevFile.TagText = tMXML Then
+                tPrevM.ReadFromXML(tPrevFile, "/" & tMXML)
+                Exit Do
+            End If
+        Loop
+        tPrevFile.CloseFile()
+        Return tPrevM
     End Function
     Public Overridable Function StartApplicationAsDLL() As FunctionResponse
 
@@ -197,7 +243,8 @@ Public Class cDetailer
     End Function
 
     ''' <summary>
-    ''' The base versions from here on return NotOK; derived classes supply the work.
+    ''' The base versions from here on, but DisplayPreviousDrawings, return NotOK; derived classes
+    ''' supply the work.
     ''' </summary>
     Public Overridable Function ReRunAndSynchronizeDetailing() As FunctionResponse
 
@@ -208,9 +255,15 @@ Public Class cDetailer
         Return FunctionResponse.NotOK
     End Function
 
+    ''' <summary>
+    ''' Opens the previous detailing file the activation names: the application state saved in it
+    ''' (InitializeStateFromXML) and its drawings, which are then shown.
+    ''' </summary>
     Public Overridable Function DisplayPreviousDrawings() As FunctionResponse
 
-        Return FunctionResponse.NotOK
+        cAppDet.InitializeStateFromXML(cAppDet.DetActivation.PreviousDetFile)
+        cAppDet.Drawings = OpenDrawingsFromFile(cAppDet.DetActivation.PreviousDetFile)
+        Return ShowDrawings()
     End Function
     Public Overridable Function ShowDrawings() As FunctionResponse
 

@@ -11,7 +11,7 @@ Partial Public Class cDetailerETABS
         ' Help file and logo paths are set, and view properties initialized, before the base
         ' start-up runs.
         SpecializeApplication()
-        MyBase.StartApplication()
+        Return MyBase.StartApplication()
 
     End Function
     Public Overrides Function StartDetailingProcess() As FunctionResponse
@@ -37,6 +37,14 @@ Partial Public Class cDetailerETABS
         lAct.ChangeStatus(lStatus)
         Return lStatus
 
+    End Function
+    ''' <summary>
+    ''' StartDetailingProcess has connected the previous model's views to the current one; the bars
+    ''' are carried over from the previous detailing file the activation names, and the drawings
+    ''' updated, as in the version without a model.
+    ''' </summary>
+    Public Overrides Function ReRunAndSynchronizeDetailing(ByVal inPrefMod As cDetailedModel) As FunctionResponse
+        Return ReRunAndSynchronizeDetailing()
     End Function
     Public Overrides Function DisplayPreviousDrawings() As FunctionResponse
         Return MyBase.DisplayPreviousDrawings()

@@ -170,6 +170,29 @@ Partial Public Class cDetailerMain
 
 
     End Function
+    ''' <summary>
+    ''' The file form: the model file is read as the program reads it (GenerateDetailingModel of the
+    ''' detailer InitializeDetailer picked) and detailed, synchronized with the previous detailing
+    ''' when the activation names one (cDetailer.RunDetailingFromFile).
+    ''' </summary>
+    Public Function RunAsDLL(ByVal inNewFile As String) As FunctionResponse
+
+        Try
+            cAppDet.DetActivation.GetFileNameModel = inNewFile
+            Return cAppDet.Detailer.RunDetailingFromFile()
+        Catch ex As Exception
+            If ex.Message = "Resource Files Not Found." Then
+                cApp.HandleException(ex, "mDetailing.MissingResources", "Resource Files Could not be opened." & _
+                    " Detailer will Exit Now. If this Error occurs repeatedly, please contact " & _
+                    "ZENLELIX for support", ExceptionActions.ShowMessageAndLog, ExceptionLevels.Fatal)
+            Else
+                cApp.HandleException(ex, "mDetailing.InitializeApplication", "Could not Initialize the Program. Detailer will Exit Now. If this Error occurs repeatedly, please contact " & _
+                            "ZENLELIX for support", ExceptionActions.ShowMessageAndLog, ExceptionLevels.Fatal)
+            End If
+            Return FunctionResponse.NotOK
+        End Try
+
+    End Function
     Public Function ShowDrawings() As Boolean
         cAppDet.Detailer.ShowDrawingsAsDLL()
     End Function
@@ -232,7 +255,7 @@ Partial Public Class cDetailerMain
             ByVal inViewDepth As Double, ByVal inSx As Double, ByVal inSY As Double, _
             ByVal inDx1 As Double, ByVal inDx2 As Double) As sView2D
 
-        Dim lRebarObject As mDetailing.cDetObjSlabRC
+        Dim lRebarObject As cDetObjSlabRC
         Dim lXline As sLine2D
         Dim lScale As Double
         Dim lSecBoundsPaper As sBounds2D

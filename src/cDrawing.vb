@@ -49,6 +49,46 @@ Public Partial Class cDrawing
   End Sub
 
   ''' <summary>
+  ''' A sheet of the setup's size with its margins, border and title block (see SetupSheet). The
+  ''' caption is set last, as it is also written into the title block.
+  ''' </summary>
+  Public Sub New(ByVal inCaption As String, ByVal inSetup As sDODrawingSetup)
+    Me.New()
+    mySetUp = inSetup
+    mySize = New sRectangle2D(0, 0, inSetup.GetWidth, inSetup.GetHeight)
+    SetupSheet()
+    Caption = inCaption
+  End Sub
+
+  ''' <summary>
+  ''' Margins, border and title block from mySetUp for the sheet size in mySize. The border runs
+  ''' along the margins. The title block sits inside them along the bottom edge
+  ''' (DrawingTitleBottom, TitleBlockHt high) or the right edge (the right-hand styles,
+  ''' TitleBlockWid wide), where GetNetArea leaves room for it. An imported title view stands in
+  ''' for the standard one.
+  ''' </summary>
+  Private Sub SetupSheet()
+    myMargins = mySetUp.Margins
+    myBorder = ClientArea
+    Dim aArea As sRectangle2D = ClientArea
+    Select Case mySetUp.TitleBlockStyle
+      Case StdTitleBlockStyles.DrawingTitleBottom
+        myTitle = New cGrEntTitleBlock(aArea.X1, aArea.Y1, aArea.Width, mySetUp.TitleBlockHt, mySetUp.TitleBlockStyle, True)
+      Case Else
+        myTitle = New cGrEntTitleBlock(aArea.GetX2 - mySetUp.TitleBlockWid, aArea.Y1, mySetUp.TitleBlockWid, aArea.Height, _
+                                       mySetUp.TitleBlockStyle, True)
+    End Select
+    If mySetUp.ImportedTitle Then
+      myTitleView = New cGrView2D
+      myTitleView.View2D = mySetUp.ImportedTitleView
+    Else
+      myTitleView = myTitle.GetGrView2D
+    End If
+    myTitleView.ComputeBounds()
+    myTitleView.Selectable = False
+  End Sub
+
+  ''' <summary>
   ''' Setting Caption also writes the "Drawing" title block field, so TitleBlockView must be
   ''' assigned before Caption is set.
   ''' </summary>
@@ -363,6 +403,29 @@ Public Partial Class cDrawing
 
   End Function
 
+  ''' <summary>
+  ''' Moves inView so that the middle of its bounds is the middle of the net area.
+  ''' </summary>
+  Public Sub CenterView(ByVal inView As cGrView2D)
+    Dim aArea As sRectangle2D = GetNetArea()
+    inView.ComputeBounds()
+    Dim aBounds As sBounds2D = inView.ProjectedBounds
+    inView.Move(aArea.GetMidX - (aBounds.MinX + aBounds.MaxX) / 2, aArea.GetMidY - (aBounds.MinY + aBounds.MaxY) / 2, 0)
+  End Sub
+
+  ''' <summary>
+  ''' The border and the title block, as the setup shows them, and then the views on top.
+  ''' </summary>
+  Public Overrides Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    If mySetUp.ShowBorder Then
+      Dim aBorder As sRectangle2D = myBorder
+      aBorder.DrawProps = New sDrawProperties(Color.Black, 2)
+      aBorder.Draw2D(inPaper, inViewer)
+    End If
+    If mySetUp.ShowTitleBlock Then myTitleView.Draw2D(inPaper, inViewer)
+    Return MyBase.Draw2D(inPaper, inViewer)
+  End Function
+
 #Region "For Object Snapping"
 
   Public Sub UpdateObjectAlignmentLines()
@@ -489,6 +552,44 @@ Public Partial Class cDrawing
       If GrViews.Item(i).Alive Then GrViews.Item(i).WriteToXML(inFile, inTabs + 1)
     Next
     inFile.WriteNodeEnd(XMLTag, inTabs)
+  End Function
+
+  ''' <summary>
+  ''' Reads back what WriteToXML writes, up to inEndTag. The margins, border and title block are set
+  ''' up again from the setup read, and the title block view read, with its texts, takes the place
+  ''' of the new one.
+  ''' </summary>
+  Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Dim aTitleView As cGrView2D = Nothing
+    Dim aCaption As String = ""
+    Do Until inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "IDName" : IDName = inFile.ValString
+        Case "Caption" : aCaption = inFile.ValString
+        Case "Width" : mySize.Width = inFile.ValDouble
+        Case "Height" : mySize.Height = inFile.ValDouble
+        Case "DrgType" : myDrgType = CType([Enum].Parse(GetType(DrawingTypes), inFile.ValString), DrawingTypes)
+        Case "DrawingSetup" : mySetUp.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "Revisions" : myRevisions.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "TitleBlockView"
+          aTitleView = New cGrView2D
+          aTitleView.XMLTag = "TitleBlockView"
+          aTitleView.ReadFromXML(inFile, inFile.TagTextEnd)
+        Case "GrView2D"
+          Dim aView As New cGrView2D
+          aView.ReadFromXML(inFile, inFile.TagTextEnd)
+          GrViews.Add(aView, "")
+        Case inEndTag : Exit Do
+      End Select
+    Loop
+    SetupSheet()
+    If aTitleView IsNot Nothing Then
+      aTitleView.Selectable = False
+      myTitleView = aTitleView
+    End If
+    Caption = aCaption
+    Return True
   End Function
 
   ' Save to DXF drawing format

@@ -50,6 +50,27 @@ Partial Public Class cGrEntTrapezoid : Inherits cGraphicEntity
         myRect.DrawProperties = New sDrawProperties(Color.Blue, 1, Color.Gray, False, False)
     End Sub
 
+    ''' <summary>
+    ''' Rebuilds the trapezoid polygon from the rectangle: the bottom is the rectangle's width, the
+    ''' top is inset by myXL and myXR (fractions of the bottom width) from the left and right. It
+    ''' is built about the origin, turned by the rectangle's local angle and moved to its centre.
+    ''' </summary>
+    Private Sub GenerateMesh()
+        Dim W As Double = myRect.Width
+        Dim H As Double = myRect.Height
+        Dim aPts(5) As sPoint2D
+        aPts(1) = New sPoint2D(-W / 2, -H / 2)
+        aPts(2) = New sPoint2D(W / 2, -H / 2)
+        aPts(3) = New sPoint2D(W / 2 - myXR * W, H / 2)
+        aPts(4) = New sPoint2D(-W / 2 + myXL * W, H / 2)
+        aPts(5) = aPts(1)
+        Dim MyPoly As New sPolygon2D(aPts)
+        MyPoly.Rotate(myRect.TransformsLocal.Rz)
+        MyPoly.Move(myRect.X0, myRect.Y0)
+        Call Me.InitializeMesh()
+        Call Me.AddToPolygons(MyPoly)
+    End Sub
+
     Public Overrides Sub RotateZ(ByVal Angle As Double)
         myRect.RotateZ(Angle)
         MyBase.RotateZ(Angle)

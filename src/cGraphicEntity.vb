@@ -28,6 +28,16 @@ Public Class cGraphicEntity
     ''' </summary>
     Private myInternalCall As Boolean
 
+    ''' <summary>
+    ''' Starts with empty geometry, scale factor 1, and selection shown in blue.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New()
+        Call InitializeMesh()
+        myScaleFact = 1
+        mySelDrawProps = New sDrawProperties(Color.Blue, 2)
+    End Sub
+
     Public Property RefPoint3D() As sOriginPoint
         Get
             Return Me.myRefPoint3D
@@ -113,6 +123,16 @@ Public Class cGraphicEntity
     'Reverse the direction of the object
     'All arrow entities should override this.
     Public Overridable Sub ReverseDirection()
+    End Sub
+
+    ''' <summary>
+    ''' Empties the four geometry collections, ready for GenerateMesh to rebuild them.
+    ''' </summary>
+    Public Sub InitializeMesh()
+        myPoints = New sPoints2D(0)
+        myLines = New sLines2D(0)
+        myPgs = New sPolygons2D(0)
+        myPLs = New sPolyLines2D(0)
     End Sub
 
     Public Sub AddToPoints(ByVal inPts As sPoints2D)
@@ -675,7 +695,7 @@ Public Class cGraphicEntity
 #End Region
 
 
-    Private Sub PropertyGrid_PropertyChanged(ByVal sender As Object, ByVal e As CSINAControls.PropEventArgs) Handles PropertyGrid.PropertyChanged
+    Private Sub PropertyGrid_PropertyChanged(ByVal sender As Object, ByVal e As CSINAControls.PropEventArgs) Handles myPropGrid.PropertyChanged
         ' Ignore events raised while UpdateEditorGrid is filling the grid.
         If (Me.myInternalCall = True) Then Exit Sub
         Call MyBase.PropertyChanged(e.PropName, e.OldValue, e.NewValue)

@@ -184,6 +184,61 @@ Partial Public Class cGraphicViewerGDI
       Me.Initialize()
    End Sub
    '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Sets the viewer up: the off-screen buffer (as large as the screen, so any picture box fits),
+   ''' pens, cursors, paper grid, an empty mouse track, the default window (10% margins, zoom 1)
+   ''' over unit bounds, white paper and the general selection mode.
+   ''' </summary>
+   Private Sub Initialize()
+      Dim lW As Integer = 2000
+      Dim lH As Integer = 2000
+      Try
+         If Screen.PrimaryScreen IsNot Nothing Then
+            lW = Math.Max(lW, Screen.PrimaryScreen.Bounds.Width)
+            lH = Math.Max(lH, Screen.PrimaryScreen.Bounds.Height)
+         End If
+      Catch ex As Exception
+      End Try
+      myBM = New Bitmap(lW, lH)
+      myGrBM = Graphics.FromImage(myBM)
+      myImage = myBM
+      myPen = New Pen(Color.Black, 1)
+      myBrush = New SolidBrush(Color.Black)
+      myBackColor = Color.White
+      myDoubleBuffer = True
+      ReDim myCursors(System.Enum.GetValues(GetType(GrCursorTypes)).Length)
+      For Each lType As GrCursorTypes In System.Enum.GetValues(GetType(GrCursorTypes))
+         myCursors(lType) = System.Windows.Forms.Cursors.Default
+      Next
+      AddCursor(GrCursorTypes.MoveX, "MoveX")
+      AddCursor(GrCursorTypes.MoveY, "MoveY")
+      AddCursor(GrCursorTypes.SizeX, "SizeX")
+      AddCursor(GrCursorTypes.SizeY, "SizeY")
+      AddCursor(GrCursorTypes.SizeXY, "SizeXY")
+      AddCursor(GrCursorTypes.SizeRotate, "RotateHandle")
+      AddCursor(GrCursorTypes.ZoomWin, "ZoomWindow")
+      myZoomCur = myCursors(GrCursorTypes.ZoomWin)
+      myPaperGrid = New cPaperGrid
+      myPaperGrid.DivX = 1
+      myPaperGrid.DivY = 1
+      myPaperGrid.NDivX = 1
+      myPaperGrid.NDivY = 1
+      myMouseTrack.Clear()
+      myTB = New TextBox
+      myTB.Visible = False
+      myDefWin.ZoomFact = 1
+      myDefWin.MarLeft = 0.1
+      myDefWin.MarRight = 0.1
+      myDefWin.MarTop = 0.1
+      myDefWin.MarBot = 0.1
+      myCurrWin = myDefWin
+      myViewBounds = New sBounds2D(0, 0, 1, 1)
+      myBasicBounds = myViewBounds
+      myOldBounds = myViewBounds
+      myDrawMode = GrViewerModes.SelectGen
+      myObjDrawEnd = GrDrawEndModes.FullAuto
+   End Sub
+   '-------------------------------------------------------------------------------------
    Private Sub AddCursor(ByVal inCursor As GrCursorTypes, ByVal inFile As String)
       ' A cursor that cannot be loaded falls back to the default cursor, so myCursors never holds
       ' an empty entry for a type passed here.
@@ -2425,6 +2480,290 @@ L0:
 
       End Try
    End Function
+#End Region
+#Region "Mouse Up, Snap Entities and Local Objects"
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Finishes what the mouse-down started: a window zoom or a rectangle selection made by
+   ''' dragging, a move of the selected objects or of one of their sizing handles (recorded for
+   ''' undo), or a two-point, four-point or three-point drawing once it has its points.
+   ''' </summary>
+   Private Function MouseUp(ByVal e As System.Windows.Forms.MouseEventArgs) As FunctionResponse
+      Dim X0, Y0 As Double
+      Dim lDragged As Boolean
+      Dim lList As cGraphicObjects
+      Dim lSelObj As cGraphicObject
+      Dim I As Integer
+      If myModel Is Nothing Then Exit Function
+      If cApp.ForRelease Then On Error GoTo L0
+      myCurrMouse.Up.Button = e.Button
+      myCurrMouse.Up.XDev = e.X
+      myCurrMouse.Up.YDev = e.Y
+      myCurrMouse.Up.XRaw = DeviceToProjectedX(e.X)
+      myCurrMouse.Up.YRaw = DeviceToProjectedY(e.Y)
+      X0 = myCurrMouse.Up.XRaw
+      Y0 = myCurrMouse.Up.YRaw
+      SnapMouseCords(X0, Y0)
+      myCurrMouse.Up.X = X0
+      myCurrMouse.Up.Y = Y0
+      myCurrMouse.Up.Active = True
+      ' A drag is a move of more than 3 px from the press point.
+      lDragged = Math.Abs(myCurrMouse.Up.XDev - myCurrMouse.Down.XDev) > 3 Or _
+                 Math.Abs(myCurrMouse.Up.YDev - myCurrMouse.Down.YDev) > 3
+      Select Case e.Button
+         Case Windows.Forms.MouseButtons.Left
+            If Not myCurrMouse.Down.Active Then Return FunctionResponse.OK
+            Select Case myDrawMode
+               Case GrViewerModes.ZoomWindow
+                  If lDragged Then
+                     myOldBounds = myViewBounds
+                     myViewBounds = New sBounds2D(myCurrMouse.Down.XRaw, myCurrMouse.Down.YRaw, _
+                                                  myCurrMouse.Up.XRaw, myCurrMouse.Up.YRaw)
+                  End If
+                  Me.RefreshDisplay()
+               Case GrViewerModes.SelectGen, GrViewerModes.SlectInRect2D
+                  If myIsModelMoving Or myModel.SelectedObjects.Count > 0 And lDragged And myAllowMove Then
+                     myMouseMovement.X = myCurrMouse.Up.X
+                     myMouseMovement.Y = myCurrMouse.Up.Y
+                     myModel.OnMouseUp(myMouseMovement, myDrawMode)
+                     lList = New cGraphicObjects
+                     For I = 0 To myModel.SelectedObjects.Count - 1
+                        lList.Add(myModel.SelectedObjects(I), "")
+                     Next
+                     lSelObj = Nothing
+                     If myModel.SelectedObjects.Count = 1 Then lSelObj = myModel.SelectedObjects(0)
+                     If lSelObj IsNot Nothing AndAlso lSelObj.SizingHandles.IsAnySelected Then
+                        ' A handle drag is undone by putting the handle back where it was pressed.
+                        cApp.UndoList.AddNew("MoveHandleTo", lList, lSelObj.SizingHandles.SelectedIndex, _
+                                             mySelHandleMouseDownCords.X, mySelHandleMouseDownCords.Y)
+                     ElseIf lList.Count > 0 Then
+                        cApp.UndoList.AddNew("Move", lList, myCurrMouse.Up.X - myCurrMouse.Down.X, _
+                                             myCurrMouse.Up.Y - myCurrMouse.Down.Y, 0)
+                     End If
+                     myIsModelMoving = False
+                     RaiseEvent MouseMoveEnded(Me, e)
+                  ElseIf lDragged And myAllowSelect Then
+                     ' A drag over empty space selects the objects wholly inside the rectangle.
+                     myModel.SelectInRectangle(Math.Min(myCurrMouse.Down.XRaw, myCurrMouse.Up.XRaw), _
+                                               Math.Min(myCurrMouse.Down.YRaw, myCurrMouse.Up.YRaw), _
+                                               Math.Max(myCurrMouse.Down.XRaw, myCurrMouse.Up.XRaw), _
+                                               Math.Max(myCurrMouse.Down.YRaw, myCurrMouse.Up.YRaw))
+                     If myModel.NewSelection.Count > 0 Then
+                        myModel.UpdateSelectionFromNewSelection()
+                        RaiseEvent ObjectsSelected(Me, myModel.SelectedObjects)
+                     End If
+                  Else
+                     myModel.OnMouseUp(myMouseMovement, myDrawMode)
+                  End If
+                  Me.RefreshDisplay()
+               Case GrViewerModes.DrawPoint
+                  RaiseEvent DrawEnded(Me, myMouseTrack)
+                  myMouseTrack.Clear()
+               Case GrViewerModes.DrawLine, GrViewerModes.DrawRectangle, GrViewerModes.DrawBezier4Pt, _
+                    GrViewerModes.DrawDimLine3Pt
+                  ' Two-point drawings end on their second click, a four-point Bezier on its fourth
+                  ' and a three-point dimension on its third.
+                  Dim lNeeded As Integer = 2
+                  If myDrawMode = GrViewerModes.DrawBezier4Pt Then lNeeded = 4
+                  If myDrawMode = GrViewerModes.DrawDimLine3Pt Then lNeeded = 3
+                  If myContDrawActive AndAlso myMouseTrack.Count >= lNeeded Then
+                     myContDrawActive = False
+                     RaiseEvent DrawEnded(Me, myMouseTrack)
+                     myMouseTrack.Clear()
+                     If myDrawConstData.AutoOff Then
+                        myDrawConstData.DrawType = GrDrawContraintTypes.None
+                        UpdateDrawControlForm()
+                     End If
+                     Me.RefreshDisplay()
+                  End If
+            End Select
+            myCurrMouse.Down.Active = False
+         Case Windows.Forms.MouseButtons.Middle
+            myCurrMouse.Down.Active = False
+      End Select
+      Return FunctionResponse.OK
+L0:
+      Return FunctionResponse.NotOK
+   End Function
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Rebuilds the snap lists from the model for the snapping that is on: its snap points, the
+   ''' midpoints of its snap lines and the crossings of those lines go to the point list, its snap
+   ''' lines to the line list. A list that would pass its upper limit is left empty and that
+   ''' snapping is turned off (SnapPointsDeactivated / SnapLinesDeactivated tell how many there
+   ''' were).
+   ''' </summary>
+   Private Sub GenerateSnapEntities()
+      Dim lLines As sLines2D
+      Dim lPts As New sPoints2D(0)
+      Dim lCount As Integer
+      mySnapPtList = New sPoints2D(0)
+      mySnapLinList = New sLines2D(0)
+      If myModel Is Nothing Then Exit Sub
+      Try
+         If mySnapLines Or mySnapNormals Or mySnapLineMids Or mySnapIntersections Then
+            lLines = myModel.GetSnapLines()
+            lCount = lLines.Count()
+            If lCount > myMaxSnapLines Then
+               mySnapLines = False
+               mySnapNormals = False
+               RaiseEvent SnapLinesDeactivated(lCount)
+            Else
+               mySnapLinList = lLines
+            End If
+         End If
+         If mySnapPoints Then
+            lPts.Add(myModel.GetSnapPoints())
+         End If
+         If mySnapLineMids Then
+            For I As Integer = 1 To mySnapLinList.Count()
+               lPts.Add(mySnapLinList(I).GetMidPoint)
+            Next
+         End If
+         If mySnapIntersections Then
+            Dim lL1, lL2 As sLine2D
+            Dim lDen, lT, lU As Double
+            For I As Integer = 1 To mySnapLinList.Count() - 1
+               lL1 = mySnapLinList(I)
+               For J As Integer = I + 1 To mySnapLinList.Count()
+                  lL2 = mySnapLinList(J)
+                  lDen = (lL1.Pt2.X - lL1.Pt1.X) * (lL2.Pt2.Y - lL2.Pt1.Y) - (lL1.Pt2.Y - lL1.Pt1.Y) * (lL2.Pt2.X - lL2.Pt1.X)
+                  If lDen <> 0 Then
+                     lT = ((lL2.Pt1.X - lL1.Pt1.X) * (lL2.Pt2.Y - lL2.Pt1.Y) - (lL2.Pt1.Y - lL1.Pt1.Y) * (lL2.Pt2.X - lL2.Pt1.X)) / lDen
+                     lU = ((lL2.Pt1.X - lL1.Pt1.X) * (lL1.Pt2.Y - lL1.Pt1.Y) - (lL2.Pt1.Y - lL1.Pt1.Y) * (lL1.Pt2.X - lL1.Pt1.X)) / lDen
+                     If lT >= 0 And lT <= 1 And lU >= 0 And lU <= 1 Then
+                        lPts.Add(New sPoint2D(lL1.Pt1.X + lT * (lL1.Pt2.X - lL1.Pt1.X), lL1.Pt1.Y + lT * (lL1.Pt2.Y - lL1.Pt1.Y)))
+                     End If
+                  End If
+               Next
+               If lPts.Count() > myMaxSnapPoints Then Exit For
+            Next
+         End If
+         lCount = lPts.Count()
+         If lCount > myMaxSnapPoints Then
+            mySnapPoints = False
+            mySnapLineMids = False
+            mySnapIntersections = False
+            RaiseEvent SnapPointsDeactivated(lCount)
+         Else
+            mySnapPtList = lPts
+         End If
+      Catch ex As Exception
+      End Try
+   End Sub
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Moves the point onto the nearest snap point within the snap distance and marks it for
+   ''' drawing. As for lines, plain selection mode snaps only while objects are dragged.
+   ''' </summary>
+   Private Function SnapCordsToPoints(ByRef inX1 As Double, ByRef inY1 As Double) As Boolean
+      Dim vlMPos As sPoint2D
+      Dim vlDist, vlBest As Double
+      Dim vlBestJ As Integer = 0
+      If myDrawMode = GrViewerModes.SelectGen And Not IsModelMoveActive() Then Exit Function
+      myDrawSnapPoint = False
+      Try
+         vlMPos = New sPoint2D(inX1, inY1)
+         vlBest = mySnapDist
+         For vlJ As Integer = 1 To mySnapPtList.Count()
+            vlDist = vlMPos.DistanceFromPoint(mySnapPtList(vlJ))
+            If vlDist <= vlBest Then
+               vlBest = vlDist
+               vlBestJ = vlJ
+            End If
+         Next vlJ
+         If vlBestJ > 0 Then
+            inX1 = mySnapPtList(vlBestJ).X
+            inY1 = mySnapPtList(vlBestJ).Y
+            mySnapPoint = New sPoint2D(inX1, inY1)
+            myDrawSnapPoint = True
+            Return True
+         End If
+      Catch ex As Exception
+      End Try
+      Return False
+   End Function
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Draws what the viewer shows on top of the model while drawing or moving: the points taken so
+   ''' far for the drawing in progress, and the snap line and snap point the cursor is held on.
+   ''' </summary>
+   Private Sub DrawLocalObjects(ByVal inPaper As Graphics)
+      If myContDrawActive AndAlso myMouseTrack.Count() > 0 Then
+         Select Case myDrawMode
+            Case GrViewerModes.DrawLine, GrViewerModes.DrawPolyline, GrViewerModes.DrawBezier4Pt, _
+                 GrViewerModes.DrawBezierCont
+               DrawPolylineByMouse(inPaper, False)
+            Case GrViewerModes.DrawPolygon
+               DrawPolygonByMouse(inPaper, False)
+            Case GrViewerModes.DrawCurveGen
+               DrawCurveByMouse(inPaper, False)
+            Case GrViewerModes.DrawRectangle
+               DrawRectangleByMouse(inPaper, False)
+         End Select
+      End If
+      If myDrawSnapLine Then
+         Dim lPen As New Pen(mySnapLine.DrawProps.LineColor, 1)
+         If mySnapLine.DrawProps.LineColor.A = 0 Then lPen.Color = Color.Red
+         inPaper.DrawLine(lPen, Me.ProjectedToDevice(mySnapLine.Pt1), Me.ProjectedToDevice(mySnapLine.Pt2))
+         lPen.Dispose()
+      End If
+      If myDrawSnapPoint Then
+         Dim lPF As PointF = Me.ProjectedToDevice(mySnapPoint)
+         Dim lPen As New Pen(Color.Red, 2)
+         inPaper.DrawRectangle(lPen, lPF.X - 5, lPF.Y - 5, 10, 10)
+         lPen.Dispose()
+      End If
+      If myDrawSnapObject Then
+         Dim lPen As New Pen(Color.Red, 1)
+         lPen.DashStyle = Drawing2D.DashStyle.Dash
+         Dim lRect As RectangleF = Me.DeviceRectFromRect2D(mySnapObject)
+         inPaper.DrawRectangle(lPen, lRect.X, lRect.Y, lRect.Width, lRect.Height)
+         lPen.Dispose()
+      End If
+   End Sub
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Rubber band of a polygon: the points so far (and the cursor when isAddPoint), closed back
+   ''' to the first point.
+   ''' </summary>
+   Private Sub DrawPolygonByMouse(ByVal inPaper As Graphics, Optional ByVal isAddPoint As Boolean = True)
+      Dim lPts() As PointF
+      Dim lUB As Integer
+      lPts = Me.DevicePointsFromPoints2D(myMouseTrack.Points)
+      lUB = lPts.GetUpperBound(0)
+      myPen.DashStyle = Drawing2D.DashStyle.Solid
+      If isAddPoint Then
+         lUB += 1
+         ReDim Preserve lPts(lUB)
+         lPts(lUB).X = Me.ProjectedToDeviceX(myCurrMouse.Move.X)
+         lPts(lUB).Y = Me.ProjectedToDeviceY(myCurrMouse.Move.Y)
+      End If
+      If lUB = 1 Then
+         inPaper.DrawLine(myPen, lPts(0), lPts(1))
+      ElseIf lUB > 1 Then
+         inPaper.DrawPolygon(myPen, lPts)
+      End If
+   End Sub
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Rubber band of a general curve: a cardinal spline through the points so far (and the cursor
+   ''' when isAddPoint).
+   ''' </summary>
+   Private Sub DrawCurveByMouse(ByVal inPaper As Graphics, Optional ByVal isAddPoint As Boolean = True)
+      Dim lPts() As PointF
+      Dim lUB As Integer
+      lPts = Me.DevicePointsFromPoints2D(myMouseTrack.Points)
+      lUB = lPts.GetUpperBound(0)
+      myPen.DashStyle = Drawing2D.DashStyle.Solid
+      If isAddPoint Then
+         lUB += 1
+         ReDim Preserve lPts(lUB)
+         lPts(lUB).X = Me.ProjectedToDeviceX(myCurrMouse.Move.X)
+         lPts(lUB).Y = Me.ProjectedToDeviceY(myCurrMouse.Move.Y)
+      End If
+      If lUB >= 1 Then inPaper.DrawCurve(myPen, lPts)
+   End Sub
 #End Region
 #Region "Basic Draw Procedures"
    Public Sub DrawLine(ByVal inPaper As Graphics, ByVal inProps As sDrawProperties, _

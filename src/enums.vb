@@ -892,6 +892,7 @@ End Enum
 
 Public Enum GraphicObjectsDrawModes
     OutlineOnly = 0
+    AllObjects = 1
 End Enum
 
 Public Enum GrCursorTypes

@@ -362,13 +362,146 @@ Module mVectors
         outPoint.Model.Y = outpt2d.Y
     End Function
 
+    ''' <summary>
+    ''' Where the infinite lines through the two lines meet. Intersect gives the point; lines at
+    ''' the same angle give SameRay when they lie on one line (within Tol.PointMerge), else
+    ''' Parallel, and outPoint is then left as it was.
+    ''' </summary>
+    Public Function RayIntersection2D(ByVal inLine1 As sLine2D, ByVal inLine2 As sLine2D, _
+                           ByRef outPoint As sPoint2D) As LineLineChecks
+        Dim d0 As Vector2 = inLine1.ToVector
+        Dim d1 As Vector2 = inLine2.ToVector
+        Dim e As Vector2 = Vector2.Subtract(inLine2.Pt1.ToVector2, inLine1.Pt1.ToVector2)
+        Dim kross As Double = d0.X * d1.Y - d0.Y * d1.X
+        Dim sqrLen0 As Double = d0.LengthSq
+        Dim sqrLen1 As Double = d1.LengthSq
+        If sqrLen0 = 0 Or sqrLen1 = 0 Then Return LineLineChecks.Parallel
+
+        If kross * kross > ParallelSqrEpsilon * sqrLen0 * sqrLen1 Then
+            Dim s As Double = (e.X * d1.Y - e.Y * d1.X) / kross
+            outPoint = inLine1.GetPointAtXFraction(s)
+            Return LineLineChecks.Intersect
+        End If
+
+        ' Parallel: on one line when Pt1 of the second lies on the first's ray.
+        If Math.Abs(e.X * d0.Y - e.Y * d0.X) / Math.Sqrt(sqrLen0) <= cApp.Tol.PointMerge Then
+            Return LineLineChecks.SameRay
+        End If
+        Return LineLineChecks.Parallel
+    End Function
+
+    ''' <summary>
+    ''' Intersection of two line segments, ends counted within Tol.PointMerge. The points come back
+    ''' 1-based in outPts:
+    ''' Intersect: the segments cross or touch, outPts(1) is the point;
+    ''' SameRay: they lie on one line and share a part, outPts(1) and outPts(2) are its ends (only
+    ''' outPts(1) when they just meet end to end);
+    ''' OutofSegment: the lines meet outside a segment (outPts(1) is where), or they lie on one line
+    ''' without sharing anything (no point);
+    ''' Parallel: distinct parallel lines (no point).
+    ''' </summary>
+    Public Function SegmentIntersection2D(ByVal inLine1 As sLine2D, ByVal inLine2 As sLine2D, _
+                                          ByRef outPts() As sPoint2D) As LineLineChecks
+        Dim tol As Double = cApp.Tol.PointMerge
+        Dim d0 As Vector2 = inLine1.ToVector
+        Dim d1 As Vector2 = inLine2.ToVector
+        Dim e As Vector2 = Vector2.Subtract(inLine2.Pt1.ToVector2, inLine1.Pt1.ToVector2)
+        Dim sqrLen0 As Double = d0.LengthSq
+        Dim sqrLen1 As Double = d1.LengthSq
+        ReDim outPts(0)
+
+        ' A line of no length meets the other only where it lies on it.
+        If sqrLen0 = 0 Or sqrLen1 = 0 Then
+            Dim tPt As sPoint2D = If(sqrLen0 = 0, inLine1.Pt1, inLine2.Pt1)
+            Dim tOther As sLine2D = If(sqrLen0 = 0, inLine2, inLine1)
+            If tPt.CheckOnPoint(tOther.Pt1) OrElse tPt.CheckOnPoint(tOther.Pt2) OrElse _
+               PointDistFromLineSegment2D(tPt, tOther.Pt1, tOther.Pt2) <= tol Then
+                ReDim outPts(1)
+                outPts(1) = tPt
+                Return LineLineChecks.Intersect
+            End If
+            Return LineLineChecks.OutofSegment
+        End If
+
+        Dim len0 As Double = Math.Sqrt(sqrLen0)
+        Dim len1 As Double = Math.Sqrt(sqrLen1)
+        Dim kross As Double = d0.X * d1.Y - d0.Y * d1.X
+        If kross * kross > ParallelSqrEpsilon * sqrLen0 * sqrLen1 Then
+            Dim s As Double = (e.X * d1.Y - e.Y * d1.X) / kross
+            Dim t As Double = (e.X * d0.Y - e.Y * d0.X) / kross
+            ReDim outPts(1)
+            outPts(1) = inLine1.GetPointAtXFraction(s)
+            If s * len0 < -tol Or (s - 1) * len0 > tol Or t * len1 < -tol Or (t - 1) * len1 > tol Then
+                Return LineLineChecks.OutofSegment
+            End If
+            ' An end within the tolerance is taken exactly.
+            If Math.Abs(s) * len0 <= tol Then
+                outPts(1) = inLine1.Pt1
+            ElseIf Math.Abs(s - 1) * len0 <= tol Then
+                outPts(1) = inLine1.Pt2
+            ElseIf Math.Abs(t) * len1 <= tol Then
+                outPts(1) = inLine2.Pt1
+            ElseIf Math.Abs(t - 1) * len1 <= tol Then
+                outPts(1) = inLine2.Pt2
+            End If
+            Return LineLineChecks.Intersect
+        End If
+
+        ' Parallel lines apart from each other.
+        If Math.Abs(e.X * d0.Y - e.Y * d0.X) / len0 > tol Then Return LineLineChecks.Parallel
+
+        ' One line: the second segment as an interval along the first (0..1), then the overlap.
+        Dim s0 As Double = Vector2.Dot(d0, e) / sqrLen0
+        Dim s1 As Double = s0 + Vector2.Dot(d0, d1) / sqrLen0
+        Dim smin As Double = Math.Min(s0, s1)
+        Dim smax As Double = Math.Max(s0, s1)
+        Dim tolS As Double = tol / len0
+        If Math.Abs(smin - 1) <= tolS Then smin = 1
+        If Math.Abs(smax) <= tolS Then smax = 0
+        Dim w() As Double = Nothing
+        Dim imax As Integer = IntervalIntersection2D(0, 1, smin, smax, w)
+        If imax = 0 Then Return LineLineChecks.OutofSegment
+        If imax = 2 AndAlso (w(2) - w(1)) <= tolS Then imax = 1
+        ReDim outPts(imax)
+        For k As Integer = 1 To imax
+            outPts(k) = inLine1.GetPointAtXFraction(w(k))
+        Next
+        Return LineLineChecks.SameRay
+    End Function
+
+    ''' <summary>
+    ''' SegmentIntersection2D on the plan (X, Y) of two model lines; the points come back as model
+    ''' points with Z taken along inLine1.
+    ''' </summary>
+    Public Function SegmentIntersection(ByVal inLine1 As sGMLine, ByVal inLine2 As sGMLine, _
+                                        ByRef outPts() As sGMPoint) As LineLineChecks
+        Dim l1 As New sLine2D(inLine1)
+        Dim l2 As New sLine2D(inLine2)
+        Dim pts() As sPoint2D = Nothing
+        SegmentIntersection = SegmentIntersection2D(l1, l2, pts)
+        Dim n As Integer = pts.GetUpperBound(0)
+        ReDim outPts(n)
+        Dim len As Double = l1.Length
+        For k As Integer = 1 To n
+            Dim f As Double = 0
+            If len > 0 Then f = l1.Pt1.DistanceFromPoint(pts(k)) / len
+            outPts(k) = inLine1.Pt1.Duplicate
+            outPts(k).Model.X = pts(k).X
+            outPts(k).Model.Y = pts(k).Y
+            outPts(k).Model.Z = inLine1.Pt1.Model.Z + f * (inLine1.Pt2.Model.Z - inLine1.Pt1.Model.Z)
+        Next
+    End Function
+
+    ' sin^2 of the smallest angle between lines that are not taken as parallel.
+    Private Const ParallelSqrEpsilon As Double = 0.000000000001
+
     Private Function IntervalIntersection2D(ByVal inU0 As Double, ByVal inU1 As Double, _
                                 ByVal inV0 As Double, ByVal inV1 As Double, _
                                 ByRef outW() As Double) As Integer
         ' i stays 0, so outW gets count + 1 slots. Results use index 1 onward, and index 0 is
         ' unused.
         Dim i As Integer
-        If inU1 < inV0 And inU0 > inV1 Then
+        If inU1 < inV0 Or inU0 > inV1 Then
             ReDim outW(i + 0)
             IntervalIntersection2D = 0
             Exit Function

@@ -3,7 +3,7 @@ Option Compare Text
 Imports System.Drawing
 
 Partial Public Structure sGridSystem2D
-    Implements iGraphicEntity2D
+    Implements iGraphicEntity2D, iCompare
     ''' <summary>
     ''' A grid system is a value type, so assigning it or passing it by value copies the struct. Its
     ''' collections are indexed from 1 up to Count, and every loop here follows that rule.

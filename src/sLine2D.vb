@@ -48,6 +48,28 @@ Public Structure sLine2D
 
     End Sub
 
+    ''' <summary>
+    ''' A live straight line from (inX1, inY1) to (inX2, inY2), as New(inVars).
+    ''' </summary>
+    Public Sub New(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double)
+        Me.New(New sPoint2D(inX1, inY1), New sPoint2D(inX2, inY2))
+    End Sub
+
+    Public Sub New(ByVal inPt1 As sPoint2D, ByVal inPt2 As sPoint2D)
+        Pt1 = inPt1
+        Pt2 = inPt2
+        Me.Alive = True
+        Me.HasCurve = False
+        Me.XMLTag = "Line2D"
+    End Sub
+
+    ''' <summary>
+    ''' The plan (X, Y) of a model line.
+    ''' </summary>
+    Public Sub New(ByVal inLine As sGMLine)
+        Me.New(inLine.Pt1.Model.ToPoint2D, inLine.Pt2.Model.ToPoint2D)
+    End Sub
+
 
     ''' <summary>
     ''' The field copy is taken first; CurveSegment is then replaced by its own Duplicate result.
@@ -783,7 +805,7 @@ Public Structure sLine2D
         Return mVectors.SegmentIntersection2D(Me, inLin, apt)
     End Function
 
-    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
 
         Dim aPt As New sPoint2D With {.X = inX, .Y = inY}
 
@@ -799,7 +821,7 @@ Public Structure sLine2D
 
     End Function
 
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
         'PROPERTY: updates the limits for the x, y, ar z
         Pt1.UpdateBounds(inBound)
         Pt2.UpdateBounds(inBound)
@@ -850,7 +872,7 @@ Public Structure sLine2D
 
     End Sub
 
-    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntity2D.WriteToXML
 
         ' Restores the default tag for lines that never went through New(inVars).
         If XMLTag = "" Then XMLTag = "Line2D"
@@ -880,6 +902,69 @@ Public Structure sLine2D
 
         End With
 
+    End Function
+
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, up to inEndTag.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+        Dim aList() As String
+        Alive = True
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : IDName = inFile.ValString
+                Case "Pt1"
+                    aList = inFile.AttributesPairString(",")
+                    Pt1.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    Pt1.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "Pt2"
+                    aList = inFile.AttributesPairString(",")
+                    Pt2.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
+                    Pt2.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "Hidden" : Hidden = inFile.ValBool
+                Case "HasCurve" : HasCurve = inFile.ValBool
+                Case "CurveSegment" : CurveSegment.ReadFromXML(inFile, "/CurveSegment")
+                Case "DispTag" : DispTag = inFile.ValString
+                Case "DrawProperties" : DrawProps = New sDrawProperties(inFile.AttributesString(","))
+                Case "Tag" : Tag = inFile.ValString
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Cuts the line at the given points (1-based; those off the line or on its ends are passed
+    ''' over) and returns the pieces from Pt1 to Pt2 in slots 1..n, each a copy of this line.
+    ''' </summary>
+    Public Function DivideByPointsOnLine(ByVal inPts() As sPoint2D) As sLine2D()
+        Dim aDists As New List(Of Double)
+        Dim aLen As Double = Length()
+        If inPts IsNot Nothing Then
+            For i As Integer = 1 To inPts.GetUpperBound(0)
+                If IsPointOnLine(inPts(i), cApp.Tol.PointMerge) Then
+                    Dim aD As Double = Pt1.DistanceFromPoint(inPts(i))
+                    If aD > cApp.Tol.PointMerge And aD < aLen - cApp.Tol.PointMerge Then aDists.Add(aD)
+                End If
+            Next
+        End If
+        aDists.Sort()
+        Dim aCuts As New List(Of Double)
+        aCuts.Add(0)
+        For Each aD As Double In aDists
+            If aD - aCuts(aCuts.Count - 1) > cApp.Tol.PointMerge Then aCuts.Add(aD)
+        Next
+        aCuts.Add(aLen)
+
+        Dim aLines(aCuts.Count - 1) As sLine2D
+        For i As Integer = 1 To aCuts.Count - 1
+            aLines(i) = Me.Duplicate
+            If i > 1 Then aLines(i).Pt1 = GetPointAtDistanceFromP1(aCuts(i - 1))
+            If i < aCuts.Count - 1 Then aLines(i).Pt2 = GetPointAtDistanceFromP1(aCuts(i))
+        Next
+        Return aLines
     End Function
 
     Public Property DisplayTag() As String Implements iGraphicEntity2D.DisplayTag

@@ -31,6 +31,20 @@ Public Structure sPoint2D
         If i > 1 Then Y = inVars(2)
     End Sub
     ''' <summary>
+    ''' A live point at (inX, inY).
+    ''' </summary>
+    Public Sub New(ByVal inX As Double, ByVal inY As Double)
+        X = inX
+        Y = inY
+        Alive = True
+    End Sub
+    ''' <summary>
+    ''' The plan (X, Y) of a point in space.
+    ''' </summary>
+    Public Sub New(ByVal inPt As sPoint3D)
+        Me.New(inPt.X, inPt.Y)
+    End Sub
+    ''' <summary>
     ''' As a structure, assigning Me returns a copy of every field.
     ''' </summary>
     Public Function Duplicate() As sPoint2D
@@ -107,7 +121,7 @@ Public Structure sPoint2D
         If Double.IsNaN(Y) Or Double.IsNegativeInfinity(Y) Or Double.IsPositiveInfinity(Y) Then Return False
         Return True
     End Function
-    Public Sub Rotate(ByVal inVal As Double)
+    Public Sub Rotate(ByVal inVal As Double) Implements iGraphicEntity2D.Rotate
         ' rotates this point about the origin by inVal in degrees
         Dim cx As Double = Cos(inVal / PI180)
         Dim sx As Double = Sin(inVal / PI180)
@@ -122,19 +136,19 @@ Public Structure sPoint2D
     ''' inCx and inCy are the cosine and sine of the angle. With 0 and 1, (1,0) becomes (0,-1) and
     ''' (0,1) becomes (1,0).
     ''' </summary>
-    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double)
+    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iGraphicEntity2D.Rotate
         ' fast rotate - uses the inCx,inCy x,y components of the sine and cosine of angle
         Dim ox As Double = X
         Dim oy As Double = Y
         X = ox * inCx + oy * inCy
         Y = -ox * inCy + oy * inCx
     End Sub
-    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
         ' move this point by inDx and inDy
         X += inDx
         Y += inDy
     End Sub
-    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
         ' scale relative to zero
         X *= inDx
         Y *= inDy
@@ -150,7 +164,7 @@ Public Structure sPoint2D
         'mirror about the Y axis and change the direction of the arc
         X = -X
     End Sub
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
         ' this bounds this point if it is within a 1e12 model unit range
         Dim qLimit As Double = 1.0E+12
         ' A point beyond 1e12 on either axis, in either direction, leaves the bounds unchanged.

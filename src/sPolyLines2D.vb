@@ -7,7 +7,7 @@ Imports System.Drawing
 ''' is also the count.
 ''' </summary>
 Public Structure sPolyLines2D
-    Implements iGraphicEntities2D
+    Implements iGraphicEntities2D, iTransform2D, iDrawable2D, iPersistence
     Public IDName As String
     Public PLines() As sPolyLine2D
     Public XMLTag As String

@@ -71,7 +71,7 @@ Public Structure sRebarExtentStrip
     End Set
   End Property
 
-  Public Property HideInExtents() As Boolean
+  Public Property HideInExtents() As Boolean Implements iRebarExtent.HideInExtents
     Get
       HideInExtents = myHideInExts
     End Get
@@ -238,7 +238,7 @@ Public Structure sRebarExtentStrip
   End Property
 
   Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, _
-              ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall
+              ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
   End Function
 
   Public Function GetCallOutPlanLocationLocal() As sPoint2D
@@ -251,7 +251,7 @@ Public Structure sRebarExtentStrip
   End Function
 
   Public Function GetCalloutInSection(ByVal inVPlane As sPlane, ByVal inVDepth As Double, _
-                   ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall
+                   ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
     Dim lName As String = cAppDet.GenerateRebarCall(Rebar1.Mark, Rebar1.Desig, Rebar1.PlaceCode)
 
     Dim lPolys As New sPolyLines2D(1)
@@ -326,27 +326,27 @@ Public Structure sRebarExtentStrip
     CLine.Pt2.Move(inDX, inDY, inDZ)
   End Sub
 
-  Public Property Origin() As sOriginPoint Implements IEntity.Origin
+  Public Property Origin() As sOriginPoint Implements iRebarExtent.Origin
     Get
     End Get
     Set(ByVal value As sOriginPoint)
     End Set
   End Property
 
-  Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double) Implements IEntity.SetDistances
+  Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double) Implements iRebarExtent.SetDistances
   End Sub
 
-  Public Sub SetRotations(ByVal inRx As Double, ByVal inRy As Double, ByVal inRz As Double) Implements IEntity.SetRotations
+  Public Sub SetRotations(ByVal inRx As Double, ByVal inRy As Double, ByVal inRz As Double) Implements iRebarExtent.SetRotations
   End Sub
 
-  Public Property LevelID() As Integer Implements IEntity.LevelID
+  Public Property LevelID() As Integer Implements iRebarExtent.LevelID
     Get
     End Get
     Set(ByVal value As Integer)
     End Set
   End Property
 
-  Public ReadOnly Property Bounds() As sBounds3D Implements IDrawn.Bounds
+  Public ReadOnly Property Bounds() As sBounds3D Implements iRebarExtent.Bounds
     Get
     End Get
   End Property
@@ -372,7 +372,7 @@ Public Structure sRebarExtentStrip
     End Set
   End Property
 
-  Public Property BarMark() As String Implements IRebarElement.BarMark
+  Public Property BarMark() As String Implements iRebarExtent.BarMark
     Get
       BarMark = Rebar1.Mark
     End Get
@@ -382,7 +382,7 @@ Public Structure sRebarExtentStrip
     End Set
   End Property
 
-  Public Property BarPlace() As RebarPlacementCodes Implements IRebarElement.BarPlace
+  Public Property BarPlace() As RebarPlacementCodes Implements iRebarExtent.BarPlace
     Get
       BarPlace = Rebar1.PlaceCode
     End Get
@@ -391,7 +391,7 @@ Public Structure sRebarExtentStrip
     End Set
   End Property
 
-  Public Property BarPlace2() As RebarPlacementCodes
+  Public Property BarPlace2() As RebarPlacementCodes Implements iRebarExtent.BarPlace2
     Get
       BarPlace2 = Rebar2.PlaceCode
     End Get
@@ -400,7 +400,7 @@ Public Structure sRebarExtentStrip
     End Set
   End Property
 
-  Public Property Alive() As Boolean Implements IDrawn.Alive
+  Public Property Alive() As Boolean Implements iRebarExtent.Alive
     Get
       Alive = myAlive
     End Get
@@ -424,7 +424,7 @@ Public Structure sRebarExtentStrip
   End Property
 
 
-  Public Sub RotateZ(ByVal inRz As Double) Implements IEntity.RotateZ
+  Public Sub RotateZ(ByVal inRz As Double) Implements iRebarExtent.RotateZ
 
     ' Math.Cos and Math.Sin take radians, so inRz is divided by cApp.PI180 first. Only the centre
     ' line is rotated.
@@ -547,7 +547,7 @@ Public Structure sRebarExtentStrip
   End Property
 
 
-  Public Function AssignBarMark(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String Implements IRebarElement.AssignBarMark
+  Public Function AssignBarMark(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String Implements iRebarExtent.AssignBarMark
 
     If HideInExtents Then Exit Function
     ' Returns before the division below when there are no bars; hidden strips also add nothing to
@@ -574,7 +574,7 @@ Public Structure sRebarExtentStrip
 
   End Function
 
-  Public Property Tag() As String Implements IEntity.Tag
+  Public Property Tag() As String Implements iRebarExtent.Tag
     Get
       Tag = myTag
     End Get
@@ -585,10 +585,10 @@ Public Structure sRebarExtentStrip
 
 
   Public Function AssignBarMark2(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) _
-              As String Implements IRebarElement.AssignBarMark2
+              As String Implements iRebarExtent.AssignBarMark2
   End Function
 
-  Public Property BarMark2() As String Implements IRebarElement.BarMark2
+  Public Property BarMark2() As String Implements iRebarExtent.BarMark2
     Get
     End Get
     Set(ByVal value As String)
@@ -630,7 +630,7 @@ Public Structure sRebarExtentStrip
 
   End Function
 
-  Public Property ParentTag() As String Implements IEntity.ParentTag
+  Public Property ParentTag() As String Implements iRebarExtent.ParentTag
     Get
       ParentTag = myParentTag
     End Get

@@ -47,8 +47,8 @@ Public Structure sTableRow
                     Me.Align = CType([Enum].Parse(GetType(VerAlignTypes), cXMLFile.FindStrAttrFromPairList(tAr, "Align", "FullAuto")), VerAlignTypes)
                     Me.Filled = cXMLFile.FindBoolAttrFromPairList(tAr, "Filled", False)
                     Me.NoLine = cXMLFile.FindBoolAttrFromPairList(tAr, "NoLine", False)
-                ' The caption opens on a Cation tag and is read until /Caption.
-                Case "Cation"
+                ' The caption is read until /Caption.
+                Case "Caption"
                     Call Me.Caption.ReadFromXML(inFile, "/Caption")
                 ' The loop stops at either /TableRow or inEndTag, whichever comes first.
                 Case "/TableRow"
@@ -102,7 +102,7 @@ Public Structure sTableCol
                     Me.Align = CType([Enum].Parse(GetType(HorAlignTypes), cXMLFile.FindStrAttrFromPairList(tAr, "Align", "FullAuto")), HorAlignTypes)
                     Me.Filled = cXMLFile.FindBoolAttrFromPairList(tAr, "Filled", False)
                     Me.NoLine = cXMLFile.FindBoolAttrFromPairList(tAr, "NoLine", False)
-                Case "Cation"
+                Case "Caption"
                     Call Me.Caption.ReadFromXML(inFile, "/Caption")
                 Case "/TableColumn"
                     Exit Do

@@ -70,6 +70,33 @@ Partial Public Structure sView2D
 
 
     ''' <summary>
+    ''' An empty view named inIDName, drawn with all its objects at scale 1, with its entity list
+    ''' set up.
+    ''' </summary>
+    Public Sub New(ByVal inIDName As String)
+        IDName = inIDName
+        XMLTag = "View2D"
+        ScaleX = 1
+        ScaleY = 1
+        DrawObjectMode = GraphicObjectsDrawModes.AllObjects
+        Caption.Visible = True
+        Points = New sPoints2D(0)
+        Lines = New sLines2D(0)
+        Plines = New sPolyLines2D(0)
+        Areas = New sPolygons2D(0)
+        Annotations = New sAnnotations2D(0)
+        DimLines = New sDimLines2D(0)
+        GridSystems = New sGridSystems2D(0)
+        RebarCalls = New sLineDotCalls(0)
+        ReDim Tables.Tables(0)
+        Bounds = New sBounds2D(0)
+        BoundsPrev = New sBounds2D(0)
+        myNEnts = EntTypes.RebarCalls
+        ReDim Entities(myNEnts)
+        Call UpdateEntitiesList()
+    End Sub
+
+    ''' <summary>
     ''' Makes a deep copy by writing this view to a temporary XML file and reading it back into a
     ''' new view. If any step throws, the current view is returned instead of a copy.
     ''' </summary>
@@ -338,6 +365,97 @@ Partial Public Structure sView2D
             Tables.WriteToXML(inFile, inTabs + 1)
             .WriteNodeEnd(XMLTag, inTabs)
         End With
+    End Function
+
+
+    ''' <summary>
+    ''' Sets Bounds to the joint bounds of all alive entities, and Outline to the same rectangle.
+    ''' A view with no entities keeps zero-size bounds at its old lower-left corner.
+    ''' </summary>
+    Public Sub ComputeBounds()
+        Dim tB As New sBounds2D(0)
+        If Entities Is Nothing Then
+            myNEnts = EntTypes.RebarCalls
+            ReDim Entities(myNEnts)
+            Call UpdateEntitiesList()
+        End If
+        For n As Integer = 0 To myNEnts
+            If Not (Entities(n) Is Nothing) Then Entities(n).UpdateBounds(tB)
+        Next n
+        If Not tB.IsValid Then
+            tB.MinX = Bounds.MinX : tB.MaxX = Bounds.MinX
+            tB.MinY = Bounds.MinY : tB.MaxY = Bounds.MinY
+            If Not tB.IsValid Then tB = New sBounds2D(0, 0, 0, 0)
+        End If
+        Bounds.MinX = tB.MinX : Bounds.MinY = tB.MinY
+        Bounds.MaxX = tB.MaxX : Bounds.MaxY = tB.MaxY
+        Outline.X1 = tB.MinX
+        Outline.Y1 = tB.MinY
+        Outline.Width = tB.MaxX - tB.MinX
+        Outline.Height = tB.MaxY - tB.MinY
+    End Sub
+
+    Private Shared Function ReadBoundsAttributes(ByRef inFile As cXMLFile) As sBounds2D
+        Dim tA() As String = inFile.AttributesPairString(",")
+        Dim tB As sBounds2D
+        tB.MinX = cXMLFile.FindDblAttrFromPairList(tA, "MinX", 0)
+        tB.MinY = cXMLFile.FindDblAttrFromPairList(tA, "MinY", 0)
+        tB.MaxX = cXMLFile.FindDblAttrFromPairList(tA, "MaxX", 0)
+        tB.MaxY = cXMLFile.FindDblAttrFromPairList(tA, "MaxY", 0)
+        Return tB
+    End Function
+
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, after the opening tag has been read, and rebuilds the
+    ''' entity list. A missing "Edited" node leaves the view unedited.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+        Dim tA() As String
+        If XMLTag = "" Then XMLTag = "View2D"
+        If Entities Is Nothing Then
+            myNEnts = EntTypes.RebarCalls
+            ReDim Entities(myNEnts)
+        End If
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "ViewCaption" : Caption.ReadFromXML(inFile, "/ViewCaption")
+                Case "UnitsType" : UnitsType = inFile.ValString
+                Case "BasicTextH" : BasicTextH = inFile.ValDouble
+                Case "BasicSymbH" : BasicSymbH = inFile.ValDouble
+                Case "BasicLineTh" : BasicLineTh = inFile.ValDouble
+                Case "ScaleX" : ScaleX = inFile.ValDouble
+                Case "ScaleY" : ScaleY = inFile.ValDouble
+                Case "ObjectType" : ObjType = inFile.ValString
+                Case "ObjMatType" : ObjMatType = inFile.ValInteger
+                Case "ViewType" : ViewType = inFile.ValString
+                Case "BaseViewID" : BaseViewID = inFile.ValString
+                Case "MembTag" : MembTag = inFile.ValString
+                Case "Edited" : Edited = inFile.ValBool
+                Case "Bounds2DPrev" : BoundsPrev = ReadBoundsAttributes(inFile)
+                Case "Bounds2D" : Bounds = ReadBoundsAttributes(inFile)
+                Case "Outline"
+                    tA = inFile.AttributesPairString(",")
+                    Outline.X1 = cXMLFile.FindDblAttrFromPairList(tA, "X1", 0)
+                    Outline.Y1 = cXMLFile.FindDblAttrFromPairList(tA, "Y1", 0)
+                    Outline.Width = cXMLFile.FindDblAttrFromPairList(tA, "W", 0)
+                    Outline.Height = cXMLFile.FindDblAttrFromPairList(tA, "H", 0)
+                Case "GridSystems2D" : GridSystems.ReadFromXML(inFile, "/GridSystems2D")
+                Case "Points2D" : Points.ReadFromXML(inFile, "/Points2D")
+                Case "Lines2D" : Lines.ReadFromXML(inFile, "/Lines2D")
+                Case "Polygons2D" : Areas.ReadFromXML(inFile, "/Polygons2D")
+                Case "Polylines2D" : Plines.ReadFromXML(inFile, "/Polylines2D")
+                Case "Annotations2D" : Annotations.ReadFromXML(inFile, "/Annotations2D")
+                Case "DimLines2D" : DimLines.ReadFromXML(inFile, "/DimLines2D")
+                Case "RebarCalls" : RebarCalls.ReadFromXML(inFile, "/RebarCalls")
+                Case "TextTables" : Tables.ReadFromXML(inFile, "/TextTables")
+                Case inEndTag, "/" & XMLTag
+                    Exit Do
+            End Select
+        Loop
+        If DrawObjectMode = GraphicObjectsDrawModes.OutlineOnly Then DrawObjectMode = GraphicObjectsDrawModes.AllObjects
+        Call UpdateEntitiesList()
+        Return True
     End Function
 
 
