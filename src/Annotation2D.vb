@@ -395,6 +395,48 @@ Public Structure sSectionCut2D
         End With
     End Function
 
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, after the opening tag has been read. Fields WriteToXML
+    ''' leaves out get their defaults (scale 1, not flipped, depth 0), and the cut is alive.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+        Dim tA() As String
+        If XMLTag = "" Then XMLTag = "SectionCut2D"
+        ScaleX = 1.0#
+        ScaleY = 1.0#
+        Flipped = False
+        ViewDepth = 0.0#
+        Alive = True
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Caption" : Caption = inFile.ValString
+                Case "IDName" : IDName = inFile.ValString
+                Case "BaseViewID" : BaseViewID = inFile.ValString
+                Case "DispTag" : DispTag = inFile.ValString
+                Case "MembTag" : MembTag = inFile.ValString
+                Case "RefTag" : RefTag = inFile.ValString
+                Case "Tag" : Tag = inFile.ValString
+                Case "ScaleX" : ScaleX = inFile.ValDouble
+                Case "ScaleY" : ScaleY = inFile.ValDouble
+                Case "Flipped" : Flipped = CBool(inFile.ValString.Trim)
+                Case "ViewDepth" : ViewDepth = inFile.ValDouble
+                Case "StartSymb" : StartSymb = CType([Enum].Parse(GetType(SectionMarkTypes), inFile.ValString), SectionMarkTypes)
+                Case "EndSymb" : EndSymb = CType([Enum].Parse(GetType(SectionMarkTypes), inFile.ValString), SectionMarkTypes)
+                Case "CLine"
+                    tA = inFile.AttributesPairString(",")
+                    CLine.Pt1.X = cXMLFile.FindDblAttrFromPairList(tA, "X1", 0)
+                    CLine.Pt1.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y1", 0)
+                    CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(tA, "X2", 0)
+                    CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y2", 0)
+                    CLine.Alive = True
+                Case inEndTag, "/" & XMLTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
     Public Property TextProperties() As sTextProperties Implements iGraphicEntity2D.TextProperties
         Get
             Return TextProps

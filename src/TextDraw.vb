@@ -17,7 +17,7 @@ Public Structure sTextTables
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''  Count()                     '''''''''''''''''''
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Function Count() As Integer
+  Public Function Count() As Integer Implements iGraphicEntities2D.Count
     ' The upper bound is the count because slot 0 is unused. A missing array is created with only
     ' slot 0, so loops from 1 see an empty set.
     If Me.Tables IsNot Nothing Then
@@ -40,7 +40,7 @@ Public Structure sTextTables
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''  Draw2D                     '''''''''''''''''''
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+  Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
     Dim i As Integer
     For i = 1 To Me.Count
       If Me.Tables(i).Alive Then
@@ -123,7 +123,7 @@ Public Structure sTextTables
   End Sub
 
 
-  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntities2D.Rotate
   End Sub
 
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
@@ -141,7 +141,7 @@ Public Structure sTextTables
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''  ScaleToFitInRectangle
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean)
+  Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
     Dim i As Integer
     For i = 1 To Count()
       If Me.Tables(i).Alive Then Call Me.Tables(i).ScaleToFitInRectangle(inRect, inKeepAspect)
@@ -152,13 +152,13 @@ Public Structure sTextTables
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''  SetItemDrawProperties
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties)
+  Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
   End Sub
 
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''  UpdateBounds                 '''''''''''''''''''
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+  Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
     Dim i, n As Integer
     n = Me.Count
     For i = 1 To n
@@ -250,7 +250,7 @@ Public Structure sTextTables
   ''''''''''''''''''''''''''''''''''  '''''''''''''''''''
   '''''    WriteToXML                  '''''''''''''''''''
   ''''''''''''''''''''''''''''''''' '''''''''''''''''''
-  Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+  Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
     Dim i, n As Integer
     n = Me.Count
     If n > 0 Then
@@ -532,7 +532,7 @@ Public Structure sGridLine2D
 
   End Function
 
-  Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+  Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
     ' Only Cord moves, along the axis the line is positioned on. StartPt, EndPt and CLine are not
     ' changed.
     If Me.Direction = GridLineDirections.X Then
@@ -551,7 +551,7 @@ Public Structure sGridLine2D
 
   End Sub
 
-  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double)
+  Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
 
   End Sub
 
@@ -562,10 +562,10 @@ Public Structure sGridLine2D
   Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntity2D.ScaleToFitInRectangle
 
   End Sub
-  Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+  Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
   End Function
 
-  Public Function SelectInRectangle(ByVal inRect As sRectangle2D) As Boolean
+  Public Function SelectInRectangle(ByVal inRect As sRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
   End Function
 
   Public Property TextProperties() As sTextProperties Implements iGraphicEntity2D.TextProperties
@@ -657,6 +657,45 @@ Public Structure sGridLine2D
     End With
   End Function
 
+  ''' <summary>
+  ''' Reads back what WriteToXML writes, after the opening tag has been read. A grid line read
+  ''' from a file is alive.
+  ''' </summary>
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+    Dim tA() As String
+    Me.Alive = True
+    Do While Not inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "IDName" : Me.IDName = inFile.ValString
+        Case "Caption" : Me.Caption = inFile.ValString
+        Case "Direction" : Me.Direction = CType([Enum].Parse(GetType(GridLineDirections), inFile.ValString), GridLineDirections)
+        Case "Cord" : Me.Cord = inFile.ValDouble
+        Case "BubbleSize" : Me.BubbleSize = inFile.ValDouble
+        Case "BubbleLoc" : Me.BubbleLoc = CType([Enum].Parse(GetType(GridBubleLocations), inFile.ValString), GridBubleLocations)
+        Case "GridType" : Me.GridType = CType([Enum].Parse(GetType(GridLineTypes), inFile.ValString), GridLineTypes)
+        Case "StartPt"
+          tA = inFile.AttributesPairString(",")
+          Me.StartPt.X = cXMLFile.FindDblAttrFromPairList(tA, "X", 0)
+          Me.StartPt.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y", 0)
+        Case "EndPt"
+          tA = inFile.AttributesPairString(",")
+          Me.EndPt.X = cXMLFile.FindDblAttrFromPairList(tA, "X", 0)
+          Me.EndPt.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y", 0)
+        Case "CLine" : Me.CLine.XMLTag = "CLine" : Call Me.CLine.ReadFromXML(inFile, "/CLine")
+        Case "CLLocal" : Me.CLLocal.XMLTag = "CLLocal" : Call Me.CLLocal.ReadFromXML(inFile, "/CLLocal")
+        Case "CLGlobal" : Me.CLGlobal.XMLTag = "CLGlobal" : Call Me.CLGlobal.ReadFromXML(inFile, "/CLGlobal")
+        Case "Snap" : Me.Snap = inFile.ValBool
+        Case "Glue" : Me.Glue = inFile.ValBool
+        Case "Selctable" : Me.Selctable = inFile.ValBool
+        Case "Deletable" : Me.Deletable = inFile.ValBool
+        Case inEndTag, "/GridLine2D"
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function
+
   Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 
   End Sub
@@ -701,7 +740,7 @@ Public Structure sGridLine2D
       Me.Tag = Value
     End Set
   End Property
-  Public Property Edited() As Boolean
+  Public Property Edited() As Boolean Implements iGraphicEntity2D.Edited
     Get
     End Get
     Set(ByVal Value As Boolean)

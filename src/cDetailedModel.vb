@@ -559,6 +559,7 @@ Public Class cDetailedModel
 
                 Case "DetSubModelBeamsHRS"
                     Dim tSubModel As New cDetSubModelBeamsHRS()
+                    tSubModel.ReadFromXML(inFile, inFile.TagTextEnd)
                     SubModel(tSubModel.ModelType) = tSubModel
 
                 Case "DetSubModelColumnsHRS"

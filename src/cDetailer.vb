@@ -1627,7 +1627,7 @@ Public Class cDetailer
         For i = 0 To UBound(ObjectViewList)
             If ObjectViewList(i).Alive Then
                 count += 1
-                tVO(count) = ObjectViewList(i)
+                tVO.Item(count) = ObjectViewList(i)
             End If
         Next
 

@@ -58,10 +58,13 @@ Public Class cGrEntLine : Inherits cGraphicEntity
         Initialize()
     End Sub
 
-    Public ReadOnly Property Line As sLine2D
+    Public Property Line As sLine2D
         Get
             Return myLines(1)
         End Get
+        Set(ByVal value As sLine2D)
+            myLin = value
+        End Set
     End Property
 
     ''' <summary>

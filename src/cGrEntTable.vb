@@ -201,7 +201,7 @@ Partial Public Class cGrEntTable
     '********************************* Cell
     Public Property Cell(ByVal inRow As Integer, ByVal inCol As Integer) As String
         Get
-            Cell = myTable.Text(inRow, inCol).Text
+            Cell = myTable.CellText(inRow, inCol)
         End Get
         Set(ByVal Value As String)
             Call Me.SetCellText(inRow, inCol, Value)
@@ -209,8 +209,8 @@ Partial Public Class cGrEntTable
     End Property
     '********************************* SetCellText
     Public Sub SetCellText(ByVal inRow As Integer, ByVal inCol As Integer, ByVal inText As String)
-        ' AllCaps follows the table setting, as in CellFormat.
-        myTable.Text(inRow, inCol).Text = inText
+        ' The table grows to hold the cell. AllCaps follows the table setting, as in CellFormat.
+        myTable.CellText(inRow, inCol) = inText
         myTable.Text(inRow, inCol).Fmt.AllCaps = Me.myAllCap
     End Sub
     '********************************* CellText
@@ -493,6 +493,13 @@ Partial Public Class cGrEntTable
         GetRectFromTableCells.Y1 = Me.myRowY(inR2)
         GetRectFromTableCells.Height = Math.Abs(Me.myRowY(inR1) - Me.myRowY(inR2))
     End Function
+    '******************************** UpdateBounds
+    Public Overrides Sub UpdateBounds(ByRef inBound As sBounds2D, Optional ByVal ReCompute As Boolean = True)
+        ' The table is placed by the entity's transforms, as in Draw2D.
+        myTable.TransGlobal = Me.TransformsGlobal
+        myTable.TransLocal = Me.TransformsLocal
+        Call myTable.UpdateBounds(inBound)
+    End Sub
     '**************************** SelectInRectangle APP DEFINED
     Public Overrides Function SelectInRectangle(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As Boolean
     End Function

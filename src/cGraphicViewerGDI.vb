@@ -219,10 +219,6 @@ Partial Public Class cGraphicViewerGDI
       AddCursor(GrCursorTypes.ZoomWin, "ZoomWindow")
       myZoomCur = myCursors(GrCursorTypes.ZoomWin)
       myPaperGrid = New cPaperGrid
-      myPaperGrid.DivX = 1
-      myPaperGrid.DivY = 1
-      myPaperGrid.NDivX = 1
-      myPaperGrid.NDivY = 1
       myMouseTrack.Clear()
       myTB = New TextBox
       myTB.Visible = False

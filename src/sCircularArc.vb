@@ -429,7 +429,7 @@ Public Structure sCircularArc
     Public Function SelectInRectangle(ByVal inRect As sRectangle2D) As Boolean Implements iGraphicEntity2D.SelectInRectangle
 
     End Function
-    Public Property Tag() As String Implements CSINAControls.iGraphicEntity2D.Tag
+    Public Property Tag() As String Implements iGraphicEntity2D.Tag
 
         Get
 

@@ -328,7 +328,7 @@ Partial Public Structure sCurveSegment
         Return True
     End Function
 
-    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
+    Public Overloads Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         With inFile
             'Write the data for the region
             .WriteNodeStart(inTag, inTabs)

@@ -666,7 +666,7 @@ Public Structure sLineDotCalls
     ' outputs   : -none-
     '---------------------------------------------------------------------------------------
     '
-    Public Sub AssignDispTag(ByVal inTag As String)
+    Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
         '
 
         ' NOT IMPLEMENTED
@@ -713,9 +713,16 @@ Public Structure sLineDotCalls
 
 
     ''' <summary>
+    ''' Returns a copy, so changes made to it do not reach Items.
+    ''' </summary>
+    Public Function Item(ByVal Index As Integer) As sLineDotCall
+        Return Me(Index)
+    End Function
+
+    ''' <summary>
     ''' Returns a boxed copy, so changes made through the interface do not reach Items.
     ''' </summary>
-    Public Function Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.item
+    Private Function iGraphicEntities2D_Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.item
         Return Me(Index)
     End Function
 

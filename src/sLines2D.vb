@@ -1156,7 +1156,7 @@ ExitFunction:
     ''' <remarks>
     ''' This call ensures all the lines should be placed inside the window
     ''' </remarks>
-    Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
         Dim I As Integer
         For I = 1 To Me.Count
             ' inBound is ByRef, and each line updates the caller's bounds in turn.
@@ -1165,25 +1165,25 @@ ExitFunction:
     End Sub
     ''' <summary>Rotates each line by the given angle</summary>
     ''' <param name="inAngle">in degrees</param>
-    Sub Rotate(ByVal inAngle As Double)
+    Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
         Dim I As Integer
         For I = 1 To Me.Count
             Me.Lines(I).Rotate(inAngle)
         Next
     End Sub
-    Sub Rotate(ByVal inCx As Double, ByVal inCy As Double)
+    Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iGraphicEntities2D.Rotate
         Dim I As Integer
         For I = 1 To Me.Count
             Me.Lines(I).Rotate(inCx, inCy)
         Next
     End Sub
-    Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+    Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
         Dim I As Integer
         For I = 1 To Me.Count
             Me.Lines(I).Move(inDx, inDy)
         Next
     End Sub
-    Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+    Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
         Dim I As Integer
         For I = 1 To Me.Count
             Me.Lines(I).Scale(inDx, inDy)
@@ -1298,7 +1298,7 @@ ExitFunction:
             Me.Lines(I).DrawProps = inVal
         Next
     End Sub
-    Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
         Dim I As Integer
         For I = 1 To Me.Count
             ' Dead lines are skipped when drawing, as in WriteToGraphicFile.
@@ -1307,7 +1307,7 @@ ExitFunction:
             End If
         Next
     End Function
-    Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+    Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
         With inFile
             If Me.XMLTag = "" Then
                 ' An empty XMLTag is set to "Lines2D" on this instance before writing.
@@ -1327,7 +1327,7 @@ ExitFunction:
             .WriteNodeEnd(XMLTag, inTabs)
         End With
     End Function
-    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
         Dim aTxt As String
         Dim aInd As Integer
         Dim aTot As Integer
@@ -1359,6 +1359,122 @@ ExitFunction:
                 End Select
             Loop
         End With
+    End Function
+
+    ''' <summary>
+    ''' The same as the default property Line, under the name some callers use.
+    ''' </summary>
+    Property Coordinates(ByVal Index As Integer) As sLine2D
+        Get
+            Return Line(Index)
+        End Get
+        Set(ByVal Value As sLine2D)
+            Line(Index) = Value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' Replaces the lines with a grid over the rectangle from (0, 0) to (inW, inH): lines across X
+    ''' every inSx and across Y every inSy, the far edges included. A spacing of 0 or less gives
+    ''' only the edges of that direction.
+    ''' </summary>
+    Sub MakeGridLines(ByVal inW As Double, ByVal inH As Double, ByVal inSx As Double, ByVal inSy As Double)
+        Me.Lines = New sLine2D(0) {}
+        For Each aX As Double In GridOrdinates(inW, inSx)
+            Me.Add(New sLine2D(aX, 0, aX, inH))
+        Next
+        For Each aY As Double In GridOrdinates(inH, inSy)
+            Me.Add(New sLine2D(0, aY, inW, aY))
+        Next
+    End Sub
+
+    Private Shared Function GridOrdinates(ByVal inLen As Double, ByVal inStep As Double) As List(Of Double)
+        Dim aOrds As New List(Of Double)
+        aOrds.Add(0)
+        If inStep > 0 Then
+            Dim aN As Integer = CInt(Math.Floor(inLen / inStep + 0.000001))
+            For I As Integer = 1 To aN
+                If I * inStep < inLen - cApp.Tol.PointMerge Then aOrds.Add(I * inStep)
+            Next
+        End If
+        If inLen > cApp.Tol.PointMerge Then aOrds.Add(inLen)
+        Return aOrds
+    End Function
+
+    ''' <summary>
+    ''' Chains the lines that meet end to end into polylines. Each chain starts from the first line
+    ''' not yet used and grows at both ends (the lines are turned round in place as needed), and
+    ''' takes the draw properties and tags of that first line. The Check flags are handed on to the
+    ''' chain search.
+    ''' </summary>
+    Function GetPolylinePaths(Optional ByVal CheckTag As Boolean = True, Optional ByVal CheckHidden As Boolean = True, Optional ByVal CheckDispTag As Boolean = True) As sPolyLines2D
+        Dim aTot As Integer = Me.Count
+        Dim aJoined(aTot) As Boolean
+        Dim aPls As New sPolyLines2D(0)
+        Dim I As Integer
+        For I = 1 To aTot
+            If Not aJoined(I) Then
+                aJoined(I) = True
+                Dim aList As String = Str$(I)
+                FindContLineOnRight(aList, I, aJoined, CheckTag, CheckHidden, CheckDispTag)
+                FindContLineOnLeft(aList, I, aJoined, CheckTag, CheckHidden, CheckDispTag)
+                Dim aIds() As Integer = ParseListToArray(aList)
+                Dim aPl As New sPolyLine2D(0)
+                aPl.Points.Add(Me.Lines(aIds(1)).Pt1)
+                For J As Integer = 1 To aIds.GetUpperBound(0)
+                    aPl.Points.Add(Me.Lines(aIds(J)).Pt2)
+                Next
+                aPl.DrawProps = Me.Lines(I).DrawProps
+                aPl.DispTag = Me.Lines(I).DispTag
+                aPl.Tag = Me.Lines(I).Tag
+                aPl.LevelZ = Me.Lines(I).LevelZ
+                aPls.Add(aPl)
+            End If
+        Next
+        Return aPls
+    End Function
+
+    ''' <summary>
+    ''' Traces closed outlines along lines that run head to tail (Pt2 of one on Pt1 of the next),
+    ''' taking the sharpest turn where several meet, and returns each loop as a closed polygon, at
+    ''' most inMaxPaths of them. Chains that do not close are left out.
+    ''' </summary>
+    Function GetClosedPathsNov2008(ByVal inMaxPaths As Integer) As sPolygons2D
+        Dim aTot As Integer = Me.Count
+        Dim aJoined(aTot) As Boolean
+        Dim aPgs As New sPolygons2D(0)
+        Dim I As Integer
+        For I = 1 To aTot
+            If aPgs.Count >= inMaxPaths Then Exit For
+            If aJoined(I) Then Continue For
+            aJoined(I) = True
+            Dim aList As String = Str$(I)
+            Dim aWalked As Integer = 0
+            FindPathLineOnRightNov2008(aList, I, aJoined, aWalked, True, True, True)
+            Dim aParts() As String = aList.Split("|"c)
+            Dim aIds(aParts.GetUpperBound(0)) As Integer
+            For J As Integer = 0 To aParts.GetUpperBound(0)
+                aIds(J) = CInt(aParts(J).Trim)
+            Next
+            ' The loop closes where the last line ends on the start of a line of the chain.
+            Dim aLast As sPoint2D = Me.Lines(aIds(aIds.GetUpperBound(0))).Pt2
+            Dim aFrom As Integer = -1
+            For J As Integer = 0 To aIds.GetUpperBound(0)
+                If Me.Lines(aIds(J)).Pt1.CheckOnPoint(aLast) Then aFrom = J : Exit For
+            Next
+            If aFrom >= 0 AndAlso aIds.GetUpperBound(0) - aFrom >= 2 Then
+                Dim aPg As New sPolygon2D(0)
+                For J As Integer = aFrom To aIds.GetUpperBound(0)
+                    aPg.Points.Add(Me.Lines(aIds(J)).Pt1)
+                Next
+                aPg.ClosePolygon()
+                aPg.DrawProps = Me.Lines(aIds(aFrom)).DrawProps
+                aPg.DispTag = Me.Lines(aIds(aFrom)).DispTag
+                aPg.LevelZ = Me.Lines(aIds(aFrom)).LevelZ
+                aPgs.Add(aPg)
+            End If
+        Next
+        Return aPgs
     End Function
 
 #Region "Interface Procedures"
@@ -1455,7 +1571,7 @@ ExitFunction:
     Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D) Implements iGraphicEntities2D.SetItem
         Me(Index) = inVal
     End Sub
-    Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+    Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.CopyCurrentToPrevious
     End Sub
     Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
 

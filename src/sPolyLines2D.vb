@@ -238,32 +238,32 @@ skipPl2:
         Call tPts.RemoveDuplicates()
         Return tPts
     End Function
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
         Dim i As Integer, iCount As Integer
         iCount = Me.Count()
         For i = 1 To iCount
             PLines(i).UpdateBounds(inBound)
         Next i
     End Sub
-    Public Sub Rotate(ByVal inAngle As Double) Implements iTransform2D.Rotate
+    Public Sub Rotate(ByVal inAngle As Double) Implements iTransform2D.Rotate, iGraphicEntities2D.Rotate
         Dim i As Integer
         For i = 1 To Me.Count
             PLines(i).Rotate(inAngle)
         Next i
     End Sub
-    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iTransform2D.Rotate
+    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iTransform2D.Rotate, iGraphicEntities2D.Rotate
         Dim i As Integer
         For i = 1 To Me.Count
             PLines(i).Rotate(inCx, inCy)
         Next i
     End Sub
-    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iTransform2D.Move
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iTransform2D.Move, iGraphicEntities2D.Move
         Dim i As Integer
         For i = 1 To Me.Count
             PLines(i).Move(inDx, inDy)
         Next i
     End Sub
-    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iTransform2D.Scale
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iTransform2D.Scale, iGraphicEntities2D.Scale
         Dim i As Integer
         For i = 1 To Me.Count
             PLines(i).Scale(inDx, inDy)
@@ -281,7 +281,7 @@ skipPl2:
             PLines(i).MirrorAboutY()
         Next i
     End Sub
-    Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iDrawable2D.Draw2D
+    Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iDrawable2D.Draw2D, iGraphicEntities2D.Draw2D
         Dim iCount As Integer, i As Integer
 
         iCount = Me.Count()
@@ -293,7 +293,7 @@ skipPl2:
 skipPl:
         Next i
     End Function
-    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iPersistence.WriteToXML
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iPersistence.WriteToXML, iGraphicEntities2D.WriteToXML
         Dim cnt As Integer
         Dim i As Integer
         If XMLTag = "" Then XMLTag = "Polylines2D"
@@ -311,7 +311,7 @@ skipPl:
             .WriteNodeEnd(XMLTag, inTabs)
         End With
     End Function
-    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iPersistence.ReadFromXML
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iPersistence.ReadFromXML, iGraphicEntities2D.ReadFromXML
         Dim iCount As Integer, i As Integer
         Do While inFile.EOF = False
             inFile.ReadNextLine()
@@ -352,18 +352,18 @@ skipPl:
         Return Me.Pline(Index)
     End Function
 
-    Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean)
+    Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
 
     End Sub
 
-    Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties)
+    Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
         Me.PLines(Index).DrawProps = inProps
     End Sub
 
-    Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse
+    Function ReadFromGraphicFile(ByVal inGRF As cGraphicFileReader) As FunctionResponse Implements iGraphicEntities2D.ReadFromGraphicFile
     End Function
 
-    Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse
+    Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntities2D.WriteToGraphicFile
         Dim i As Integer, iCount As Integer
         iCount = Me.Count()
         For i = 1 To iCount
@@ -373,7 +373,7 @@ skipPL:
         Next i
     End Function
 
-    Function RemoveInvalid() As FunctionResponse Implements iGraphicEntities2D.RemoveInvalid
+    Function RemoveInvalid() As FunctionResponse
         Dim iCount As Integer, i As Integer
 
         iCount = Me.Count()
@@ -390,7 +390,7 @@ skipPL:
 
     End Sub
 
-    Sub AssignDispTag(ByVal inTag As String)
+    Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
         Dim iCount As Integer, i As Integer
 
         iCount = Me.Count
@@ -399,11 +399,11 @@ skipPL:
         Next i
     End Sub
 
-    Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes)
+    Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
 
     End Sub
 
-    Sub Clip(ByVal inPg As sPolygon2D, ByVal inRetain As ClipReturnTypes)
+    Sub Clip(ByVal inPg As sPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
         'assumes inPg is a rectangle
         Dim tBnds As New sBounds2D(0)
         inPg.UpdateBounds(tBnds)
@@ -418,11 +418,11 @@ skipPL:
         Next i
     End Sub
 
-    Sub Clip(ByVal inRect As sRectangle2D, ByVal inRetain As ClipReturnTypes)
+    Sub Clip(ByVal inRect As sRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntities2D.Clip
 
     End Sub
 
-    Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iTransform2D.FlipAboutAxis
+    Sub FlipAboutAxis(ByVal inAxis As FlipAxisTypes, ByVal inFlipAsGroup As Boolean) Implements iTransform2D.FlipAboutAxis, iGraphicEntities2D.FlipAboutAxis
         'flip plines individually but parent container will use the value as the group
         Dim i As Integer, iCount As Integer
         iCount = Me.Count
@@ -430,7 +430,7 @@ skipPL:
             PLines(i).FlipAboutAxis(inAxis)
         Next i
     End Sub
-    Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iTransform2D.FlipAboutLine
+    Sub FlipAboutLine(ByVal inLine As sLine2D, ByVal inFlipAsGroup As Boolean) Implements iTransform2D.FlipAboutLine, iGraphicEntities2D.FlipAboutLine
         Dim i As Integer, iCount As Integer
         iCount = Me.Count
         For i = 1 To iCount
@@ -438,7 +438,7 @@ skipPL:
         Next i
     End Sub
 
-    Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D)
+    Sub SetItem(ByVal Index As Integer, ByVal inVal As iGraphicEntity2D) Implements iGraphicEntities2D.SetItem
         ' Goes through the default property, so an index past Count grows the collection.
         Pline(Index) = inVal
     End Sub
@@ -447,7 +447,7 @@ skipPL:
 
     End Sub
 
-    Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead)
+    Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
 
     End Sub
 End Structure

@@ -89,7 +89,7 @@ Public Structure sPolygons2D
             Polygons(M).DrawProps = inProps
         Next M
     End Sub
-    Public Sub UpdateBounds(ByRef inBound As sBounds2D)
+    Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntities2D.UpdateBounds
         For M As Integer = 1 To Count()
             Polygons(M).UpdateBounds(inBound)
         Next M
@@ -1504,13 +1504,13 @@ Public Structure sPolygons2D
     ''' <summary>
     ''' Rotates by the given cosine and sine
     ''' </summary>
-    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double)
+    Public Sub Rotate(ByVal inCx As Double, ByVal inCy As Double) Implements iGraphicEntities2D.Rotate
         'Rotates and normolas its self for now
         For I As Integer = 1 To Count()
             Polygons(I).Rotate(inCx, inCy)
         Next I
     End Sub
-    Public Sub Rotate(ByVal inAngle As Double)
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntities2D.Rotate
         Dim inCx As Double
         Dim inCy As Double
         'Rotates and normolas its self for now
@@ -1521,20 +1521,20 @@ Public Structure sPolygons2D
             Polygons(I).Rotate(inCx, inCy)
         Next I
     End Sub
-    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Move
         'Moves by dx & dy
         For I As Integer = 1 To Count()
             Polygons(I).Move(inDx, inDy)
         Next I
     End Sub
-    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.Scale
         'Scales by dx & dy
         For I As Integer = 1 To Count()
             Polygons(I).Scale(inDx, inDy)
         Next I
     End Sub
     Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics,
-                           ByVal inViewer As cGraphicViewerGDI) As Boolean
+                           ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntities2D.Draw2D
         For I As Integer = 1 To Count()
             ' Dead polygons are skipped here, as in the XML and graphic file output.
             If Polygons(I).Alive Then Polygons(I).Draw2D(inPaper, inViewer)
@@ -1546,7 +1546,7 @@ Public Structure sPolygons2D
         Next i
     End Sub
     Public Function WriteToXML(ByRef inFile As cXMLFile,
-                               ByVal inTabs As Integer) As Boolean
+                               ByVal inTabs As Integer) As Boolean Implements iGraphicEntities2D.WriteToXML
         Dim aCount As Integer
         '********************************************************
         'This Subroutine Writes The Section To A File
@@ -1568,7 +1568,7 @@ Public Structure sPolygons2D
         End With
     End Function
     Public Function ReadFromXML(ByRef inFile As cXMLFile,
-                                ByVal inEndTag As String) As Boolean
+                                ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
         Dim M As Integer
         Dim aCount As Integer
 
@@ -1643,7 +1643,7 @@ Public Structure sPolygons2D
         'Purge
         Purge()
     End Function
-    Public Function RemoveInvalid() As FunctionResponse Implements iGraphicEntities2D.RemoveInvalid
+    Public Function RemoveInvalid() As FunctionResponse
         Dim I As Integer
         Dim aCount As Integer
         Dim aRmvd As Integer

@@ -71,7 +71,7 @@ Public Structure sRebarExtentRib
     Public Function GetCalloutInPlan(ByVal inCallX As Double, _
                             ByVal inBarY As Double, ByVal inDy As Double, _
                             ByVal inLocation As SurfaceLocations, _
-                            ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall
+                            ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
         Dim i As Integer
         Dim aAng As Double
         Dim vIDs As String
@@ -123,7 +123,7 @@ Public Structure sRebarExtentRib
                                 ByVal inVDepth As Double, _
                                 ByVal inCallX As Double, _
                                 ByVal inDx As Double, _
-                                ByVal inDy As Double) As sLineDotCall
+                                ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
         Dim vCallOut As sCallOut2D
         Dim vPline As sPoints2D
         Dim rDotCall As sLineDotCall
@@ -317,10 +317,10 @@ Public Structure sRebarExtentRib
 
     End Sub
 
-    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean
+    Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iRebarExtent.SelectAtPoint
     End Function
 
-    Public Function ReadFromXML(ByRef inFile As SelteVo.cXMLFile, ByVal inEndTag As String) As Boolean
+    Public Function ReadFromXML(ByRef inFile As SelteVo.cXMLFile, ByVal inEndTag As String) As Boolean Implements iRebarExtent.ReadFromXML
 
         ' Option Compare Text makes these tag matches case-insensitive. Unlisted tags are
         ' skipped, and reading stops at EOF, at inEndTag or at the closing XMLTag.
@@ -349,7 +349,7 @@ Public Structure sRebarExtentRib
 
     End Function
 
-    Public Function WriteToXML(ByRef inFile As SelteVo.cXMLFile, ByVal inTabs As Integer) As Boolean
+    Public Function WriteToXML(ByRef inFile As SelteVo.cXMLFile, ByVal inTabs As Integer) As Boolean Implements iRebarExtent.WriteToXML
         ' An empty tag is replaced and stored, so later reads look for "/RebarExtentSingle" as
         ' the closing tag.
         If XMLTag = "" Then XMLTag = "RebarExtentSingle"

@@ -60,6 +60,31 @@ Public Structure sRebarExtentStrip
   End Function
 
 
+  ''' <summary>
+  ''' Bars inNumbBars of inRebar across the strip from -inYLeft to +inYRight of inCLine, running
+  ''' from inX1 to inX2 measured from inCLine.Pt1.X. inCallX and inBarY place the callout as
+  ''' fractions of the bar length and of the strip width; inBarDy keeps its leader inside the width.
+  ''' Bar 2 (Rebar2, Bar2X1, Bar2X2) is set by the caller when the bars are split.
+  ''' </summary>
+  Public Sub New(ByVal inIDName As String, ByVal inRebar As sRebarShape, ByVal inNumbBars As Integer, _
+                 ByVal inCLine As sLine2D, ByVal inYLeft As Double, ByVal inYRight As Double, _
+                 ByVal inX1 As Double, ByVal inX2 As Double, _
+                 ByVal inCallX As Double, ByVal inBarY As Double, ByVal inBarDy As Double)
+    myIDName = inIDName
+    myAlive = True
+    Rebar1 = inRebar
+    NumbBarsTot = inNumbBars
+    CLine.Pt1 = New sPoint3D(inCLine.Pt1.X, inCLine.Pt1.Y, inCLine.LevelZ)
+    CLine.Pt2 = New sPoint3D(inCLine.Pt2.X, inCLine.Pt2.Y, inCLine.LevelZ)
+    YLeft = inYLeft
+    YRight = inYRight
+    Bar1X1 = inX1
+    Bar1X2 = inX2
+    CallX = inCallX
+    BarY = inBarY
+    BarDy = inBarDy
+  End Sub
+
   Public Property ExtType() As String Implements iRebarExtent.ExtType
     Get
       ' A blank type reads as the default, and the default is stored so later reads return it.
@@ -272,6 +297,100 @@ Public Structure sRebarExtentStrip
     GetCalloutInSection = New sLineDotCall(lCall, lPolys)
   End Function
 
+  ''' <summary>
+  ''' The plan callout: bar 1 (and bar 2, 4 units above it, when the bars are split) drawn at the
+  ''' callout's BarY across the strip, with an extent line across the strip width at CallX carrying
+  ''' the bar call. Arguments below zero keep the stored CallX, BarY and BarDy. The result lies in
+  ''' the frame of CLine: the local points are moved by CLine.Pt1.
+  ''' </summary>
+  Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, _
+                                   ByVal inLocation As SurfaceLocations, ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
+    If inCallX >= 0 Then CallX = inCallX
+    If inBarY >= 0 Then BarY = inBarY
+    If inDy >= 0 Then BarDy = inDy
+
+    Dim lPt As sPoint2D = GetCallOutPlanLocationLocal()
+    Dim lText As String
+    Dim lN1 As Integer = NumbBars1()
+    Dim lN2 As Integer = NumbBars2()
+    Dim lHasBar2 As Boolean = (lN2 > 0 And Bar2X2 > Bar2X1)
+    If lHasBar2 Then
+      lText = cAppDet.GenerateRebarCall(Rebar1.Mark, Rebar1.Desig, lN1, Rebar2.Mark, Rebar2.Desig, lN2, _
+                                        Spacing(), inLocation, inLayerID, Rebar1.PlaceCode, Rebar2.PlaceCode)
+    Else
+      lText = cAppDet.GenerateRebarCall(Rebar1.Mark, Rebar1.Desig, NumbBarsTot, Spacing(), _
+                                        inLocation, inLayerID, Rebar1.PlaceCode)
+    End If
+
+    ' The extent runs across the strip width, kept BarDy inside each side.
+    Dim lCall As New sCallOut2D(lText)
+    lCall.COType = CallOutTypes.Extents
+    lCall.Points = New sPoints2D(2)
+    lCall.Points.Points(1) = New sPoint2D(lPt.X, YLeft - BarDy)
+    lCall.Points.Points(2) = New sPoint2D(lPt.X, -YRight + BarDy)
+    lCall.PtsPrev = lCall.Points.Duplicate
+    lCall.PlaceText()
+
+    Dim lPlines As New sPolyLines2D(0)
+    lPlines.Add(New sPolyLine2D(New sLine2D(Bar1X1, lPt.Y, Bar1X2, lPt.Y)))
+    If lHasBar2 Then
+      lPlines.Add(New sPolyLine2D(New sLine2D(Bar2X1, lPt.Y + 4, Bar2X2, lPt.Y + 4)))
+    End If
+
+    Dim lDotCall As New sLineDotCall(lCall, lPlines)
+    lDotCall.Move(CLine.Pt1.X, CLine.Pt1.Y)
+    Return lDotCall
+  End Function
+
+  ''' <summary>
+  ''' Every bar of the strip as a plan line in the frame of the quad: bars sit at equal spacing
+  ''' across the width, with the bar-2 bars spread evenly among them. Ends that reach a quad edge
+  ''' follow that edge at the bar's Y. Hidden or empty strips give no lines.
+  ''' </summary>
+  Public Function GenerateAllBarsAsLines(ByVal inQuad As sDetailTrapezoid) As sRebarShapeClines
+    Dim lLines As New sRebarShapeClines(0)
+    If HideInExtents Or NumbBarsTot <= 0 Then Return lLines
+
+    Dim lBound As sBounds2D = inQuad.Bounds
+    Dim lX0 As Double = CLine.Pt1.X
+    Dim lY0 As Double = CLine.Pt1.Y
+    Dim lSp As Double = Spacing()
+    Dim lN2 As Integer = NumbBars2()
+    If Not (Bar2X2 > Bar2X1) Then lN2 = 0
+    Dim lIsBar2 As Boolean
+    Dim lX1, lX2, lY, lEdge As Double
+    Dim lShape As sRebarShape
+    For lp As Integer = 1 To NumbBarsTot
+      lY = lY0 - YLeft + lSp * (lp - 0.5)
+      ' Bar lp belongs to bar 2 when the running share of bar-2 bars steps up at it.
+      lIsBar2 = (lN2 > 0) AndAlso (Math.Floor(lp * lN2 / NumbBarsTot) > Math.Floor((lp - 1) * lN2 / NumbBarsTot))
+      If lIsBar2 Then
+        lX1 = lX0 + Bar2X1
+        lX2 = lX0 + Bar2X2
+        lShape = Rebar2
+      Else
+        lX1 = lX0 + Bar1X1
+        lX2 = lX0 + Bar1X2
+        lShape = Rebar1
+      End If
+      If lX1 <= lBound.MinX + inQuad.CoverSide Then
+        lEdge = GetBarStartForAllBarsinQuad(lX1, lX2, lY, inQuad, lBound)
+        If lEdge >= Math.Min(lX1, lBound.MinX) - 1 And lEdge < lX2 Then lX1 = lEdge
+      End If
+      If lX2 >= lBound.MaxX - inQuad.CoverSide Then
+        lEdge = GetBarEndForAllBarsinQuad(lX1, lX2, lY, inQuad, lBound)
+        If lEdge <= Math.Max(lX2, lBound.MaxX) + 1 And lEdge > lX1 Then lX2 = lEdge
+      End If
+      Dim lCL As sRebarShapeCline
+      lCL.CLine = New sLine2D(lX1, lY, lX2, lY)
+      lCL.CLine.Pt1.Dia = lShape.Dia
+      lCL.CLine.Alive = True
+      lCL.BarShape = lShape
+      lLines.Add(lCL)
+    Next
+    Return lLines
+  End Function
+
   Public Property IDName() As String Implements iRebarExtent.IDName
     Get
       IDName = myIDName
@@ -414,6 +533,14 @@ Public Structure sRebarExtentStrip
 
 
   Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double) Implements iRebarExtent.SetDistances
+  End Sub
+
+  ''' <summary>
+  ''' Sets the ends of bar 1, measured from CLine.Pt1.X.
+  ''' </summary>
+  Public Sub SetDistancesX1X2(ByVal inX1 As Double, ByVal inX2 As Double) Implements iRebarExtent.SetDistancesX1X2
+    Bar1X1 = inX1
+    Bar1X2 = inX2
   End Sub
 
   Public Default Property RebarParamValue(ByVal inID As String) As Double Implements iRebarExtent.RebarParamValue

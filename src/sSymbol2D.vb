@@ -42,7 +42,7 @@ Partial Public Structure sSymbol2D
     Alive = True
   End Sub
 
-  Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+  Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntity2D.Draw2D
     ' CutLine and GridMarker draw nothing.
     Select Case SymbType
       Case Symbol2DTypes.SectionLine : Call DrawSectionLine(inPaper, inViewer)
@@ -177,6 +177,159 @@ Partial Public Structure sSymbol2D
 
       inPaper.ResetTransform()
     End If
+  End Function
+
+
+  ''' <summary>
+  ''' North arrow at Pt1 of the centre line, pointing along the line: a circle of twice the basic
+  ''' arrow size, a filled arrow from its centre to the rim and an "N" beyond the tip. myBounds
+  ''' receives the drawn extent in drawing units.
+  ''' </summary>
+  Private Function DrawNorthSymbol(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    If Not DrawProps.Visible Then Return False
+    Dim TempLine As sLine2D = inViewer.DeviceLineFromLine2D(CLine)
+    Dim R As Single = CSng(2 * GetBasicArrowSize() * IIf(ScaleX = 0, 1, ScaleX))
+    Dim myPen As Pen = DrawProps.GetPen
+    Dim aBrush As Brush = New SolidBrush(DrawProps.LineColor)
+    Dim TempF As Font = TextProps.GetFont
+    Dim TempBr As Brush = TextProps.GetBrush
+    Dim TempMatrix As New Matrix()
+    TempMatrix.Translate(CSng(TempLine.Pt1.X), CSng(TempLine.Pt1.Y))
+    TempMatrix.Rotate(CSng(-CLine.AngleDeg))
+    inPaper.Transform = TempMatrix
+    inPaper.DrawEllipse(myPen, -R, -R, 2 * R, 2 * R)
+    inPaper.FillPolygon(aBrush, New PointF() {New PointF(R, 0), New PointF(-R / 2, -R / 3), New PointF(-R / 3, 0), New PointF(-R / 2, R / 3)})
+    Dim aWH As SizeF = inPaper.MeasureString("N", TempF)
+    inPaper.DrawString("N", TempF, TempBr, New PointF(R * 1.1F, -aWH.Height / 2))
+    inPaper.ResetTransform()
+    ' Bounds: the circle and the letter, in drawing units about Pt1.
+    Dim aExt As Double = inViewer.DeviceToProjectedW(R * 1.1F + aWH.Width)
+    myBounds = New sBounds2D(CLine.Pt1.X - aExt, CLine.Pt1.Y - aExt, CLine.Pt1.X + aExt, CLine.Pt1.Y + aExt)
+    TempF.Dispose()
+    TempBr.Dispose()
+    aBrush.Dispose()
+    myPen.Dispose()
+    Return True
+  End Function
+
+  ''' <summary>
+  ''' The corners of the jack symbol in drawing units: a triangle with its tip on Pt1 pointing
+  ''' along the centre line, backed by the jack body, both inSize deep.
+  ''' </summary>
+  Private Function GetTendonJackLines(ByVal inSize As Double) As sLines2D
+    Dim s As Double = inSize
+    Dim aLines As New sLines2D(7)
+    aLines(1) = New sLine2D(0, 0, -s, s / 2)
+    aLines(2) = New sLine2D(-s, s / 2, -s, -s / 2)
+    aLines(3) = New sLine2D(-s, -s / 2, 0, 0)
+    aLines(4) = New sLine2D(-s, s / 3, -2 * s, s / 3)
+    aLines(5) = New sLine2D(-2 * s, s / 3, -2 * s, -s / 3)
+    aLines(6) = New sLine2D(-2 * s, -s / 3, -s, -s / 3)
+    aLines(7) = New sLine2D(-2 * s, 0, -3 * s, 0)
+    aLines.Rotate(-CLine.AngleDeg)
+    aLines.Move(CLine.Pt1.X, CLine.Pt1.Y)
+    Return aLines
+  End Function
+
+  ''' <summary>
+  ''' The anchor symbol in drawing units: a plate across the centre line at Pt1, inSize long each
+  ''' side, with a short stub of the tendon behind it.
+  ''' </summary>
+  Private Function GetTendonAnchorLines(ByVal inSize As Double) As sLines2D
+    Dim s As Double = inSize
+    Dim aLines As New sLines2D(5)
+    aLines(1) = New sLine2D(0, -s, 0, s)
+    aLines(2) = New sLine2D(0, s, -s / 4, s)
+    aLines(3) = New sLine2D(-s / 4, s, -s / 4, -s)
+    aLines(4) = New sLine2D(-s / 4, -s, 0, -s)
+    aLines(5) = New sLine2D(-s / 4, 0, -s, 0)
+    aLines.Rotate(-CLine.AngleDeg)
+    aLines.Move(CLine.Pt1.X, CLine.Pt1.Y)
+    Return aLines
+  End Function
+
+  Private Function DrawSymbolLines(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI, ByVal inLines As sLines2D) As Boolean
+    If Not DrawProps.Visible Then Return False
+    Dim myPen As Pen = DrawProps.GetPen
+    For i As Integer = 1 To inLines.Count
+      Dim aL As sLine2D = inLines(i)
+      inPaper.DrawLine(myPen, inViewer.ProjectedToDevice(aL.Pt1), inViewer.ProjectedToDevice(aL.Pt2))
+    Next
+    myPen.Dispose()
+    Return True
+  End Function
+
+  ''' <summary>
+  ''' The jack symbol at Pt1, sized by the basic arrow size at the current zoom.
+  ''' </summary>
+  Private Function DrawTendonJackSymbol(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    Return DrawSymbolLines(inPaper, inViewer, GetTendonJackLines(inViewer.DeviceToProjectedW(CSng(GetBasicArrowSize() * IIf(ScaleX = 0, 1, ScaleX)))))
+  End Function
+
+  Private Function DrawTendonAnchorSymbol(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    Return DrawSymbolLines(inPaper, inViewer, GetTendonAnchorLines(inViewer.DeviceToProjectedW(CSng(GetBasicArrowSize() * IIf(ScaleX = 0, 1, ScaleX)))))
+  End Function
+
+  ''' <summary>
+  ''' The jack symbol written to a drawing file, sized by the arrow size of the sheet.
+  ''' </summary>
+  Private Function WriteTendonJackSymbolToGrFile(ByVal inGRF As cGraphicFileWriter) As Boolean
+    Dim aLines As sLines2D = GetTendonJackLines(cApp.CurrentArrowSizeInInch * IIf(ScaleX = 0, 1, ScaleX))
+    For i As Integer = 1 To aLines.Count
+      Dim aL As sLine2D = aLines(i)
+      aL.DrawProps = DrawProps
+      aL.DispTag = DispTag
+      aL.Alive = True
+      Call inGRF.WriteLine2D(aL)
+    Next
+    Return True
+  End Function
+
+  Private Function WriteTendonAnchorSymbolToGrFile(ByVal inGRF As cGraphicFileWriter) As Boolean
+    Dim aLines As sLines2D = GetTendonAnchorLines(cApp.CurrentArrowSizeInInch * IIf(ScaleX = 0, 1, ScaleX))
+    For i As Integer = 1 To aLines.Count
+      Dim aL As sLine2D = aLines(i)
+      aL.DrawProps = DrawProps
+      aL.DispTag = DispTag
+      aL.Alive = True
+      Call inGRF.WriteLine2D(aL)
+    Next
+    Return True
+  End Function
+
+  ''' <summary>
+  ''' Reads back what WriteToXML writes, after the opening tag has been read; left-out fields get
+  ''' the defaults of New (empty, scale 1), and the symbol is alive.
+  ''' </summary>
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+    Dim tA() As String
+    If XMLTag = "" Then XMLTag = "Symbol2D"
+    ScaleX = 1.0
+    ScaleY = 1.0
+    Alive = True
+    Do While Not inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "Caption" : Caption = inFile.ValString
+        Case "IDName" : IDName = inFile.ValString
+        Case "DispTag" : DispTag = inFile.ValString
+        Case "MembTag" : MembTag = inFile.ValString
+        Case "Tag" : Tag = inFile.ValString
+        Case "ScaleX" : ScaleX = inFile.ValDouble
+        Case "ScaleY" : ScaleY = inFile.ValDouble
+        Case "SymbType" : SymbType = CType([Enum].Parse(GetType(Symbol2DTypes), inFile.ValString), Symbol2DTypes)
+        Case "CLine"
+          tA = inFile.AttributesPairString(",")
+          CLine.Pt1.X = cXMLFile.FindDblAttrFromPairList(tA, "X1", 0)
+          CLine.Pt1.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y1", 0)
+          CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(tA, "X2", 0)
+          CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(tA, "Y2", 0)
+          CLine.Alive = True
+        Case inEndTag, "/" & XMLTag
+          Exit Do
+      End Select
+    Loop
+    Return True
   End Function
 
 
