@@ -349,6 +349,37 @@ Public Class cGrEntRectangle
 
 
     End Function
+    '******************************** ReadFromXML
+    Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        ' Reads what WriteToXML writes; the centre comes back from the global translation.
+        Dim tAr() As String
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Caption"
+                    Me.Caption = inFile.ValString
+                Case "Width"
+                    myW = inFile.ValDouble
+                Case "Height"
+                    myH = inFile.ValDouble
+                Case "ZOrder"
+                    ZOrder = inFile.ValInteger
+                Case "DrawProperties"
+                    Me.DrawProperties = New sDrawProperties(inFile.AttributesString(","))
+                Case "Transforms2D"
+                    tAr = inFile.AttributesPairString(",")
+                    Call SetTransformsGlobal(cXMLFile.FindDblAttrFromPairList(tAr, "Dx", 0), cXMLFile.FindDblAttrFromPairList(tAr, "Dy", 0), _
+                                             cXMLFile.FindDblAttrFromPairList(tAr, "Rz", 0), cXMLFile.FindDblAttrFromPairList(tAr, "Sx", 1), _
+                                             cXMLFile.FindDblAttrFromPairList(tAr, "Sy", 1))
+                    myX0 = myTransGlobal.Dx
+                    myY0 = myTransGlobal.Dy
+                Case inEndTag, "/" & XMLTag
+                    Exit Do
+            End Select
+        Loop
+        Call Me.GenerateMesh()
+        Return True
+    End Function
     '******************************** Scale
     Public Overrides Sub Scale(ByVal Sx As Double, ByVal Sy As Double, ByVal Sz As Double)
         ' Applies scale changes to entity

@@ -1501,7 +1501,7 @@ Public Structure sDetailRegionSlab
 
                     ' Option Compare Text makes these tag matches case-insensitive.
                     Case "IDName"
-                        Me.IDName = .TagText
+                        Me.IDName = .ValString
                     Case "CLOriginal"
                         Me.CLOrginal.ReadFromXML(inFile, .TagTextEnd)
                     Case "Outline"

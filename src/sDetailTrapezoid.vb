@@ -37,6 +37,31 @@ Public Structure sDetailTrapezoid
     Dim XMLTag As String
 
     ''' <summary>
+    ''' A quad named inID over inQuad at surface inLoc, with inBounds its bounds. Its centre line
+    ''' runs along X through the middle of the bounds, from MinX to MaxX. Side cover is the cover of
+    ''' its surface.
+    ''' </summary>
+    Public Sub New(ByVal inID As String, ByVal inQuad As sPolygon2D, ByVal inBounds As sBounds2D, _
+                   ByVal inLoc As SurfaceLocations, ByVal inLayer As RebarStripLayerTypes, _
+                   ByVal inCovT As Double, ByVal inCovB As Double)
+        Dim lY As Double = (inBounds.MinY + inBounds.MaxY) / 2
+        IDName = inID
+        Quad = inQuad.Duplicate
+        Bounds = inBounds
+        CLine = New sLine2D(inBounds.MinX, lY, inBounds.MaxX, lY)
+        CLine.LevelZ = inQuad.LevelZ
+        Location = inLoc
+        LayerID = inLayer
+        CoverTop = inCovT
+        CoverBot = inCovB
+        If inLoc = SurfaceLocations.Top Then
+            CoverSide = inCovT
+        Else
+            CoverSide = inCovB
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Bottom and Top each fill AstProf.Peaks with bar extents. Middle produces no bars.
     ''' </summary>
     Function GenerateRebars() As FunctionResponse
@@ -1532,6 +1557,161 @@ Public Structure sDetailTrapezoid
         Return Pll
 
     End Function
+    ''' <summary>
+    ''' Callouts of the bars seen along a section line inLine (plan) that runs with this quad's
+    ''' strip: each extent gives its bar (and, with inShowTwoLayers, its second bar) as an elevation
+    ''' at bar level, with a callout at inCallX along the bar, leader inDx across and inDy up. X is
+    ''' the distance along inLine from its start. inCLOrg is the strip's plan centre line, which maps
+    ''' inLine into the frame of the quads. Extents whose width inLine misses are left out, as are
+    ''' all when inLine is more than 10 degrees off the strip.
+    ''' </summary>
+    Public Function GetBarCallsInElevation(ByVal inLine As sLine2D, ByVal inVDepth As Double, ByVal inCallX As Double, _
+                                           ByVal inDx As Double, ByVal inDy As Double, _
+                                           ByVal inCLOrg As sLine2D, ByVal inShowTwoLayers As Boolean) As sLineDotCalls
+        Dim lCalls As New sLineDotCalls(0)
+        Dim lLine As sLine2D = inLine.Duplicate
+        lLine.Move(-inCLOrg.Pt1.X, -inCLOrg.Pt1.Y)
+        If cApp.IsEqual(inCLOrg.AngleDeg, 0) = False Then lLine.Rotate(inCLOrg.AngleDeg)
+        Dim lAng As Double = lLine.AngleDeg
+        Dim lLen As Double = lLine.Length
+        If lLen <= 0 Then Return lCalls
+        ' Direction cosines of the section line in the quad frame.
+        Dim lCos As Double = (lLine.Pt2.X - lLine.Pt1.X) / lLen
+        Dim lSin As Double = (lLine.Pt2.Y - lLine.Pt1.Y) / lLen
+        If Not (lAng <= 10 Or lAng >= 350 Or (lAng >= 170 And lAng <= 190)) Then Return lCalls
+        Dim lY As Double = lLine.GetMidPoint.Y
+        Dim lLevel As Double = Quad.LevelZ + BarOffset
+        Dim xtPr As iRebarExtent
+        Dim Ext As sRebarExtentStrip
+        For i As Integer = 1 To AstProf.Peaks.Count
+            For j As Integer = 1 To AstProf.Peaks(i).BarExts.Count
+                xtPr = AstProf.Peaks(i).BarExts(j)
+                If xtPr Is Nothing Then Continue For
+                Ext = xtPr
+                If Ext.HideInExtents Or Ext.NumbBarsTot <= 0 Or Ext.BarDesig = "" Then Continue For
+                ' The section line must lie within the strip width, widened by the view depth.
+                Dim lYRel As Double = lY - Ext.CLine.Pt1.Y
+                If lYRel < -Ext.YLeft - inVDepth Or lYRel > Ext.YRight + inVDepth Then Continue For
+
+                Dim lPlines As New sPolyLines2D(0)
+                Dim lS1, lS2 As Double
+                If Not AddBarInElevation(lPlines, Ext.Rebar1, Ext.CLine.Pt1.X + Ext.Bar1X1, Ext.CLine.Pt1.X + Ext.Bar1X2, _
+                                         Ext.CLine.Pt1.Y, lLine, lCos, lSin, lLen, lLevel, Ext.FlipX, Ext.FlipY, lS1, lS2) Then Continue For
+                Dim lText As String
+                Dim lHasBar2 As Boolean = inShowTwoLayers And Ext.NumbBars2 > 0 And Ext.Bar2X2 > Ext.Bar2X1
+                If lHasBar2 Then
+                    Dim lT1, lT2 As Double
+                    lHasBar2 = AddBarInElevation(lPlines, Ext.Rebar2, Ext.CLine.Pt1.X + Ext.Bar2X1, Ext.CLine.Pt1.X + Ext.Bar2X2, _
+                                                 Ext.CLine.Pt1.Y, lLine, lCos, lSin, lLen, lLevel, Ext.FlipX, Ext.FlipY, lT1, lT2)
+                End If
+                If lHasBar2 Then
+                    lText = cAppDet.GenerateRebarCall(Ext.Rebar1.Mark, Ext.Rebar1.Desig, Ext.NumbBars1, Ext.Rebar2.Mark, Ext.Rebar2.Desig, _
+                                                      Ext.NumbBars2, Ext.Spacing, Location, LayerID, Ext.Rebar1.PlaceCode, Ext.Rebar2.PlaceCode)
+                Else
+                    lText = cAppDet.GenerateRebarCall(Ext.Rebar1.Mark, Ext.Rebar1.Desig, Ext.NumbBarsTot, Ext.Spacing, _
+                                                      Location, LayerID, Ext.Rebar1.PlaceCode)
+                End If
+                Dim lCallS As Double = lS1 + (lS2 - lS1) * inCallX
+                Dim lCall As New sLineDotCall(New sCallOut2D(lText, lCallS, lLevel, inDx, inDy), lPlines)
+                lCall.ParentTag = Ext.IDName
+                lCalls.Add(lCall)
+            Next
+        Next
+        Return lCalls
+    End Function
+
+    ''' <summary>
+    ''' Adds the elevation of one bar running from inX1 to inX2 (quad frame, at inY) to ioPlines, at
+    ''' inLevel and placed by its distance along the section line inLine (direction inCos, inSin,
+    ''' length inLen). The bar is cut to the section line; False when nothing of it is left.
+    ''' outS1 and outS2 are its ends along the section line.
+    ''' </summary>
+    Private Function AddBarInElevation(ByRef ioPlines As sPolyLines2D, ByVal inRebar As sRebarShape, _
+                                       ByVal inX1 As Double, ByVal inX2 As Double, ByVal inY As Double, _
+                                       ByVal inLine As sLine2D, ByVal inCos As Double, ByVal inSin As Double, _
+                                       ByVal inLen As Double, ByVal inLevel As Double, _
+                                       ByVal inFlipX As Boolean, ByVal inFlipY As Boolean, _
+                                       ByRef outS1 As Double, ByRef outS2 As Double) As Boolean
+        Dim lA As Double = (inX1 - inLine.Pt1.X) * inCos + (inY - inLine.Pt1.Y) * inSin
+        Dim lB As Double = (inX2 - inLine.Pt1.X) * inCos + (inY - inLine.Pt1.Y) * inSin
+        outS1 = Math.Max(0, Math.Min(lA, lB))
+        outS2 = Math.Min(inLen, Math.Max(lA, lB))
+        If outS2 - outS1 <= 0 Then Return False
+        Dim lShape As New sRebarShape(inRebar.Desig, inRebar.Dia)
+        ' A bar cut by the section line ends there without its end hook.
+        Dim lStart As RebarEndCodes = inRebar.StartCode
+        Dim lEnd As RebarEndCodes = inRebar.EndCode
+        If lB < lA Then
+            lStart = inRebar.EndCode
+            lEnd = inRebar.StartCode
+        End If
+        If outS1 > Math.Min(lA, lB) Then lStart = RebarEndCodes.Cut
+        If outS2 < Math.Max(lA, lB) Then lEnd = RebarEndCodes.Cut
+        lShape.MakeStraight(lStart, lEnd, outS2 - outS1)
+        Dim pL As sPolyLine2D = lShape.GetElevationViewPline()
+        If inFlipX Then pL.MirrorAboutX()
+        If inFlipY Then pL.MirrorAboutY()
+        pL.Move(outS1, inLevel)
+        ioPlines.Add(pL)
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Callouts of the bars crossing the section line inLine (plan): one dot per crossing bar
+    ''' line, at bar level, grouped by the extent the bars come from, each group called out inDy
+    ''' above (below for a negative inDy) its middle dot. BarLines must be in plan position, as
+    ''' GetBarsInSection needs.
+    ''' </summary>
+    Public Function GetBarCallsInSection(ByVal inLine As sLine2D, ByVal inDy As Double) As sLineDotCalls
+        Dim lCalls As New sLineDotCalls(0)
+        Dim lTags() As String = New String() {""}
+        Dim lDots() As sPoints2D = New sPoints2D() {New sPoints2D(0)}
+        Dim p1() As sPoint2D
+        Dim lAng As Double = inLine.AngleDeg
+        Dim lLevel As Double = Quad.LevelZ + Me.BarOffset
+        For k As Integer = 1 To Me.BarLines.Count
+            p1 = New sPoint2D() {New sPoint2D}
+            If inLine.CheckIntersectionWithLine(BarLines(k).CLine, p1) = LineLineChecks.Intersect Then
+                Dim lPt As sPoint2D = p1(1)
+                lPt.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
+                If cApp.IsEqual(lAng, 0) = False Then lPt.Rotate(lAng)
+                lPt.Y = lLevel
+                lPt.Dia = Math.Min(BarLines(k).CLine.Pt1.Dia, 1)
+                ' BarLines are tagged Peak001\Ext001 by GenerateAllBarsAsLines.
+                Dim lTag As String = BarLines(k).CLine.Tag
+                Dim lIdx As Integer = Array.IndexOf(lTags, lTag, 1)
+                If lIdx < 1 Then
+                    lIdx = lTags.Length
+                    ReDim Preserve lTags(lIdx)
+                    ReDim Preserve lDots(lIdx)
+                    lTags(lIdx) = lTag
+                    lDots(lIdx) = New sPoints2D(0)
+                End If
+                lDots(lIdx).Add(lPt)
+            End If
+        Next
+        For lIdx As Integer = 1 To lTags.GetUpperBound(0)
+            Dim lN As Integer = lDots(lIdx).Count
+            If lN = 0 Then Continue For
+            Dim lPeak, lExt As Integer
+            Try
+                lPeak = CInt(lTags(lIdx).Substring(4, 3))
+                lExt = CInt(lTags(lIdx).Substring(11, 3))
+            Catch ex As Exception
+                Continue For
+            End Try
+            Dim Ext As sRebarExtentStrip = AstProf.Peaks(lPeak).BarExts(lExt)
+            lDots(lIdx).SortByCordinate("X", False)
+            Dim lMid As sPoint2D = lDots(lIdx).Points((lN + 1) \ 2)
+            Dim lText As String = cAppDet.GenerateRebarCall(Ext.Rebar1.Mark, Ext.Rebar1.Desig, lN, Ext.Spacing, _
+                                                            Location, LayerID, Ext.Rebar1.PlaceCode)
+            Dim lCall As New sLineDotCall(New sCallOut2D(lText, lMid.X, lMid.Y, Math.Abs(inDy), inDy), lDots(lIdx))
+            lCall.ParentTag = Ext.IDName
+            lCalls.Add(lCall)
+        Next
+        Return lCalls
+    End Function
+
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         ' An empty tag defaults to DetailTrapezoid.
         If Me.XMLTag = "" Then Me.XMLTag = "DetailTrapezoid"
@@ -1557,7 +1737,7 @@ Public Structure sDetailTrapezoid
             inFile.ReadNextLine()
             Ln = inFile.TagText
             If Ln = "IDName" Then
-                IDName = inFile.TagText
+                IDName = inFile.ValString
             ElseIf Ln = "BarOffset" Then
                 BarOffset = inFile.ValDouble
             ElseIf Ln = "SDAstProfile" Then

@@ -1393,7 +1393,7 @@ Partial Public Structure sDetailedRib
             xText = inFile.TagText
             Select Case xText
                 Case "IDName"
-                    Me.IDName = inFile.TagText
+                    Me.IDName = inFile.ValString
                 Case "SDAstProfile"
                     Me.TopAstProf.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag

@@ -64,6 +64,17 @@ Public Structure sPolyLines2D
         End Set
     End Property
     ''' <summary>
+    ''' The same as the default property Pline, under the name some callers use.
+    ''' </summary>
+    Public Property Coordinates(ByVal Index As Integer) As sPolyLine2D
+        Get
+            Return Pline(Index)
+        End Get
+        Set(ByVal inPline As sPolyLine2D)
+            Pline(Index) = inPline
+        End Set
+    End Property
+    ''' <summary>
     ''' Works on an empty collection too. Count() is 0, so the array becomes PLines(0..1) and
     ''' the item lands in slot 1.
     ''' </summary>
