@@ -114,7 +114,7 @@ Public Structure sDetailRegionsMat
         Do While Not inFile.EOF
             inFile.ReadNextLine()
             Select Case inFile.TagText
-                Case "DetailRegion"
+                Case "DetailRegionMat"
                     myIndex = myIndex + 1
                     If myIndex > myCount Then
                         myCount = myCount + 10

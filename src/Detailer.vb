@@ -666,7 +666,7 @@ Public Class cDetailerStandAlone
     End Sub
 
     Public Overrides Function ShowDrawings() As FunctionResponse
-
+        Return MyBase.ShowDrawings()
     End Function
 
     Private Function SpecializeApplication() As Boolean

@@ -47,6 +47,55 @@ Public Class cGMOGridSystem : Inherits cGeometricObject
         End Set
     End Property
 
+    ''' <summary>
+    ''' An orthogonal grid: inNx lines along Y at X = 0, inDx, 2 inDx ... (captions 1, 2, 3 ...),
+    ''' inNy lines along X at Y = 0, inDy ... (captions A, B, C ...) and inNz levels at Z = 0,
+    ''' inDz ... . Each line is also put in the global mesh at every level, as a GridLine.
+    ''' </summary>
+    Function GenerateOrtho(ByVal inDx As Double, ByVal inDy As Double, ByVal inDz As Double, _
+                           ByVal inNx As Integer, ByVal inNy As Integer, ByVal inNz As Integer) As FunctionResponse
+        Dim dMaxX As Double = inDx * Math.Max(inNx - 1, 0)
+        Dim dMaxY As Double = inDy * Math.Max(inNy - 1, 0)
+        mySysType = GridSystemTypes.Ortho
+        myLins1 = New sGmGridLines(0)
+        myLins2 = New sGmGridLines(0)
+        myLins3 = New sGmGridLines(0)
+        Dim oGL As sGmGridLine
+        For i As Integer = 1 To inNx
+            oGL = New sGmGridLine(CStr(i), "x", inDx * (i - 1), 0)
+            oGL.StartPt = New sGMPoint(inDx * (i - 1), 0, 0)
+            oGL.EndPt = New sGMPoint(inDx * (i - 1), dMaxY, 0)
+            myLins1.Add(oGL)
+        Next
+        For j As Integer = 1 To inNy
+            oGL = New sGmGridLine(Chr(64 + ((j - 1) Mod 26) + 1), "y", inDy * (j - 1), 0)
+            oGL.StartPt = New sGMPoint(0, inDy * (j - 1), 0)
+            oGL.EndPt = New sGMPoint(dMaxX, inDy * (j - 1), 0)
+            myLins2.Add(oGL)
+        Next
+        For k As Integer = 1 To inNz
+            oGL = New sGmGridLine(CStr(k), "z", inDz * (k - 1), 0)
+            myLins3.Add(oGL)
+        Next
+
+        Dim nLevels As Integer = Math.Max(inNz, 1)
+        Dim oLines((inNx + inNy) * nLevels) As sGMLine
+        Dim n As Integer = 0
+        For k As Integer = 1 To nLevels
+            Dim dZ As Double = inDz * (k - 1)
+            For i As Integer = 1 To inNx
+                n += 1
+                oLines(n) = New sGMLine(inDx * (i - 1), 0, dZ, inDx * (i - 1), dMaxY, dZ, "GridLine")
+            Next
+            For j As Integer = 1 To inNy
+                n += 1
+                oLines(n) = New sGMLine(0, inDy * (j - 1), dZ, dMaxX, inDy * (j - 1), dZ, "GridLine")
+            Next
+        Next
+        MeshGlobal.AddLines(oLines)
+        Return FunctionResponse.OK
+    End Function
+
     Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
         MeshGlobal.Draw2D(inPaper, inViewer, False)
     End Function

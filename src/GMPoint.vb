@@ -41,6 +41,15 @@ Partial Public Structure sGMPoint
     End Sub
 
     ''' <summary>
+    ''' A live point at (inX, inY, inZ) in model coordinates.
+    ''' </summary>
+    Public Sub New(ByVal inX As Double, ByVal inY As Double, ByVal inZ As Double, Optional ByVal inDispTag As String = "")
+        Me.Model = New sPoint3D(inX, inY, inZ)
+        Me.DispTag = inDispTag
+        Me.Alive = True
+    End Sub
+
+    ''' <summary>
     ''' Returns a value copy of the structure. Fields of reference type still point to the same
     ''' objects.
     ''' </summary>

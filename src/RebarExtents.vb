@@ -50,7 +50,7 @@ Public Structure sRebarExtentStirrup
             myHideInExts = Value
         End Set
     End Property
-    Public Property FlipX() As Boolean
+    Public Property FlipX() As Boolean Implements iRebarExtent.FlipX
         Get
             Return myFLipX
         End Get
@@ -58,7 +58,7 @@ Public Structure sRebarExtentStirrup
             myFLipX = Value
         End Set
     End Property
-    Public Property FlipY() As Boolean
+    Public Property FlipY() As Boolean Implements iRebarExtent.FlipY
         Get
             Return myFLipY
         End Get
@@ -69,6 +69,58 @@ Public Structure sRebarExtentStirrup
     Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
         Dim lldc As sLineDotCall
         Return lldc
+    End Function
+    ''' <summary>
+    ''' The run in elevation: the first and last stirrups of the run as lines the height of the
+    ''' stirrup, centred on CLine, and one callout giving the count, bar and spacing. The callout
+    ''' marks the run inCallX past its start, at the mid-height, and its text sits inDx across and
+    ''' inDy up from there.
+    ''' </summary>
+    Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
+        Dim lpls As sPolyLines2D = GetStirrupLinesInElevation(False)
+        Return New sLineDotCall(GetRunCallout(inCallX, inDx, inDy, inLocation), lpls)
+    End Function
+    ''' <summary>
+    ''' As GetCalloutInElevation, with a line for every stirrup of the run, at Spacing from
+    ''' CLine.Pt1.X up to CLine.Pt2.X.
+    ''' </summary>
+    Public Function GetCalloutInElevationWithAllBars(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall
+        Dim lpls As sPolyLines2D = GetStirrupLinesInElevation(True)
+        Return New sLineDotCall(GetRunCallout(inCallX, inDx, inDy, inLocation), lpls)
+    End Function
+    ''' <summary>
+    ''' The count in the text is the one the schedule takes (AssignBarMark): length / Spacing,
+    ''' rounded. The points are placed in the view, so PointsGlobal is set.
+    ''' </summary>
+    Private Function GetRunCallout(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sCallOut2D
+        Dim lNos As Integer = 0
+        If (Spacing > 0) Then lNos = CInt(CLine.Length / Spacing)
+        Dim lstr As String = cAppDet.GenerateRebarCall(Rebar.Mark, Rebar.Desig, lNos, Spacing, inLocation, RebarStripLayerTypes.StripA, Rebar.PlaceCode)
+        Dim lco2 As New sCallOut2D(lstr, CLine.Pt1.X + inCallX, CLine.Pt1.Y, inDx, inDy)
+        lco2.PointsGlobal = True
+        Return lco2
+    End Function
+    Private Function GetStirrupLinesInElevation(ByVal inAllBars As Boolean) As sPolyLines2D
+        Dim lb2d As New sBounds2D(0)
+        Dim lpl As sPolyLine2D = Rebar.GetElevationViewPline
+        lpl.UpdateBounds(lb2d)
+        Dim ly1 As Double = CLine.Pt1.Y - lb2d.Height / 2
+        Dim ly2 As Double = CLine.Pt1.Y + lb2d.Height / 2
+        Dim lx1 As Double = Math.Min(CLine.Pt1.X, CLine.Pt2.X)
+        Dim lx2 As Double = Math.Max(CLine.Pt1.X, CLine.Pt2.X)
+        Dim lpls As New sPolyLines2D(0)
+        lpls.Add(New sPolyLine2D(New sLine2D(lx1, ly1, lx1, ly2)))
+        If inAllBars AndAlso (Spacing > 0) Then
+            Dim lx As Double = lx1 + Spacing
+            ' The last stirrup is drawn at the end of the run, so a stirrup closer than a tenth of
+            ' the spacing to it is left out.
+            Do While lx < lx2 - 0.1 * Spacing
+                lpls.Add(New sPolyLine2D(New sLine2D(lx, ly1, lx, ly2)))
+                lx += Spacing
+            Loop
+        End If
+        If lx2 > lx1 Then lpls.Add(New sPolyLine2D(New sLine2D(lx2, ly1, lx2, ly2)))
+        Return lpls
     End Function
     ''' <summary>
     ''' The bar's elevation outline is shifted by (CLine.Pt1.Z − width/2, CLine.Pt1.Y −
@@ -196,6 +248,13 @@ Public Structure sRebarExtentStirrup
     End Property
     Public Sub SetDistances(ByVal inX As Double) Implements iRebarExtent.SetDistances
 
+    End Sub
+    ''' <summary>
+    ''' Sets the run's start and end along X.
+    ''' </summary>
+    Public Sub SetDistancesX1X2(ByVal inX1 As Double, ByVal inX2 As Double) Implements iRebarExtent.SetDistancesX1X2
+        CLine.Pt1.X = inX1
+        CLine.Pt2.X = inX2
     End Sub
     Public Sub SetDistances(ByVal inX As Double, ByVal inY As Double) Implements iRebarExtent.SetDistances
 

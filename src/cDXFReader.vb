@@ -357,6 +357,41 @@ Err:
     End Function
 
     ''' <summary>
+    ''' The lines, polylines, circles (as 36-point outlines) and texts read, as one view. Each
+    ''' entity's Tag is its layer name, and it is drawn in that layer's colour.
+    ''' </summary>
+    Public Overrides Function GetView2D() As cGrView2D
+        Dim aView2D As New sView2D(Me.myFileName)
+        For i As Integer = 1 To Me.myLineCount
+            Dim aLine As sLine2D = Me.dxfLines(i).ToLine2D()
+            aLine.DrawProps = Me.GetDrawPeopsFromLayer(Me.dxfLines(i).Layer)
+            aView2D.Lines.Add(aLine)
+        Next i
+        For i As Integer = 1 To Me.myPLineCount
+            Dim aPLine As sPolyLine2D = Me.dxfPLines(i).ToPolyline2D()
+            aPLine.DrawProps = Me.GetDrawPeopsFromLayer(Me.dxfPLines(i).Layer)
+            aView2D.Plines.Add(aPLine)
+        Next i
+        For i As Integer = 1 To Me.myCircleCount
+            Dim aPg As sPolygon2D = Me.dxfCircles(i).ToPolygon(36)
+            aPg.DrawProps = Me.GetDrawPeopsFromLayer(Me.dxfCircles(i).Layer)
+            aPg.Tag = Me.dxfCircles(i).Layer
+            aView2D.Areas.Add(aPg)
+        Next i
+        For i As Integer = 1 To Me.myMTextCount
+            ' MTEXT group 50 is in radians; a text box angle is in degrees.
+            Dim aText As New sTextBox(Me.dxfMTexts(i).Text, Me.dxfMTexts(i).RefPt.ToPoint2D(), cApp.RadToDegDouble(Me.dxfMTexts(i).Angle))
+            aText.Tag = Me.dxfMTexts(i).Layer
+            aText.TextProps.Color = Me.GetDrawPeopsFromLayer(Me.dxfMTexts(i).Layer).LineColor
+            aView2D.Annotations.Add(aText)
+        Next i
+        aView2D.FinalizeView()
+        Dim res As New cGrView2D
+        res.View2D = aView2D
+        Return res
+    End Function
+
+    ''' <summary>
     ''' Linear search from index 1. Unfilled slots are skipped by comparison only.
     ''' </summary>
     Private Function CheckItemExits(ByVal inLayer As String, ByVal inLayers() As String) As Boolean
@@ -386,6 +421,7 @@ Err:
                 Return res
             End If
         Next i
+        Return res
     End Function
 
     Private Function ReadNextLine() As String

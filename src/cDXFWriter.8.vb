@@ -289,6 +289,7 @@ Partial Public Class cDXFWriter
 
     Public Overrides Function Initialize() As FunctionCodes.FunctionResponse
         'create a temporary file
+        TempDirectory = cApp.TempPath
         myTempFile = TempDirectory & "TempDXF.DXF"
         myTempFileNo = FreeFile() 'open the file
         FileOpen(myTempFileNo, myTempFile, OpenMode.Output)
@@ -431,16 +432,18 @@ Partial Public Class cDXFWriter
         PrintLine(myTempFileNo2, "AcDbPolyline")
         PrintLine(myTempFileNo2, "90")
         PrintLine(myTempFileNo2, Str(totVerts))
-        PrintLine(myTempFileNo2, "70")
+        ' The code is padded like the others, and the values of 38 and 39 carry no leading space:
+        ' a line-by-line reader such as cDXFReader takes a value line " 0" for a group 0 code.
+        PrintLine(myTempFileNo2, " 70")
         ' Flag 1 marks the polyline as closed, so the last vertex joins the first without being
         ' repeated.
         PrintLine(myTempFileNo2, Str(1))
         PrintLine(myTempFileNo2, "38")
         ' Group 38 is the elevation and group 39 the thickness, and both are written as 0, so the
         ' polygon lies flat at Z = 0.
-        PrintLine(myTempFileNo2, Str(x0))
+        PrintLine(myTempFileNo2, Trim(Str(x0)))
         PrintLine(myTempFileNo2, "39")
-        PrintLine(myTempFileNo2, Str(y0))
+        PrintLine(myTempFileNo2, Trim(Str(y0)))
 
         ' Points is read from 1 to Count, so vertex 1 is the first stored point. The count written
         ' under group 90 must match the number of pairs written here.

@@ -78,17 +78,19 @@ Partial Public Class cDXFWriter
 
         'Polyline flag (bit-coded);
         'default is 0; 1 = closed; 128 = plinegen
-        PrintLine(FileNo, "70")
+        ' The code is padded like the others, and the values of 38 and 39 carry no leading space:
+        ' a line-by-line reader such as cDXFReader takes a value line " 0" for a group 0 code.
+        PrintLine(FileNo, " 70")
         ' Flag 0: the polyline is always written open.
         PrintLine(FileNo, Str(0))
 
         'Elevation (optional)
         PrintLine(FileNo, "38")
-        PrintLine(FileNo, Str(Elevation))
+        PrintLine(FileNo, Trim(Str(Elevation)))
 
         'Constant width (default 0.0)
         PrintLine(FileNo, "39")
-        PrintLine(FileNo, Str(ConstantWidth))
+        PrintLine(FileNo, Trim(Str(ConstantWidth)))
 
         ' Points are read with indices 1 to Count.
         For I = 1 To nPts
@@ -362,6 +364,36 @@ Partial Public Class cDXFWriter
         ScaleFactor = Me.ScaleFactor
         ' The radius is scaled by the same factor as the centre.
         Call Me.AddCircle(CShort(myTempFileNo), New sPoint3D(inPt.X * ScaleFactor, inPt.Y * ScaleFactor, 0.0#), inRadius * ScaleFactor, Layer, ColorIndex, Ltype)
+    End Function
+
+    '''''''''''''''''''''''''''''''''''''''''''''''''''
+    'Write DimLine 2D
+    ''' <summary>
+    ''' A dimension line goes out as plain entities: its extension lines when Pt3 is off the line,
+    ''' the line from Pt1 to Pt2, and its caption as text at the middle of the line.
+    ''' </summary>
+    Public Overrides Function WriteDimLine2D(ByVal inObj As sDimLine2D) As FunctionResponse
+        Dim tLine As sLine2D = inObj.GetLine()
+        Dim tLen As Double = tLine.Length()
+        Dim tOff As Double = inObj.GetOffset()
+        If tOff <> 0 And tLen > 0 Then
+            ' The object-side ends lie tOff along the left normal of Pt1 to Pt2.
+            Dim tNx As Double = -(tLine.Pt2.Y - tLine.Pt1.Y) / tLen * tOff
+            Dim tNy As Double = (tLine.Pt2.X - tLine.Pt1.X) / tLen * tOff
+            WriteLine2D(New sLine2D(tLine.Pt1.X + tNx, tLine.Pt1.Y + tNy, tLine.Pt1.X, tLine.Pt1.Y) With {.DrawProps = inObj.DrawProps})
+            WriteLine2D(New sLine2D(tLine.Pt2.X + tNx, tLine.Pt2.Y + tNy, tLine.Pt2.X, tLine.Pt2.Y) With {.DrawProps = inObj.DrawProps})
+        End If
+        WriteLine2D(tLine)
+        If inObj.Caption <> "" Then
+            ' The text turns with the line but is never upside down.
+            Dim tAng As Double = tLine.AngleDeg()
+            If tAng > 90 And tAng <= 270 Then tAng -= 180
+            Dim tText As New sTextBox(inObj.Caption, New sPoint2D((tLine.Pt1.X + tLine.Pt2.X) / 2, (tLine.Pt1.Y + tLine.Pt2.Y) / 2), tAng)
+            tText.TextProps = inObj.TextProps
+            tText.DrawProps = inObj.DrawProps
+            WriteTextBox2D(tText)
+        End If
+        Return FunctionResponse.OK
     End Function
 
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''

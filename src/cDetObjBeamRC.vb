@@ -460,7 +460,7 @@ Partial Public Class cDetObjBeamRC
         ' The line grows by half the support tolerance at each end so the end supports fall
         ' inside the view. The move at the end of this function takes that half tolerance back
         ' off.
-        ok = pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
+        pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
         Dim cL As New sLine3D(pt13)
         Dim newBounds As New sBounds2D(0)
         'check to see if there are any slabs through this BeamRC
@@ -604,7 +604,7 @@ Partial Public Class cDetObjBeamRC
         Dim offsetD As Double = bound.Near
         Dim ok As Boolean
         pt13 = pt13.GetOffsetLine(offsetD)
-        ok = pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
+        pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
         Dim cL As New sLine3D(pt13)
 
         'check to see if there are any slabs through this BeamRC

@@ -13,7 +13,7 @@ Partial Public Class cDetObjMatRC
     Private myEditingView As cGrView2D
     Private myCurrDetRegion As cDetRegionMat
     Private myCurrDetRegOL As sPolygon2D
-    Private myDetRegions As sDetailRegionsMat
+    Protected myDetRegions As sDetailRegionsMat
     Private myPlanView As sView2D
     Private myHasPlanView As Boolean = False
     Protected myRefPoint As sPoint2D
@@ -24,6 +24,30 @@ Partial Public Class cDetObjMatRC
         MyBase.New()
         Me.XMLTag = "DetObjMatRC"
         Me.MemberType = MemberTypes.Mat
+    End Sub
+    Public Sub New(ByVal inIDName As String, ByVal inType As MemberTypes)
+        MyBase.New()
+        Me.XMLTag = "DetObjMatRC"
+        Me.IDName = inIDName
+        Me.MemberType = inType
+    End Sub
+    ''' <summary>
+    ''' The plan with the bar callouts of both layers, and the plans of the top and of the bottom
+    ''' bars, at the slab plan scale. Views defined before are dropped.
+    ''' </summary>
+    Private Sub DefineDefaultViews()
+        Dim aScale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
+        Dim aBounds As New sBounds3D(0, 0, 0, 0, 0, 0)
+        Dim aLine As New sLine3D
+        Dim aPt As New sPoint3D
+        BaseViews.Clear()
+        AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Plan", _
+                       MemberDetViewTypes.Plan, aScale, aScale, aBounds, aLine, aPt)
+        AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Top Bars", _
+                       MemberDetViewTypes.PlanTop, aScale, aScale, aBounds, aLine, aPt)
+        AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Bottom Bars", _
+                       MemberDetViewTypes.PlanBot, aScale, aScale, aBounds, aLine, aPt)
+        myBaseViews.SetDetObject(Me)
     End Sub
     Public Overrides Property SDSlabObject() As sSDSlabObject
         Get
@@ -366,6 +390,47 @@ Partial Public Class cDetObjMatRC
         aView.Caption.MainText = inView.Caption
         aView.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
         inView.View2D = aView
+    End Function
+    ''' <summary>
+    ''' Section along the view line: the cut slabs, ribs, beams and walls, the columns and walls
+    ''' seen beyond the cut, and with inAddBars the bars along and across the cut. X runs along the
+    ''' view line from its start and Y is the level.
+    ''' </summary>
+    Private Function GenerateSectionView(ByVal inView As cDetBaseView, ByVal inAddBars As Boolean) As FunctionResponse
+        Dim aLine As New sLine2D(inView.ViewLine.Pt1.X, inView.ViewLine.Pt1.Y, inView.ViewLine.Pt2.X, inView.ViewLine.Pt2.Y)
+        Dim aView As New sView2D("Test")
+        Dim aPgs As sPolygons2D = GetSectionPolygons(aLine, True, True, True, True)
+        aPgs.AssignDispTag(RCDetViewItems.SlabXS.ToString)
+        aView.Areas.Add(aPgs)
+        aPgs = GetElevationPolygons(aLine)
+        aPgs.AssignDispTag(RCDetViewItems.ColumnEle.ToString)
+        aView.Areas.Add(aPgs)
+        If inAddBars Then
+            aView.Add(GenerateRebarSectionView(inView, aLine))
+        End If
+        aView.Caption.MainText = inView.Caption
+        aView.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
+        aView.FinalizeView()
+        inView.View2D = aView
+        Return FunctionResponse.OK
+    End Function
+    ''' <summary>
+    ''' The caption (else the ID) of each continuous beam at the middle of its centre line, written
+    ''' along the beam and never upside down.
+    ''' </summary>
+    Private Function GenerateBeamCaptionsInPlan() As sAnnotations2D
+        Dim aAnn As New sAnnotations2D(0)
+        For i = 1 To mySDObj.ContBeams.Count
+            Dim aBeam As sSDRCContBeam = mySDObj.ContBeams(i)
+            Dim aText As String = aBeam.Caption
+            If aText = "" Then aText = aBeam.IDName
+            If aText <> "" Then
+                Dim aAng As Double = aBeam.CLine.AngleDeg
+                If aAng > 90 And aAng <= 270 Then aAng -= 180
+                aAnn.Add(New sTextBox(aText, aBeam.CLine.GetMidPoint, aAng, RCDetViewItems.BeamNo.ToString))
+            End If
+        Next
+        Return aAnn
     End Function
     ''' <summary>
     ''' Draws one region's required and provided Ast profiles and their percentage labels. Each is
@@ -1130,6 +1195,119 @@ Partial Public Class cDetObjMatRC
         End If
 
     End Function
+    ''' <summary>
+    ''' Builds the detail region of one strip segment in the frame of the strip (origin at the
+    ''' segment start, X along it), cuts its quads, places the bars, makes their plan lines and sums
+    ''' the provided steel into the profiles.
+    ''' </summary>
+    Protected Overridable Function GenDetailRegion(ByVal inSeg As sSDRebarStripSegment, ByVal inType As SlabRegionTypes, _
+                                                   ByVal inLayer As RebarStripLayerTypes, ByVal inCovT As Double, _
+                                                   ByVal inCovB As Double, ByVal inID As String) As sDetailRegionMat
+        Dim aDR As sDetailRegionMat
+        Dim aMin As Double = myDetTol.Rebars.MinBarLength
+        aDR.IDName = inID
+        aDR.Caption = inID
+        aDR.DetObj = Me
+        aDR.CLOrginal = inSeg.GetCLine
+        aDR.RegionType = inType
+        aDR.LayerID = inLayer
+        Call FindStripOfSegment(inSeg, aDR.StripID, aDR.SegmentID)
+        aDR.StripModelID = aDR.StripID
+        Call GenRegionGeometry(inSeg, aDR.CLine, aDR.OLine, aDR.SlabPart, aDR.Cols, aDR.TopProf, aDR.BotProf, aDR.TopPgs, aDR.BotPgs)
+        aDR.GenerateDetQuads(aMin, aMin, inCovT, inCovB, GetZPlanesForRegion(aDR.CLOrginal))
+        aDR.GenerateRebars()
+        For j = 1 To aDR.TopQuads.Count
+            aDR.TopQuads.Items(j).GenerateAllBarsAsLines()
+        Next
+        For j = 1 To aDR.BotQuads.Count
+            aDR.BotQuads.Items(j).GenerateAllBarsAsLines()
+        Next
+        aDR.UpdateProvidedProfile()
+        Return aDR
+    End Function
+    ''' <summary>
+    ''' The geometry of a strip segment's region, turned into the strip frame: centre line,
+    ''' outline, the slab portion under the outline, the columns inside it, the required top and
+    ''' bottom steel profiles (distances from the segment start) and the top and bottom surfaces of
+    ''' the slab pieces, each with ParentID "S" and its index in the slab portion.
+    ''' </summary>
+    Protected Sub GenRegionGeometry(ByVal inSeg As sSDRebarStripSegment, ByRef outCLine As sLine2D, ByRef outOLine As sPolygon2D, _
+                                    ByRef outSlabPart As sSDSlabPortion, ByRef outCols As sSDRCColumns, _
+                                    ByRef outTopProf As sSDAstProfile, ByRef outBotProf As sSDAstProfile, _
+                                    ByRef outTopPgs As sPolygons2D, ByRef outBotPgs As sPolygons2D)
+        Dim aCL As sLine2D = inSeg.GetCLine
+        Dim aRot As Double = aCL.AngleDeg
+        outCLine = aCL.Duplicate
+        outOLine = inSeg.Outline.Duplicate
+        outSlabPart = mySDObj.ExtractPortion(outOLine, aCL)
+        outCols = New sSDRCColumns(0)
+        For k = 1 To mySDObj.Columns.Count
+            If outOLine.CheckPointInside(mySDObj.Columns(k).Center) Then outCols.Add(mySDObj.Columns(k))
+        Next
+        outTopProf = inSeg.RebarPoints.GetTopAstProfile
+        outBotProf = inSeg.RebarPoints.GetBotAstProfile
+        outTopPgs = New sPolygons2D(0)
+        outBotPgs = New sPolygons2D(0)
+        For k = 1 To outSlabPart.Slabs.Count
+            Dim aTop As sPolygon2D = outSlabPart.Slabs(k).GetSurfaceInPlan(SurfaceLocations.Top)
+            aTop.ParentID = "S" & k.ToString
+            outTopPgs.Add(aTop)
+            Dim aBot As sPolygon2D = outSlabPart.Slabs(k).GetSurfaceInPlan(SurfaceLocations.Bottom)
+            aBot.ParentID = "S" & k.ToString
+            outBotPgs.Add(aBot)
+        Next
+        outCLine.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        outOLine.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        outSlabPart.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        outCols.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        outTopPgs.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        outBotPgs.Move(-aCL.Pt1.X, -aCL.Pt1.Y)
+        If aRot <> 0 Then
+            outCLine.Rotate(aRot)
+            outOLine.Rotate(aRot)
+            outSlabPart.Rotate(aRot)
+            outCols.Rotate(aRot)
+            outTopPgs.Rotate(aRot)
+            outBotPgs.Rotate(aRot)
+        End If
+    End Sub
+    ''' <summary>
+    ''' The top and bottom surfaces of all slabs, with the openings as holes, grouped by level
+    ''' (highest first) and turned into the frame of the strip whose plan centre line is inCL.
+    ''' </summary>
+    Protected Function GetZPlanesForRegion(ByVal inCL As sLine2D) As sObjectsAtZPlane()
+        Dim aPgs As New sPolygons2D(0)
+        For k = 1 To mySDObj.Slabs.Count
+            aPgs.Add(mySDObj.Slabs(k).GetSurfaceInPlan(SurfaceLocations.Top))
+            aPgs.Add(mySDObj.Slabs(k).GetSurfaceInPlan(SurfaceLocations.Bottom))
+        Next
+        For k = 1 To mySDObj.Openings.Count
+            Dim aHole As sPolygon2D = mySDObj.Openings(k).MidPlane.Duplicate
+            aHole.IsHole = True
+            aPgs.Add(aHole)
+        Next
+        aPgs.Move(-inCL.Pt1.X, -inCL.Pt1.Y)
+        If inCL.AngleDeg <> 0 Then aPgs.Rotate(inCL.AngleDeg)
+        Dim aPlanes As New sObjectsAtZPlanes(aPgs)
+        Return aPlanes.Items
+    End Function
+    ''' <summary>
+    ''' The index of the strip holding inSeg and of inSeg within it; both stay 0 when it is not
+    ''' found.
+    ''' </summary>
+    Protected Sub FindStripOfSegment(ByVal inSeg As sSDRebarStripSegment, ByRef outStrip As Integer, ByRef outSeg As Integer)
+        For i = 1 To mySDObj.RebarStrips.Count
+            For j = 1 To mySDObj.RebarStrips(i).Segments.Count
+                Dim aSeg As sSDRebarStripSegment = mySDObj.RebarStrips(i).Segments(j)
+                If aSeg.IDName = inSeg.IDName And cApp.IsEqual(aSeg.Pt1.X, inSeg.Pt1.X) And cApp.IsEqual(aSeg.Pt1.Y, inSeg.Pt1.Y) _
+                   And cApp.IsEqual(aSeg.Pt2.X, inSeg.Pt2.X) And cApp.IsEqual(aSeg.Pt2.Y, inSeg.Pt2.Y) Then
+                    outStrip = i
+                    outSeg = j
+                    Exit Sub
+                End If
+            Next
+        Next
+    End Sub
     Public Overrides Function UpdateRebarsAfterEditing() As FunctionResponse
         Call GenerateRebarSchedule()
         ' The schedule is rebuilt and the cancel backup emptied, so a later cancel has nothing to
@@ -1176,6 +1354,39 @@ Partial Public Class cDetObjMatRC
         End If
 
     End Function
+    ''' <summary>
+    ''' The plan callouts of the bars of every region, top and/or bottom, turned from the strip
+    ''' frame into plan by the region's original centre line.
+    ''' </summary>
+    Private Function GenerateRebarPlanView(ByVal inView As cDetBaseView, ByVal inAddTopBars As Boolean, ByVal inAddBotBars As Boolean) As sView2D
+        Dim aView As New sView2D("Test")
+        For i = 1 To myDetRegions.Count
+            Dim aDReg As sDetailRegionMat = myDetRegions(i)
+            If inAddTopBars Then
+                AddRegionCallsInPlan(aView, aDReg, aDReg.TopQuads, SurfaceLocations.Top, RCDetViewItems.RebarSlabPlanTop.ToString)
+            End If
+            If inAddBotBars Then
+                AddRegionCallsInPlan(aView, aDReg, aDReg.BotQuads, SurfaceLocations.Bottom, RCDetViewItems.RebarSlabPlanBot.ToString)
+            End If
+        Next
+        Return aView
+    End Function
+    Private Sub AddRegionCallsInPlan(ByRef inView As sView2D, ByVal inDR As sDetailRegionMat, ByVal inQuads As sDetailTrapezoids, _
+                                     ByVal inLoc As SurfaceLocations, ByVal inLineTag As String)
+        Dim aRot As Double = -inDR.CLOrginal.AngleDeg
+        For j = 1 To inQuads.Count
+            For k = 1 To inQuads(j).AstProf.Peaks.Count
+                Dim aCalls As sLineDotCalls = inQuads(j).AstProf.Peaks(k).BarExts.GetCalloutsInPlan(-1, -1, -1, inLoc, inQuads(j).LayerID)
+                For m = 1 To aCalls.Count
+                    aCalls.Items(m).Lines.AssignDispTag(inLineTag)
+                    aCalls.Items(m).CallOut.DispTag = RCDetViewItems.RebarSlabPlanCall.ToString
+                Next
+                If aRot <> 0 Then aCalls.Rotate(aRot)
+                aCalls.Move(inDR.CLOrginal.Pt1.X, inDR.CLOrginal.Pt1.Y)
+                inView.RebarCalls.Add(aCalls)
+            Next
+        Next
+    End Sub
     Private Function GenerateAllRebarView(ByVal inView As cDetBaseView, ByVal inAddTopBars As Boolean, ByVal inAddBotBars As Boolean) As sView2D
         Dim noRegs As Integer = myDetRegions.Count
         Dim aBarLayerView As New sView2D("Test")
@@ -1427,6 +1638,70 @@ Partial Public Class cDetObjMatRC
             Next
         Next
     End Function
+    Public Overrides Function SynchronizeWithPrevious(ByVal inObj As cDetObjectSlab) As FunctionResponse
+        Dim aPrev As cDetObjMatRC = TryCast(inObj, cDetObjMatRC)
+        If aPrev Is Nothing Then Return FunctionResponse.NotOK
+        Return SynchoriseRebarRegions(aPrev.myDetRegions)
+    End Function
+    ''' <summary>
+    ''' Sums the provided steel of every region's bars into its required-steel profiles again.
+    ''' </summary>
+    Public Overrides Sub UpdatedComputedAstProfile()
+        For i = 1 To myDetRegions.Count
+            myDetRegions.Items(i).UpdateProvidedProfile()
+        Next
+    End Sub
+    ''' <summary>
+    ''' Steel provided at the plan point (inX, inY) by the regions whose outline holds it, as area
+    ''' per unit width: the provided area of the region's profile at that station over the region's
+    ''' width there. Layer A goes into T1/B1 and layer B into T2/B2, with the bar angle (the strip
+    ''' direction, degrees) and the cover of each. Where regions of one layer overlap, the larger
+    ''' value is kept. Found stays False when no region holds the point.
+    ''' </summary>
+    Public Overrides Function GetProvidedReinforcement(ByVal inX As Double, ByVal inY As Double) As sSlabProvidedReinf
+        Dim aProv As sSlabProvidedReinf
+        For i = 1 To myDetRegions.Count
+            Dim aDR As sDetailRegionMat = myDetRegions(i)
+            Dim aAng As Double = aDR.CLOrginal.AngleDeg
+            Dim aPt As New sPoint2D(inX, inY)
+            aPt.Move(-aDR.CLOrginal.Pt1.X, -aDR.CLOrginal.Pt1.Y)
+            If aAng <> 0 Then aPt.Rotate(aAng)
+            If aDR.OLine.CheckPointInside(aPt) Then
+                Dim aWidth As Double = 0
+                Dim aCuts As sLines2D = aDR.OLine.ClipLine(New sLine2D(aPt.X, -10000, aPt.X, 10000))
+                For k = 1 To aCuts.Count
+                    aWidth += aCuts(k).Length
+                Next
+                If aWidth > 0 Then
+                    Dim aTop As Double = 0
+                    Dim aBot As Double = 0
+                    If aDR.TopProf.Points IsNot Nothing Then aTop = aDR.TopProf.GetAstPointForDist(aPt.X).Prov / aWidth
+                    If aDR.BotProf.Points IsNot Nothing Then aBot = aDR.BotProf.GetAstPointForDist(aPt.X).Prov / aWidth
+                    Dim aCovT As Double = myMatProps.CoverT
+                    Dim aCovB As Double = myMatProps.CoverB
+                    If aDR.TopQuads.Count > 0 Then aCovT = aDR.TopQuads(1).CoverTop
+                    If aDR.BotQuads.Count > 0 Then aCovB = aDR.BotQuads(1).CoverBot
+                    aProv.Found = True
+                    If aDR.LayerID = RebarStripLayerTypes.StripB Then
+                        aProv.T2 = Math.Max(aProv.T2, aTop)
+                        aProv.B2 = Math.Max(aProv.B2, aBot)
+                        aProv.T2ang = aAng
+                        aProv.B2ang = aAng
+                        aProv.T2Cover = aCovT
+                        aProv.B2Cover = aCovB
+                    Else
+                        aProv.T1 = Math.Max(aProv.T1, aTop)
+                        aProv.B1 = Math.Max(aProv.B1, aBot)
+                        aProv.T1ang = aAng
+                        aProv.B1ang = aAng
+                        aProv.T1Cover = aCovT
+                        aProv.B1Cover = aCovB
+                    End If
+                End If
+            End If
+        Next
+        Return aProv
+    End Function
     '---------------- View Generation Functions ------------------------------------------------------------
     Private Function GenerateRebarTableView(ByRef inView As cDetBaseView) As FunctionResponse
         '--------- Copy here relevent rebar table from the Model itself -------------------------
@@ -1583,6 +1858,23 @@ Partial Public Class cDetObjMatRC
         Me.mySDObj.WriteToXML(inFile, inTabs, "SDSlabObject")
         myDetRegions.XMLTag = "DetailRegionsMat"
         myDetRegions.WriteToXML(inFile, inTabs)
+    End Sub
+    ''' <summary>
+    ''' Reads back what WriteLocalObjectsToXML writes: the slab object and the detail regions.
+    ''' </summary>
+    Protected Overrides Sub ReadLocalObjectsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
+        With inFile
+            Do Until .EOF
+                .ReadNextLine()
+                Select Case .TagText
+                    Case "SDSlabObject" : Me.mySDObj.ReadFromXML(inFile, .TagTextEnd)
+                    Case "DetailRegionsMat"
+                        myDetRegions.XMLTag = "DetailRegionsMat"
+                        myDetRegions.ReadFromXML(inFile, .TagTextEnd)
+                    Case inEndTag : Exit Do
+                End Select
+            Loop
+        End With
     End Sub
     Public Overrides Function ApplyEditedRebarsToCurrent() As FunctionResponse
         ' Edited bars are carried over by matching centrelines against myOldDetRegions before

@@ -721,7 +721,7 @@ Partial Public Class cDetObjWallGroupRC
                 For j = 1 To aCos1.Count
                     ' Only the first polyline of each horizontal call gets the bar tag.
                     ' Vertical bars are shown as dots in plan.
-                    aCos1.Items(j).Lines().PLines(1).DispTag() = RCDetViewItems.RebarWallXSEle.ToString
+                    aCos1.Items(j).Lines.PLines(1).DispTag = RCDetViewItems.RebarWallXSEle.ToString
                     aCos1.Items(j).CallOut.DispTag = RCDetViewItems.RebarWallXSCall.ToString
                 Next
                 aCos1.AssignDispTag(RCDetViewItems.RebarWallXSEle.ToString)

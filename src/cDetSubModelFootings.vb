@@ -73,7 +73,7 @@ Partial Public Class cDetSubModelFootings
         inView.View2D = myRebarSched.RebarScheduleView(inView.Caption)
     End Function
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
-        inView.View2D = GenerateRebarBOQ(inView.Caption)
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
     End Function
     Private Function GenerateTableView(ByRef inView As cDetBaseView) As FunctionResponse
 

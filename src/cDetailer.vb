@@ -267,11 +267,14 @@ Public Class cDetailer
     End Function
     Public Overridable Function ShowDrawings() As FunctionResponse
 
-        Return FunctionResponse.NotOK
+        Application.Run(New fCDMain)
+        Return FunctionResponse.OK
     End Function
     Public Overridable Function ShowDrawingsAsDLL() As FunctionResponse
 
-        Return FunctionResponse.NotOK
+        Dim tMain As New fCDMain
+        tMain.ShowDialog()
+        Return FunctionResponse.OK
 
     End Function
 

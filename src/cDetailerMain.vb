@@ -101,6 +101,7 @@ Partial Public Class cDetailerMain
         End Select
 
         Try
+            mDetailing.InitializeApplication()
         Catch ex As Exception
             If ex.Message = "Resource Files Not Found." Then
                 cApp.HandleException(ex, "mDetailing.MissingResources", "Resource Files Could not be opened." & _

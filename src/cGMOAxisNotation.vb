@@ -10,9 +10,9 @@ Friend Class cGMOAxisNotation : Inherits cGeometricObject
     End Sub
 
     Sub New(ByVal inLx As Double, ByVal inBx As Double, _
-                          ByVal inCap1 As String, _
-                          ByVal inCap2 As String, _
-                          ByVal inCap3 As String)
+                          Optional ByVal inCap1 As String = "X", _
+                          Optional ByVal inCap2 As String = "Y", _
+                          Optional ByVal inCap3 As String = "Z")
 
     End Sub
 

@@ -23,6 +23,37 @@ Partial Public Class cGeomMesh : Inherits cBaseObject
         Initialize()
     End Sub
 
+    ''' <summary>
+    ''' Empties every set and the bounds.
+    ''' </summary>
+    Sub Initialize()
+        myPoints = New sGMPoints(0)
+        myLines = New sGMLines(0)
+        myPLines = New sGMPlines(0)
+        myQuads = New sGMAreas(0)
+        myTetras = New sGMSolids(0)
+        myRebars = New sRebarPlines3D(0)
+        myBounds = New sGMBounds
+        myBounds.Model = New sBounds3D(0)
+        myBounds.Proj = New sBounds2D(0)
+        myBounds.Device = New sBounds2D(0)
+    End Sub
+
+    ''' <summary>
+    ''' Bounds of all the sets from scratch (as UpdateBounds), with the model sizes worked out; they
+    ''' are also kept as Bounds.
+    ''' </summary>
+    Function ComputeBounds() As sGMBounds
+        Dim oBounds As New sGMBounds
+        oBounds.Model = New sBounds3D(0)
+        oBounds.Proj = New sBounds2D(0)
+        oBounds.Device = New sBounds2D(0)
+        UpdateBounds(oBounds)
+        oBounds.ComputeSize()
+        myBounds = oBounds
+        Return oBounds
+    End Function
+
     Shadows ReadOnly Property Bounds() As sGMBounds
         Get
             Return myBounds

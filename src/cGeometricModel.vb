@@ -204,7 +204,7 @@ Public Class cGeometricModel
 
     End Function
     Public Overridable Function GenerateMesh() As cGeomMesh
-        myCurrGridSys.GenerateLocalMesh(MeshTypes.Lines)
+        myCurrGridSys.GenerateLocalMesh(MeshTypes.Lines, cApp.ViewSettings)
 
     End Function
     Public Function SetIdentityMatrix() As SelteVo.FunctionResponse

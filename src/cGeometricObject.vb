@@ -929,6 +929,35 @@ Partial Public Class cGeometricObject
     End Function
 
     ''' <summary>
+    ''' Reads the reference points that WriteToXML writes (one Point3D line each, model
+    ''' coordinates) up to inEndTag.
+    ''' </summary>
+    Public Sub ReadRefPointsFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String)
+        myCLRep.RefPoints = ReadRefPointsFromXMLLib(inFile, inEndTag)
+    End Sub
+
+    ''' <summary>
+    ''' The reference points up to inEndTag, 1-based (slot 0 unused).
+    ''' </summary>
+    Private Shared Function ReadRefPointsFromXMLLib(ByRef inFile As cXMLFile, ByVal inEndTag As String) As sGMPoint()
+        Dim outPts(0) As sGMPoint
+        Dim N As Integer = 0
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Point3D"
+                    N += 1
+                    ReDim Preserve outPts(N)
+                    outPts(N) = New sGMPoint(0, 0, 0)
+                    outPts(N).Model.FromAttrPairList(inFile.AttributesPairString(","))
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return outPts
+    End Function
+
+    ''' <summary>
     ''' Reading stops at inEndTag, at this object's own closing tag, or at end of file. Unknown tags
     ''' are skipped, and for tags sharing a value the first matching Case wins.
     ''' </summary>

@@ -83,6 +83,22 @@ Partial Public Class fCDFileImportDrawingTitle
         inMod.GrObjects.Add(myClinetArea, "")
     End Sub
 
+    ''' <summary>
+    ''' Reads myFileName through myReader and shows the view read over the sheet outline. The view
+    ''' and the view options made from its layers are what cmdOK takes.
+    ''' </summary>
+    Private Sub OpenFileAndPreview()
+        myReader = New cDXFReader
+        If myReader.ReadNativeModel(myFileName) <> FunctionResponse.OK Then Exit Sub
+        myVOpts = myReader.GetViewOptionsFromLayers
+        myView = myReader.GetView2D
+        Dim aModel As New cGraphicModel
+        AddOuLineEntities(aModel)
+        aModel.GrObjects.Add(myView, "")
+        myViewer.GraphicModel = aModel
+        myViewer.ResetView(True)
+    End Sub
+
     Private Sub btnOpen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOpen.Click
         With dlgOpen
             .Title = " Select Drawing File "

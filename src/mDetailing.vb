@@ -18,6 +18,58 @@ Module mDetailing
         Return sArray
     End Function
 
+    ''' <summary>
+    ''' The program's start. The analysis program names the activation file it wrote (one
+    ''' ZENLELIXDetAppActivation node) as the first argument; with none, the stand-alone detailer starts.
+    ''' </summary>
+    Public Sub Main()
+        Dim tArgs() As String = GetCommandLineArgs()
+        Application.EnableVisualStyles()
+        cAppDet.DetActivation = New sDetAppActivation(0)
+        If tArgs(0) <> "" Then
+            Dim tFile As New cXMLFile(tArgs(0), OpenMode.Input)
+            cAppDet.DetActivation.ReadFromXML(tFile, "/ZENLELIXDetAppActivation")
+            tFile.CloseFile()
+        Else
+            cAppDet.DetActivation.ProgName = "Detailer"
+        End If
+        InitializeDetailer()
+    End Sub
+
+    ''' <summary>
+    ''' Creates the application objects and sets the shared state every job reads, for the
+    ''' activation in cAppDet.DetActivation: folders, activity log, units, rebar set, error
+    ''' messages, preference sets, sheet sizes and scales, print documents.
+    ''' </summary>
+    Friend Sub InitializeApplication()
+        cApp.CurrentApp = New cAppDet
+        cApp.TempPath = IO.Path.Combine(IO.Path.GetTempPath(), "SelteVo") & IO.Path.DirectorySeparatorChar
+        IO.Directory.CreateDirectory(cApp.TempPath)
+        cApp.ResurcePath = cApp.AppPath & "Resources\"
+        cApp.LocalLanguage = LocalLanguages.English
+        cApp.UserInterfaceLevel = UserInterfaceLevels.Advance
+        cApp.UserInterfaceStyle = UserInterfaceStyle.XP
+        cApp.ActivityLog = New cActivityLog
+        cApp.UndoList = New cOperations
+        cApp.PrintDocDrg = New Printing.PrintDocument
+        cApp.PrintDocView = New Printing.PrintDocument
+        cApp.ErrorMessages.OpenFromXML(cAppDet.GetPathPrefixMessageFile() & "ErrorMessages.CSFD")
+        cApp.WorkUnits = New cWorkUnitsZENLELIX
+        If cAppDet.DetActivation.DataBaseUnits <= eDataBaseUnits.Eng_Kip_ft Then
+            cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.US)
+        Else
+            cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.Metric)
+        End If
+        cApp.RebarSet = New cRebarSetZENLELIX
+        cApp.RebarSet.InitializeFromFile(cApp.ResurcePath & "General\RebarSets.ssf", cAppDet.DetActivation.RebarSet)
+        cAppDet.DrgSizes = New sDODrawingSizesList(0)
+        cAppDet.DrgScales = New sDODrawingScalesList(0)
+        cAppDet.DetRunOptions = New sDetailRunOptions(0)
+        cAppDet.PrefSets = New cDetailingPrefSets
+        cAppDet.DetActivation.InitialzePreferences()
+        cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
+    End Sub
+
     Friend Function InitializeDetailer() As FunctionResponse
         ' ProgName is matched case-insensitively under Option Compare Text; any unknown name, like
         ' "Detailer", gets the stand-alone detailer.
@@ -36,6 +88,7 @@ Module mDetailing
         End Select
 
         Try
+            InitializeApplication()
             cAppDet.Detailer.StartApplication()
         Catch ex As System.Exception
             ' Routing depends on the exception's exact message text, so changing that text in

@@ -369,6 +369,78 @@ Public Structure sGMSolid
 	Public Sub ClearSelection()
         Faces.ClearSelection()
     End Sub
+    ''' <summary>
+    ''' A face through the given model points (x, y, z triples), alive.
+    ''' </summary>
+    Private Shared Function MakeFace(ByVal ParamArray inXYZ() As Double) As sGMArea
+        Dim n As Integer = (inXYZ.GetUpperBound(0) + 1) \ 3
+        Dim oFace As New sGMArea
+        oFace.Points = New sGMPoints(n)
+        For i As Integer = 1 To n
+            oFace.Points.Points(i) = New sGMPoint(inXYZ(3 * i - 3), inXYZ(3 * i - 2), inXYZ(3 * i - 1))
+        Next
+        oFace.Alive = True
+        Return oFace
+    End Function
+
+    ''' <summary>
+    ''' The unit cube about the origin (-0.5 to 0.5 on each axis), six faces each running
+    ''' counter-clockwise seen from outside.
+    ''' </summary>
+    Public Sub MakeCube()
+        Dim h As Double = 0.5
+        Faces = New sGMAreas(6)
+        Faces.Areas(1) = MakeFace(-h, -h, -h, -h, h, -h, h, h, -h, h, -h, -h)
+        Faces.Areas(2) = MakeFace(-h, -h, h, h, -h, h, h, h, h, -h, h, h)
+        Faces.Areas(3) = MakeFace(-h, -h, -h, h, -h, -h, h, -h, h, -h, -h, h)
+        Faces.Areas(4) = MakeFace(h, -h, -h, h, h, -h, h, h, h, h, -h, h)
+        Faces.Areas(5) = MakeFace(h, h, -h, -h, h, -h, -h, h, h, h, h, h)
+        Faces.Areas(6) = MakeFace(-h, h, -h, -h, -h, -h, -h, -h, h, -h, h, h)
+        Alive = True
+    End Sub
+
+    ''' <summary>
+    ''' A cone cut square to its axis: radius 1 at Z = -0.5 and inTopRadius at Z = 0.5, its round
+    ''' made of inSides flat sides (3 at least), with both end faces.
+    ''' </summary>
+    Public Sub MakeCone(ByVal inTopRadius As Double, ByVal inSides As Integer)
+        If inSides < 3 Then inSides = 3
+        Faces = New sGMAreas(inSides + 2)
+        Dim oBot As New sGMArea
+        Dim oTop As New sGMArea
+        oBot.Points = New sGMPoints(inSides)
+        oTop.Points = New sGMPoints(inSides)
+        For i As Integer = 1 To inSides
+            Dim a1 As Double = 2 * Math.PI * (i - 1) / inSides
+            Dim a2 As Double = 2 * Math.PI * i / inSides
+            Faces.Areas(i) = MakeFace(Math.Cos(a1), Math.Sin(a1), -0.5, Math.Cos(a2), Math.Sin(a2), -0.5, _
+                                      inTopRadius * Math.Cos(a2), inTopRadius * Math.Sin(a2), 0.5, _
+                                      inTopRadius * Math.Cos(a1), inTopRadius * Math.Sin(a1), 0.5)
+            oBot.Points.Points(inSides - i + 1) = New sGMPoint(Math.Cos(a1), Math.Sin(a1), -0.5)
+            oTop.Points.Points(i) = New sGMPoint(inTopRadius * Math.Cos(a1), inTopRadius * Math.Sin(a1), 0.5)
+        Next
+        oBot.Alive = True
+        oTop.Alive = True
+        Faces.Areas(inSides + 1) = oBot
+        Faces.Areas(inSides + 2) = oTop
+        Alive = True
+    End Sub
+
+    ''' <summary>
+    ''' A pyramid on a unit square base about the origin in the XY plane, its tip at (0, 0, 1):
+    ''' the base and four triangles.
+    ''' </summary>
+    Public Sub MakePyramid()
+        Dim h As Double = 0.5
+        Faces = New sGMAreas(5)
+        Faces.Areas(1) = MakeFace(-h, -h, 0, -h, h, 0, h, h, 0, h, -h, 0)
+        Faces.Areas(2) = MakeFace(-h, -h, 0, h, -h, 0, 0, 0, 1)
+        Faces.Areas(3) = MakeFace(h, -h, 0, h, h, 0, 0, 0, 1)
+        Faces.Areas(4) = MakeFace(h, h, 0, -h, h, 0, 0, 0, 1)
+        Faces.Areas(5) = MakeFace(-h, h, 0, -h, -h, 0, 0, 0, 1)
+        Alive = True
+    End Sub
+
     Public Function WriteToXML(ByVal inFileNo As Integer, ByVal inIndent As String) As Boolean
     End Function
 End Structure

@@ -248,6 +248,47 @@ Partial Module mMeshing
         End If
         GenPointsInRegionFromBoundary = RetVal.Clone
     End Function
+    ''' <summary>
+    ''' Quads between two paths of the same length (1-based), pairing point i of each: the quad i
+    ''' joins points i and i + 1 of both paths, in the corner order of GenerateMeshFrom4Points.
+    ''' </summary>
+    Function MakeQuadsFromTwoPaths(ByVal inPath1() As sGMPoint, ByVal inPath2() As sGMPoint, _
+                                   Optional ByVal inDispTag As String = "", _
+                                   Optional ByVal isWindingPositive As Boolean = True) As sGMArea()
+        Dim n As Integer = Math.Min(inPath1.GetUpperBound(0), inPath2.GetUpperBound(0))
+        Dim outAreas(Math.Max(n - 1, 0)) As sGMArea
+        For i As Integer = 1 To n - 1
+            outAreas(i) = GenerateMeshFrom4Points(inPath1(i), inPath1(i + 1), inPath2(i), inPath2(i + 1), isWindingPositive)
+            outAreas(i).DispTag = inDispTag
+            outAreas(i).Alive = True
+        Next i
+        Return outAreas
+    End Function
+
+    ''' <summary>
+    ''' One quad per cell of a grid of points (indices 1 to the upper bounds of both dimensions),
+    ''' cell (i, j) joining points (i, j), (i + 1, j), (i, j + 1) and (i + 1, j + 1) in the corner
+    ''' order of GenerateMeshFrom4Points. The quads come back 1-based, row i after row i.
+    ''' </summary>
+    Function GenerateMeshFromPointArray(ByVal inPts(,) As sGMPoint, _
+                                        Optional ByVal isCCW As Boolean = True, _
+                                        Optional ByVal inDispTag As String = "") As sGMArea()
+        Dim nU As Integer = inPts.GetUpperBound(0)
+        Dim nV As Integer = inPts.GetUpperBound(1)
+        Dim nQuads As Integer = Math.Max(nU - 1, 0) * Math.Max(nV - 1, 0)
+        Dim outAreas(nQuads) As sGMArea
+        Dim k As Integer = 0
+        For i As Integer = 1 To nU - 1
+            For j As Integer = 1 To nV - 1
+                k += 1
+                outAreas(k) = GenerateMeshFrom4Points(inPts(i, j), inPts(i + 1, j), inPts(i, j + 1), inPts(i + 1, j + 1), isCCW)
+                outAreas(k).DispTag = inDispTag
+                outAreas(k).Alive = True
+            Next j
+        Next i
+        Return outAreas
+    End Function
+
     Function GenerateMeshFrom4Points(ByVal inPt1 As sGMPoint, ByVal inPt2 As sGMPoint, _
     ByVal inPt3 As sGMPoint, ByVal inPt4 As sGMPoint, Optional ByVal isCCW As Boolean = True) As sGMArea
         Dim N As Long
@@ -311,7 +352,7 @@ Partial Module mMeshing
         mat = sMatrix.RotationZ(cApp.DegToRadDouble(-inAngle))
         LeftPipe.TransformByMatrix(mat)
         BentPipe.AddAreas(LeftPipe.Areas)
-        Return BentPipe.Areas()
+        Return BentPipe.Areas
     End Function
 
     Function MeshPipeCutOnRightEnd(inR As Double, inL As Double, _
@@ -381,7 +422,7 @@ Partial Module mMeshing
         LenL = inL + LenL
         pipeE.Areas = WrapMeshOnCylinder(pipeE.Areas, inR, 0, 360, 0, LenL)
         pipeE.TransformByMatrix(sMatrix.RotationX(Math.PI / 2))
-        MeshPipeCutOnRightEnd = pipeE.Areas()
+        MeshPipeCutOnRightEnd = pipeE.Areas
     End Function
     Function MeshRectangularTubeBend(inL1 As Double, inL2 As Double, _
                                     inAngle As Double, _
@@ -605,7 +646,7 @@ Partial Module mMeshing
             Area3 = Area2.Duplicate
             Area0.AddAreas(Area3.Areas)
         End If
-        Return Area0.Areas()
+        Return Area0.Areas
     End Function
     Function MeshRectangleWithCircleHoleInCenter(ByVal inW As Double, _
                                                     ByVal inH As Double, _
@@ -656,7 +697,7 @@ Partial Module mMeshing
             Area3 = Area0.Duplicate
             Area1.AddAreas(Area3.Areas)
         End If
-        Return Area1.Areas()
+        Return Area1.Areas
     End Function
     Function MeshSphericalDome(ByVal inR As Double, _
                                   ByVal inTy1 As Double, ByVal inTy2 As Double, _
@@ -706,7 +747,7 @@ Partial Module mMeshing
                        inDispTag, True)
             retQua.AddAreas(Area1)
         Next i
-        MeshSphericalDome = retQua.Areas()
+        MeshSphericalDome = retQua.Areas
     End Function
     Function MeshCircularPipe(inR As Double, inL As Double, inTDiv As Long, _
            inLDiv As Long, _
@@ -820,7 +861,7 @@ Partial Module mMeshing
         mat = sMatrix.RotationY(Math.PI)
         Area2.TransformByMatrix(mat)
 
-        MeshCircleWithCircleHole = Area2.Areas()
+        MeshCircleWithCircleHole = Area2.Areas
     End Function
     Function MeshCircleWithRectangleHole(inR As Double, inW As Double, _
         inH As Double, inDivX As Long, inDivY As Long, _
@@ -862,7 +903,7 @@ Partial Module mMeshing
         Tri1.RotateAboutZ(-1, 0)
         newTri.AddAreas(Tri1.Areas)
 
-        Return newTri.Areas()
+        Return newTri.Areas
     End Function
     Function MeshStraightCircleSegment(inR1 As Double, inR2 As Double, _
                                inT1 As Double, inT2 As Double, _

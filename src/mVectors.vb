@@ -492,6 +492,37 @@ Module mVectors
         Next
     End Function
 
+    ''' <summary>
+    ''' The constant d of the plane a x + b y + c z + d = 0 through three points, (a, b, c) being
+    ''' the normal (P2 - P1) x (P3 - P1), made unit length when inNormalize. outErr is 1 when the
+    ''' points lie on one line (no plane; 0 is returned), else 0.
+    ''' </summary>
+    Public Function GetPlaneConstant(ByVal inPt1 As sPoint3D, ByVal inPt2 As sPoint3D, ByVal inPt3 As sPoint3D, _
+                                     ByVal inNormalize As Boolean, ByRef outErr As Integer) As Double
+        Dim ax As Double = inPt2.X - inPt1.X, ay As Double = inPt2.Y - inPt1.Y, az As Double = inPt2.Z - inPt1.Z
+        Dim bx As Double = inPt3.X - inPt1.X, by As Double = inPt3.Y - inPt1.Y, bz As Double = inPt3.Z - inPt1.Z
+        Dim nx As Double = ay * bz - az * by
+        Dim ny As Double = az * bx - ax * bz
+        Dim nz As Double = ax * by - ay * bx
+        Dim nl As Double = Math.Sqrt(nx * nx + ny * ny + nz * nz)
+        outErr = 0
+        If nl <= 0 Then
+            outErr = 1
+            Return 0
+        End If
+        If inNormalize Then
+            nx /= nl : ny /= nl : nz /= nl
+        End If
+        Return -(nx * inPt1.X + ny * inPt1.Y + nz * inPt1.Z)
+    End Function
+
+    ''' <summary>
+    ''' Where the two model lines, taken as rays in plan, meet (as RayIntersection2D).
+    ''' </summary>
+    Public Function GetLineIntersection(ByVal inLine1 As sGMLine, ByVal inLine2 As sGMLine, ByRef outPoint As sGMPoint) As LineLineChecks
+        Return RayIntersection2D(inLine1, inLine2, outPoint)
+    End Function
+
     ' sin^2 of the smallest angle between lines that are not taken as parallel.
     Private Const ParallelSqrEpsilon As Double = 0.000000000001
 

@@ -356,7 +356,7 @@ Public Structure sCircularArc
             Dim pen As System.Drawing.Pen = .GetPen
             ' GDI+ measures arc angles clockwise, so the counterclockwise angles are negated.
             ' DrawArc takes the rectangle of the full circle.
-            inPaper.DrawArc(pen, Rect, -Me.StartAngle, -Me.SweepAngle)
+            inPaper.DrawArc(pen, Rect, CSng(-Me.StartAngle), CSng(-Me.SweepAngle))
             ' The pen is disposed after this one call, so GetPen must return a pen that
             ' nothing else keeps.
             pen.Dispose()

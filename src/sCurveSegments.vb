@@ -362,6 +362,147 @@ Partial Public Structure sCurveSegment
 
 #End Region
 
+#Region "Construction and transforms"
+    ''' <summary>
+    ''' A segment of the given type through the base points (1-based; copied). A Circular segment
+    ''' takes its first, second and third points as start, a point on the arc, and end.
+    ''' </summary>
+    Public Sub New(ByVal inPts() As sPoint2D, ByVal inType As CurveTypes)
+        myPoints = New sPoints2D(inPts).Duplicate
+        CurveType = inType
+        UpdateArc()
+    End Sub
+
+    ''' <summary>
+    ''' Rebuilds the arc of a Circular segment from its base points.
+    ''' </summary>
+    Private Sub UpdateArc()
+        If CurveType = CurveTypes.Circular AndAlso myPoints.Count >= 3 Then
+            myArc = New sCircularArc(myPoints.Points(1), myPoints.Points(3), myPoints.Points(2))
+        End If
+    End Sub
+
+    Public Sub Move(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Move
+        myPoints.Move(inDx, inDy)
+        UpdateArc()
+    End Sub
+
+    Public Sub Rotate(ByVal inAngle As Double) Implements iGraphicEntity2D.Rotate
+        myPoints.Rotate(inAngle)
+        UpdateArc()
+    End Sub
+
+    Public Sub Rotate(ByVal inCX As Double, ByVal inCY As Double) Implements iGraphicEntity2D.Rotate
+        myPoints.Rotate(inCX, inCY)
+        UpdateArc()
+    End Sub
+
+    Public Sub Scale(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntity2D.Scale
+        myPoints.Scale(inDx, inDy)
+        UpdateArc()
+    End Sub
+
+    ''' <summary>
+    ''' The points along the curve, no further apart than about inMinLength where the curve type
+    ''' allows: a Circular segment is divided along its arc, a BSpline is meshed, and other types
+    ''' give their base points.
+    ''' </summary>
+    Public Function GetGeneratedPoints(ByVal inMinLength As Double) As sPoints2D
+        Dim n As Integer = myPoints.Count
+        Select Case CurveType
+            Case CurveTypes.Circular
+                If myArc.Radius > 0 And inMinLength > 0 Then
+                    Dim tPts As sPoints2D = myArc.GetPoints(inMinLength)
+                    If tPts.Count > 0 Then Return tPts
+                    Dim tEnds As New sPoints2D(2)
+                    tEnds.Points(1) = myArc.P1
+                    tEnds.Points(2) = myArc.P2
+                    Return tEnds
+                End If
+            Case CurveTypes.BSpline
+                If n >= 3 And inMinLength > 0 Then
+                    Dim tX(n), tY(n) As Double
+                    For i As Integer = 1 To n
+                        tX(i) = myPoints.Points(i).X
+                        tY(i) = myPoints.Points(i).Y
+                    Next
+                    Dim tN As Integer
+                    Dim tOutX() As Double = Nothing
+                    Dim tOutY() As Double = Nothing
+                    MeshBSplinePoints(n, tX, tY, inMinLength, tN, tOutX, tOutY)
+                    Dim tPts As New sPoints2D(tN)
+                    For i As Integer = 1 To tN
+                        tPts.Points(i) = New sPoint2D(tOutX(i), tOutY(i))
+                    Next
+                    Return tPts
+                End If
+        End Select
+        Return myPoints.Duplicate
+    End Function
+
+    ''' <summary>
+    ''' Draws the curve with the given properties (dashed when inHidden): a Circular segment as its
+    ''' arc, a Linear or Multilinear one through its base points, other types as a smooth curve
+    ''' through them.
+    ''' </summary>
+    Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI, _
+                           ByVal inProps As sDrawProperties, ByVal inHidden As Boolean) As Boolean
+        If myPoints.Count < 2 Or Not inProps.Visible Then Return False
+        Select Case CurveType
+            Case CurveTypes.Circular
+                Dim tArc As sCircularArc = myArc
+                tArc.Drawprops = inProps
+                Return tArc.Draw2D(inPaper, inViewer)
+            Case CurveTypes.None, CurveTypes.Linear, CurveTypes.Multilinear
+                Dim tPF(myPoints.Count - 1) As System.Drawing.PointF
+                For i As Integer = 1 To myPoints.Count
+                    tPF(i - 1) = inViewer.ProjectedToDevice(myPoints.Points(i))
+                Next
+                Dim tPen As System.Drawing.Pen = inProps.GetPen(inHidden)
+                inPaper.DrawLines(tPen, tPF)
+                tPen.Dispose()
+            Case Else
+                Dim tPL As New sPolyLine2D(myPoints.Duplicate.Points)
+                tPL.DrawProps = inProps
+                inViewer.DrawCurve(inPaper, tPL, CurveType)
+        End Select
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Reads back what WriteToXML(inFile, inTabs, inTag) writes, up to inEndTag.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim tCount As Integer = 0
+        Dim tInd As Integer = 0
+        Dim tList() As String
+        Tension = 0
+        Offset = 0
+        myPoints = New sPoints2D(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "CurveType" : CurveType = CType([Enum].Parse(GetType(CurveTypes), inFile.ValString), CurveTypes)
+                Case "Tension" : Tension = inFile.ValDouble
+                Case "Offset" : Offset = inFile.ValDouble
+                Case "Count"
+                    tCount = inFile.ValInteger
+                    myPoints = New sPoints2D(tCount)
+                Case "Point"
+                    tInd += 1
+                    tList = inFile.AttributesPairString(",")
+                    Dim tPt As New sPoint2D(cXMLFile.FindDblAttrFromPairList(tList, "X", 0), cXMLFile.FindDblAttrFromPairList(tList, "Y", 0))
+                    tPt.W = cXMLFile.FindDblAttrFromPairList(tList, "W", 0)
+                    myPoints(tInd) = tPt
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        UpdateArc()
+        Return True
+    End Function
+#End Region
+
 #Region " iGraphicEntity2D implementations "
 
     Public Property ArrowEnd() As sArrowHead Implements iGraphicEntity2D.ArrowEnd
@@ -644,7 +785,7 @@ Public Structure sCurveSegments
 
     End Function
 
-    Public Function RemoveDuplicates() As FunctionResponse
+    Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
         'Only implemented in sPolygon2D
     End Function
 

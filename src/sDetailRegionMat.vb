@@ -372,6 +372,20 @@ Partial Public Structure sDetailRegionMat
 	End Function
 
 
+    ''' <summary>
+    ''' Top peaks of the strip profile, one per support (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateTopAstPeaks() As sSDAstPeaks
+        Return GetStripTopAstPeaks(Me.TopProf, Me.Supports, Me.Spans, Me.DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
+    ''' <summary>
+    ''' Bottom peaks of the strip profile, one per span (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateBotAstPeaks() As sSDAstPeaks
+        Return GetStripBotAstPeaks(Me.BotProf, Me.Supports, Me.Spans, Me.DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
 	Private Sub DetermineRegionType()
 		'based on number and types of contentns - determine colstrip or midstrip
 		'crude implementation --- check for columns within the line
@@ -744,6 +758,28 @@ Partial Public Structure sDetailRegionMat
 		WriteToXML = IsOk
 
 	End Function
+
+    ''' <summary>
+    ''' Reads back what WriteToXML writes: the ID name, original centre line, outline and both quad
+    ''' sets, up to inEndTag or this region's closing tag.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        With inFile
+            Do While Not .EOF
+                .ReadNextLine()
+                Select Case .TagText
+                    Case "IDName" : Me.IDName = .ValString
+                    Case "CLOriginal" : Me.CLOrginal.ReadFromXML(inFile, .TagTextEnd)
+                    Case "Outline" : Me.OLine.ReadFromXML(inFile, .TagTextEnd)
+                    Case "BotQuads" : Me.BotQuads.ReadFromXML(inFile, .TagTextEnd)
+                    Case "TopQuads" : Me.TopQuads.ReadFromXML(inFile, .TagTextEnd)
+                    Case inEndTag : Exit Do
+                    Case "/" & Me.XMLTag : Exit Do
+                End Select
+            Loop
+        End With
+        Return True
+    End Function
 
 	Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
 		'used to compare if an item being added agress with a sort on the collectiocn

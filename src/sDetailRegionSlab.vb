@@ -654,6 +654,20 @@ Public Structure sDetailRegionSlab
         Return inQuads
     End Function
 
+    ''' <summary>
+    ''' Top peaks of the strip profile, one per support (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateTopAstPeaks() As sSDAstPeaks
+        Return GetStripTopAstPeaks(Me.TopProf, Me.Supports, Me.Spans, Me.DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
+    ''' <summary>
+    ''' Bottom peaks of the strip profile, one per span (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateBotAstPeaks() As sSDAstPeaks
+        Return GetStripBotAstPeaks(Me.BotProf, Me.Supports, Me.Spans, Me.DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
     Private Function DetermineSpansAndSupports() As Boolean
 
         Dim iSpans As Integer

@@ -4,7 +4,6 @@ Public Structure sDetailRegions
     Dim Items() As sDetailRegionSlab
     Dim XMLTag As String
     Public Sub New(ByVal inCount As Integer)
-        MyBase.New()
         ' Allocates slots 0 to inCount, so New(3) holds regions 1 to 3.
         Items = New sDetailRegionSlab(inCount) {}
     End Sub 'New

@@ -66,6 +66,40 @@ Partial Public Structure sDetailedRib
     End Function
 
     ''' <summary>
+    ''' A rib runs from its start to its end with supports where the top steel peaks (the crossing
+    ''' beams and ribs) and at both ends; supports closer than 24 are one.
+    ''' </summary>
+    Private Function DetermineSpansAndSupports() As Boolean
+        Dim xTol As Double = DetObj.DetailingTol.SuppDistTol
+        Dim xHighDists() As Double
+
+        Me.Supports = New sSDBeamSupports(0)
+        If Me.TopAstProf.Points IsNot Nothing Then
+            xHighDists = Me.TopAstProf.GetHighDistances(20.0, xTol)
+            Me.Supports.CheckAndAdditionalLines(xHighDists, xTol)
+        End If
+        Me.Supports.Sort()
+        Me.Supports.CheckAndAddEndSupportsForStrips(xTol, Me.CLine.Length)
+        Me.Supports.CombineOverlapingSupports(24.0)
+        Me.Spans = Me.Supports.GenerateSpans
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Top peaks of the rib profile, one per support (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateTopAstPeaks() As sSDAstPeaks
+        Return GetStripTopAstPeaks(Me.TopAstProf, Me.Supports, Me.Spans, DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
+    ''' <summary>
+    ''' Bottom peaks of the rib profile, one per span (see mStripAstPeaks).
+    ''' </summary>
+    Private Function GenerateBotAstPeaks() As sSDAstPeaks
+        Return GetStripBotAstPeaks(Me.BotAstProf, Me.Supports, Me.Spans, DetObj.DetailingTol.Rebars.AstValTol)
+    End Function
+
+    ''' <summary>
     ''' Top peaks are numbered by support. Peak 1 uses the first span, peak Count+1 uses the last
     ''' span, and an inner peak uses the longer of its two neighbours. For example, spans of 20 and
     ''' 25 give 25 for peak 2. IDs above Count+1 return 0.
@@ -1231,6 +1265,29 @@ Partial Public Structure sDetailedRib
 
 
         Return xCallDots
+    End Function
+
+    ''' <summary>
+    ''' The elevation callout of one rib extent for a view line that overlaps the rib from inX1 to
+    ''' inX2 (rib frame) at offset inY: the bar at its level, top bars a top cover below the slab
+    ''' level and bottom bars a bottom cover above the rib bottom, the leader rising inDy for top
+    ''' bars and falling for bottom ones. An extent outside the overlap gives an empty callout.
+    ''' </summary>
+    Private Function GetCallOutForExtentInEleveation(ByVal inExt As sRebarExtentRib, ByVal inX1 As Double, ByVal inX2 As Double, _
+                                                     ByVal inY As Double, ByVal inLoc As RebarLocations, ByVal inCallXFact As Double, _
+                                                     ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall
+        Dim xCall As sLineDotCall
+        Dim xLevel As Double
+        If inExt.X2 <= inX1 Or inExt.X1 >= inX2 Then Return xCall
+        If inLoc = RebarLocations.Bottom Then
+            xLevel = Me.SlabZLevel - Me.Depth + Me.CoverBot + inExt.BarDia / 2
+            xCall = inExt.GetCalloutInElevation(inCallXFact, inDx, -inDy, SurfaceLocations.Bottom)
+        Else
+            xLevel = Me.SlabZLevel - Me.CoverTop - inExt.BarDia / 2
+            xCall = inExt.GetCalloutInElevation(inCallXFact, inDx, inDy, SurfaceLocations.Top)
+        End If
+        xCall.Move(0, xLevel)
+        Return xCall
     End Function
 
     'this code is used to combine all the calls in one section at one datum

@@ -263,6 +263,42 @@ Public Structure sGMArea
             End If
         End If
     End Function
+    ''' <summary>
+    ''' Makes this a live rectangle in the XY plane (Z 0) with its corner at (inX, inY), inW wide
+    ''' and inH high, its four corners running counter-clockwise when inCCW, else clockwise.
+    ''' </summary>
+    Public Sub MakeRectangleXY(ByVal inX As Double, ByVal inY As Double, ByVal inW As Double, ByVal inH As Double, Optional ByVal inCCW As Boolean = True)
+        Points = New sGMPoints(4)
+        Points.Points(1) = New sGMPoint(inX, inY, 0)
+        If inCCW Then
+            Points.Points(2) = New sGMPoint(inX + inW, inY, 0)
+            Points.Points(4) = New sGMPoint(inX, inY + inH, 0)
+        Else
+            Points.Points(2) = New sGMPoint(inX, inY + inH, 0)
+            Points.Points(4) = New sGMPoint(inX + inW, inY, 0)
+        End If
+        Points.Points(3) = New sGMPoint(inX + inW, inY + inH, 0)
+        Alive = True
+    End Sub
+
+    ''' <summary>
+    ''' The edges, from each point to the next and from the last back to the first, with this
+    ''' area's display tag and draw properties.
+    ''' </summary>
+    Public Function GetLines() As sGMLines
+        Dim n As Integer = Points.Count
+        GetLines = New sGMLines(0)
+        If n < 2 Then Exit Function
+        Dim nLins As Integer = If(n = 2, 1, n)
+        If n > 2 AndAlso Points(1).CheckOnPoint(Points(n), cApp.Tol.PointMerge) Then nLins = n - 1
+        GetLines = New sGMLines(nLins)
+        For i As Integer = 1 To nLins
+            Dim j As Integer = If(i = n, 1, i + 1)
+            GetLines.Lines(i) = New sGMLine(Points(i), Points(j), DispTag)
+            GetLines.Lines(i).DrawProps = DrawProps
+        Next
+    End Function
+
     Public Sub ReversOrder()
 
     End Sub

@@ -147,6 +147,29 @@ Partial Public Structure sGMCLPath
     End Function
 
     ''' <summary>
+    ''' A path in the XY plane from the origin along +X for inL1 to a corner, then turning left
+    ''' through 180 - inA degrees (inA is the angle between the two legs) for inL2, the corner
+    ''' rounded to radius inR; meshed about inLMesh apart. NotOK, with the path unchanged, when the
+    ''' rounding does not fit on the legs.
+    ''' </summary>
+    Public Function MakeFilletXY(ByVal inL1 As Double, ByVal inL2 As Double, ByVal inA As Double, ByVal inR As Double, ByVal inLMesh As Double) As FunctionResponse
+        Dim dTurn As Double = 180 - inA
+        Dim dT As Double = inR * Math.Tan(cApp.DegToRadDouble(dTurn) / 2)
+        If dT > inL1 Or dT > inL2 Or inR <= 0 Then Return FunctionResponse.NotOK
+        Dim dDir As Double = cApp.DegToRadDouble(dTurn)
+        Dim oStart As New sGMPoint(0, 0, 0)
+        Dim oTan1 As New sGMPoint(inL1 - dT, 0, 0)
+        Dim oTan2 As New sGMPoint(inL1 + dT * Math.Cos(dDir), dT * Math.Sin(dDir), 0)
+        Dim oEnd As New sGMPoint(inL1 + inL2 * Math.Cos(dDir), inL2 * Math.Sin(dDir), 0)
+
+        Me.MakeLinearLMesh(oStart, oTan1, inLMesh)
+        If CLPoints.GetUpperBound(0) = 0 Then ReDim CLPoints(1) : CLPoints(1).Point = oTan1
+        Me.AddArcXY(inR, -90, -90 + dTurn, inLMesh, inL1 - dT, inR)
+        If inL2 - dT > 0 Then Me.AddLinear(oTan2, oEnd, inLMesh)
+        Return FunctionResponse.OK
+    End Function
+
+    ''' <summary>
     ''' Each segment is meshed in its own temporary path and then appended.
     ''' </summary>
     Public Sub AddLinear(ByVal inP1 As sGMPoint, ByVal inP2 As sGMPoint, ByVal inLMesh As Double)

@@ -539,6 +539,73 @@ Public Structure sGMLine
 
     End Function
 
+    ''' <summary>
+    ''' The line from (inX1, inY1, inZ1) to (inX2, inY2, inZ2), as New(inP1, inP2).
+    ''' </summary>
+    Sub New(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inZ1 As Double, _
+            ByVal inX2 As Double, ByVal inY2 As Double, ByVal inZ2 As Double, _
+            Optional ByVal inDispTag As String = "")
+        Me.New(New sGMPoint(inX1, inY1, inZ1), New sGMPoint(inX2, inY2, inZ2), inDispTag)
+    End Sub
+
+    ''' <summary>
+    ''' Cuts the line in plan at the given points (1-based; those off the line or on its ends are
+    ''' passed over) and returns the pieces from Pt1 to Pt2 in slots 1..n, each a copy of this
+    ''' line, with Z taken along the line.
+    ''' </summary>
+    Function DivideByPointsOnLine(ByVal inPts() As sGMPoint) As sGMLine()
+        Dim tLin As sLine2D = ToLine2D()
+        Dim tPts(0) As sPoint2D
+        If inPts IsNot Nothing Then
+            ReDim tPts(inPts.GetUpperBound(0))
+            For i As Integer = 1 To inPts.GetUpperBound(0)
+                tPts(i) = inPts(i).Model.ToPoint2D
+            Next
+        End If
+        Dim tParts() As sLine2D = tLin.DivideByPointsOnLine(tPts)
+        Dim tLen As Double = tLin.Length
+        Dim tOut(tParts.GetUpperBound(0)) As sGMLine
+        For i As Integer = 1 To tParts.GetUpperBound(0)
+            tOut(i) = Me.Duplicate
+            tOut(i).Pt1 = PointAlongPlan(tLin, tLen, tParts(i).Pt1)
+            tOut(i).Pt2 = PointAlongPlan(tLin, tLen, tParts(i).Pt2)
+        Next
+        Return tOut
+    End Function
+
+    ''' <summary>
+    ''' The point of this line over inPt (which lies on the plan line inLin of length inLen).
+    ''' </summary>
+    Private Function PointAlongPlan(ByVal inLin As sLine2D, ByVal inLen As Double, ByVal inPt As sPoint2D) As sGMPoint
+        Dim f As Double = 0
+        If inLen > 0 Then f = inLin.Pt1.DistanceFromPoint(inPt) / inLen
+        Dim tPt As sGMPoint = Pt1.Duplicate
+        tPt.Model.X = inPt.X
+        tPt.Model.Y = inPt.Y
+        tPt.Model.Z = Pt1.Model.Z + f * (Pt2.Model.Z - Pt1.Model.Z)
+        Return tPt
+    End Function
+
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, up to inEndTag.
+    ''' </summary>
+    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Alive = True
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "IDName" : IDName = inFile.ValString
+                Case "Pt1" : Pt1.Model.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Pt2" : Pt2.Model.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "DispTag" : DispTag = inFile.ValString
+                Case "Tag" : Tag = inFile.ValString
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
     Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
 
         ' The default is stored back into the field, so later writes reuse the same node name.

@@ -119,6 +119,55 @@ Partial Public Structure sGMPlank
             .WriteNodeEnd("Plank", inTabs)
         End With
     End Function
+    ''' <summary>
+    ''' Each area as a node inTag holding its model points, one Pt attribute line (X, Y, Z) each.
+    ''' ReadMidPlaneFromXML reads them back.
+    ''' </summary>
+    Function WritePolygonToXML(ByVal inAreas As sGMAreas, ByVal inTag As String, ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+        For i As Integer = 1 To inAreas.Count
+            inFile.WriteNodeStart(inTag, inTabs)
+            For k As Integer = 1 To inAreas.Areas(i).Points.Count
+                inAreas.Areas(i).Points(k).Model.WriteToXML(inFile, inTabs + 1, "Pt")
+            Next
+            inFile.WriteNodeEnd(inTag, inTabs)
+        Next
+        Return True
+    End Function
+
+    ''' <summary>
+    ''' Reads what WriteMidPlaneToXML writes, up to inEndTag: the polygons into MidPlane and the
+    ''' translation, rotation and normal into RefPoint.
+    ''' </summary>
+    Function ReadMidPlaneFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        MidPlane = New sGMAreas(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Polygon"
+                    Dim oArea As New sGMArea
+                    oArea.Points = New sGMPoints(0)
+                    oArea.Alive = True
+                    Do While Not inFile.EOF
+                        inFile.ReadNextLine()
+                        If inFile.TagText = "Pt" Then
+                            Dim oPt As New sGMPoint(0, 0, 0)
+                            oPt.Model.FromAttrPairList(inFile.AttributesPairString(","))
+                            oArea.Points.Add(oPt)
+                        ElseIf inFile.TagText = "/Polygon" Then
+                            Exit Do
+                        End If
+                    Loop
+                    MidPlane.AddAreas(New sGMArea() {Nothing, oArea})
+                Case "Translation" : RefPoint.Point.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Rotation" : RefPoint.Rot.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Normal" : RefPoint.Normal.FromAttrPairList(inFile.AttributesPairString(","))
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
     Function WriteMidPlaneToXML(ByRef inFile As cXMLFile, _
                            ByVal inTabs As Integer) As Boolean
         WriteMidPlaneToXML = Nothing

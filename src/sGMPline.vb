@@ -360,6 +360,81 @@ Public Structure sGMPline
     ''' Writes only the inner elements; the caller writes the enclosing node. AreaViewOptsID and
     ''' MemberTag are fixed values. Numbers are concatenated in the current culture's format.
     ''' </summary>
+#Region "Tie shapes"
+    ''' <summary>
+    ''' Adds the points of an arc in the XY plane (Z 0) about (inCX, inCY), radius inR, from angle
+    ''' inA1 to inA2 in degrees (counter-clockwise when inA2 is larger), ends included, in 22.5
+    ''' degree steps.
+    ''' </summary>
+    Private Sub AddArcXY(ByVal inCX As Double, ByVal inCY As Double, ByVal inR As Double, ByVal inA1 As Double, ByVal inA2 As Double)
+        Dim n As Integer = Math.Max(1, CInt(Math.Ceiling(Math.Abs(inA2 - inA1) / 22.5)))
+        For i As Integer = 0 To n
+            Dim a As Double = cApp.DegToRadDouble(inA1 + (inA2 - inA1) * i / n)
+            AddPointXY(inCX + inR * Math.Cos(a), inCY + inR * Math.Sin(a))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Adds (inX, inY, 0) unless it lies on the last point.
+    ''' </summary>
+    Private Sub AddPointXY(ByVal inX As Double, ByVal inY As Double)
+        Dim tPt As New sGMPoint(inX, inY, 0)
+        Dim n As Integer = Points.Count
+        If n > 0 AndAlso Points.Points(n).CheckOnPoint(tPt, cApp.Tol.PointMerge) Then Exit Sub
+        Points.Add(tPt)
+    End Sub
+
+    Private Sub StartShape()
+        Points = New sGMPoints(0)
+        Alive = True
+    End Sub
+
+    ''' <summary>
+    ''' A closed rectangular tie, inW by inH from the origin, with corners bent to radius inR, its
+    ''' two ends lapping at the top-left corner and turned 45 degrees into the tie as lips inLip
+    ''' long (135 degree hooks).
+    ''' </summary>
+    Sub MakeRectRoundLiped45XY(ByVal inW As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim d As Double = inLip / Math.Sqrt(2)
+        StartShape()
+        AddPointXY(inR + d, inH - d)
+        AddArcXY(inR, inH - inR, inR, 90, 180)
+        AddArcXY(inR, inR, inR, 180, 270)
+        AddArcXY(inW - inR, inR, inR, 270, 360)
+        AddArcXY(inW - inR, inH - inR, inR, 0, 90)
+        AddArcXY(inR, inH - inR, inR, 90, 180)
+        AddPointXY(d, inH - inR - d)
+    End Sub
+
+    ''' <summary>
+    ''' An L tie: a straight inL long along X from the origin, bent up at its far end (radius inR)
+    ''' into a leg reaching inLeg high, with a lip inLip long turned back 45 degrees at its start.
+    ''' </summary>
+    Sub MakeLRoundLippedXY(ByVal inL As Double, ByVal inLeg As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim d As Double = inLip / Math.Sqrt(2)
+        StartShape()
+        AddPointXY(d, d)
+        AddPointXY(0, 0)
+        AddArcXY(inL - inR, inR, inR, 270, 360)
+        AddPointXY(inL, inLeg)
+    End Sub
+
+    ''' <summary>
+    ''' A U tie: a base inWidth long along X from the origin with legs inDepth high at both ends,
+    ''' bent to radius inR, each leg ending in a lip inLip long turned 45 degrees into the U.
+    ''' </summary>
+    Sub MakeURoundLippedXY(ByVal inDepth As Double, ByVal inWidth As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim d As Double = inLip / Math.Sqrt(2)
+        StartShape()
+        AddPointXY(d, inDepth - d)
+        AddPointXY(0, inDepth)
+        AddArcXY(inR, inR, inR, 180, 270)
+        AddArcXY(inWidth - inR, inR, inR, 270, 360)
+        AddPointXY(inWidth, inDepth)
+        AddPointXY(inWidth - d, inDepth - d)
+    End Sub
+#End Region
+
     Function WriteToXML(ByVal inFileNo As Integer, ByVal inIndent As String) As Boolean
         Dim subIndent As String = inIndent & vbTab
         Dim N As Integer

@@ -198,7 +198,7 @@ Partial Public Structure sGridSystem2D
 
     End Sub
 
-    Public Property DisplayTag() As String
+    Public Property DisplayTag() As String Implements iGraphicEntity2D.DisplayTag
         Get
             DisplayTag = myDispTag
         End Get
@@ -307,7 +307,7 @@ Partial Public Structure sGridSystem2D
         End Set
     End Property
 
-    Public Function GetBounds() As sBounds2D
+    Public Function GetBounds() As sBounds2D Implements iGraphicEntity2D.GetBounds
         GetBounds = myBounds
     End Function
 
@@ -365,7 +365,7 @@ Partial Public Structure sGridSystem2D
 
     End Function
 
-    Public Property TextProperties() As sTextProperties
+    Public Property TextProperties() As sTextProperties Implements iGraphicEntity2D.TextProperties
         Get
             TextProperties = myTextProps
         End Get
@@ -496,7 +496,7 @@ Partial Public Structure sGridSystem2D
         Next lCount
     End Function
 
-    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntity2D.WriteToXML
 
         ' The default tag is stored in the field, so later writes from this same instance reuse
         ' it.
@@ -519,6 +519,174 @@ Partial Public Structure sGridSystem2D
             .WriteNodeEnd(XMLTag, inTabs)
         End With
     End Function
+
+#Region "Construction, line generation and reading"
+    ''' <summary>
+    ''' A system of the given grid lines, margins, type and drawing scale, at the origin, with no
+    ''' dimension or additional lines yet.
+    ''' </summary>
+    Public Sub New(ByVal inGLs As sGridLines2D, ByVal inMargins As sMargins2D, ByVal inType As GridSystemTypes, ByVal inScaleFact As Double)
+        myGLs = inGLs
+        myMargins = inMargins
+        myType = inType
+        myScaleFact = inScaleFact
+        myOrigin = New sOriginPoint(0)
+        myDLs = New sDimLines2D(0)
+        myLins = New sLines2D(0)
+    End Sub
+
+    ''' <summary>
+    ''' From the system's own axes to plan: turned by Origin.Rot.Z (degrees, counter-clockwise),
+    ''' then moved to Origin.Point.
+    ''' </summary>
+    Private Function ToGlobal(ByVal inLine As sLine2D) As sLine2D
+        Dim oLine As sLine2D = inLine.Duplicate
+        If myOrigin.Rot.Z <> 0 Then oLine.Rotate(-myOrigin.Rot.Z)
+        oLine.Move(myOrigin.Point.X, myOrigin.Point.Y)
+        Return oLine
+    End Function
+
+    Private Function ToGlobal(ByVal inX As Double, ByVal inY As Double) As sPoint2D
+        Dim oPt As New sPoint2D(inX, inY)
+        If myOrigin.Rot.Z <> 0 Then oPt.Rotate(-myOrigin.Rot.Z)
+        oPt.Move(myOrigin.Point.X, myOrigin.Point.Y)
+        Return oPt
+    End Function
+
+    ''' <summary>
+    ''' Sets the line of grid line inIndex in the system's axes (CLLocal) and in plan (CLGlobal,
+    ''' CLine, StartPt and EndPt).
+    ''' </summary>
+    Private Sub SetGridLineGeometry(ByVal inIndex As Integer, ByVal inLocal As sLine2D)
+        Dim oGL As sGridLine2D = myGLs.GridLines(inIndex)
+        oGL.CLLocal = inLocal
+        oGL.CLGlobal = ToGlobal(inLocal)
+        oGL.CLine = oGL.CLGlobal.Duplicate
+        oGL.StartPt = oGL.CLine.Pt1
+        oGL.EndPt = oGL.CLine.Pt2
+        myGLs.GridLines(inIndex) = oGL
+    End Sub
+
+    ''' <summary>
+    ''' The sorted distinct Cord values of the grid lines of one direction.
+    ''' </summary>
+    Private Function GetCords(ByVal inDir As GridLineDirections) As List(Of Double)
+        Dim oCords As New List(Of Double)
+        For lCount As Integer = 1 To myGLs.Count
+            If myGLs(lCount).Direction = inDir Then
+                Dim dCord As Double = myGLs(lCount).Cord
+                If Not oCords.Exists(Function(c As Double) Math.Abs(c - dCord) <= cApp.Tol.PointMerge) Then oCords.Add(dCord)
+            End If
+        Next lCount
+        oCords.Sort()
+        Return oCords
+    End Function
+
+    ''' <summary>
+    ''' X lines run up at x = Cord and Y lines across at y = Cord, each reaching inBufDist past the
+    ''' outermost lines of the other direction (the room for the bubbles). With AddDimesions the
+    ''' spacings are dimensioned half way into that room, and AddDimMargin doubles the room.
+    ''' </summary>
+    Private Sub GenerateLinesForOrthoSystem(ByVal inBufDist As Double)
+        Dim oXs As List(Of Double) = GetCords(GridLineDirections.X)
+        Dim oYs As List(Of Double) = GetCords(GridLineDirections.Y)
+        Dim dBuf As Double = inBufDist
+        If AddDimMargin Then dBuf *= 2
+        Dim dMinX, dMaxX, dMinY, dMaxY As Double
+        If oXs.Count > 0 Then dMinX = oXs(0) : dMaxX = oXs(oXs.Count - 1)
+        If oYs.Count > 0 Then dMinY = oYs(0) : dMaxY = oYs(oYs.Count - 1)
+
+        For lCount As Integer = 1 To myGLs.Count
+            Dim dCord As Double = myGLs(lCount).Cord
+            Select Case myGLs(lCount).Direction
+                Case GridLineDirections.X
+                    SetGridLineGeometry(lCount, New sLine2D(dCord, dMinY - dBuf, dCord, dMaxY + dBuf))
+                Case GridLineDirections.Y
+                    SetGridLineGeometry(lCount, New sLine2D(dMinX - dBuf, dCord, dMaxX + dBuf, dCord))
+            End Select
+        Next lCount
+
+        myDLs = New sDimLines2D(0)
+        If AddDimesions Then
+            Dim oP1, oP2 As sPoint2D
+            For k As Integer = 0 To oXs.Count - 2
+                oP1 = ToGlobal(oXs(k), dMinY - dBuf / 2)
+                oP2 = ToGlobal(oXs(k + 1), dMinY - dBuf / 2)
+                myDLs.Add(GetDimensionLine(oP1.X, oP1.Y, oP2.X, oP2.Y))
+            Next k
+            For k As Integer = 0 To oYs.Count - 2
+                oP1 = ToGlobal(dMinX - dBuf / 2, oYs(k))
+                oP2 = ToGlobal(dMinX - dBuf / 2, oYs(k + 1))
+                myDLs.Add(GetDimensionLine(oP1.X, oP1.Y, oP2.X, oP2.Y))
+            Next k
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' X lines are rays at Cord degrees (counter-clockwise from the system's X axis) from the
+    ''' smallest to the largest radius; Y lines are arcs of radius Cord over the angles of the rays
+    ''' (the whole turn but a degree when there are fewer than two rays), drawn through the line's
+    ''' curve segment.
+    ''' </summary>
+    Private Sub GenerateLinesForCylidrical()
+        Dim oAngs As List(Of Double) = GetCords(GridLineDirections.X)
+        Dim oRads As List(Of Double) = GetCords(GridLineDirections.Y)
+        Dim dR1, dR2 As Double
+        If oRads.Count > 0 Then dR1 = oRads(0) : dR2 = oRads(oRads.Count - 1)
+        Dim dA1 As Double = 0
+        Dim dA2 As Double = 359
+        If oAngs.Count > 1 Then dA1 = oAngs(0) : dA2 = oAngs(oAngs.Count - 1)
+
+        For lCount As Integer = 1 To myGLs.Count
+            Dim dCord As Double = myGLs(lCount).Cord
+            Select Case myGLs(lCount).Direction
+                Case GridLineDirections.X
+                    Dim dA As Double = cApp.DegToRadDouble(dCord)
+                    SetGridLineGeometry(lCount, New sLine2D(dR1 * Math.Cos(dA), dR1 * Math.Sin(dA), dR2 * Math.Cos(dA), dR2 * Math.Sin(dA)))
+                Case GridLineDirections.Y
+                    Dim oPts(3) As sPoint2D
+                    For k As Integer = 0 To 2
+                        Dim dA As Double = cApp.DegToRadDouble(dA1 + (dA2 - dA1) * k / 2)
+                        oPts(k + 1) = New sPoint2D(dCord * Math.Cos(dA), dCord * Math.Sin(dA))
+                    Next k
+                    Dim oArc As New sLine2D(oPts(1), oPts(3))
+                    oArc.CurveSegment = New sCurveSegment(New sPoint2D() {oPts(0), oPts(1), oPts(2), oPts(3)}, CurveTypes.Circular)
+                    oArc.HasCurve = True
+                    SetGridLineGeometry(lCount, oArc)
+            End Select
+        Next lCount
+    End Sub
+
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, up to inEndTag.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
+        Dim sList() As String
+        If myOrigin.Scale.X = 0 Then myOrigin = New sOriginPoint(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "AddDimMargin" : AddDimMargin = inFile.ValBool
+                Case "AddDimesions" : AddDimesions = inFile.ValBool
+                Case "ScaleFactor" : myScaleFact = inFile.ValDouble
+                Case "SysType" : myType = CType([Enum].Parse(GetType(GridSystemTypes), inFile.ValString), GridSystemTypes)
+                Case "Translation" : myOrigin.Point.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Rotation" : myOrigin.Rot.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Margins"
+                    sList = inFile.AttributesPairString(",")
+                    myMargins = New sMargins2D(cXMLFile.FindDblAttrFromPairList(sList, "L", 0), cXMLFile.FindDblAttrFromPairList(sList, "T", 0), _
+                                               cXMLFile.FindDblAttrFromPairList(sList, "R", 0), cXMLFile.FindDblAttrFromPairList(sList, "B", 0), _
+                                               cXMLFile.FindBoolAttrFromPairList(sList, "Abs", False))
+                Case "GridLines2D" : myGLs.ReadFromXML(inFile, "/GridLines2D")
+                Case "DimLines2D" : myDLs.ReadFromXML(inFile, "/DimLines2D")
+                Case "Lines2D" : myLins.ReadFromXML(inFile, "/Lines2D")
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+#End Region
 
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
 

@@ -112,12 +112,12 @@ Public Structure sGridSystems2D
 
     End Sub
 
-    Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties)
+    Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
         ' There is no range check here. An index above the upper bound throws.
         GridSys(Index).DrawProperties = inProps
     End Sub
 
-    Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties)
+    Public Sub SetItemTextProperties(ByVal Index As Integer, ByVal inProps As sTextProperties) Implements iGraphicEntities2D.SetItemTextProperties
         GridSys(Index).TextProperties = inProps
     End Sub
 
@@ -160,6 +160,28 @@ Public Structure sGridSystems2D
 
     End Function
 
+    ''' <summary>
+    ''' Reads back what WriteToXML writes: each GridSystem2D node is added as a new system.
+    ''' </summary>
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntities2D.ReadFromXML
+        Dim iCount As Integer = 0
+        ReDim GridSys(0)
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "GridSystem2D"
+                    Dim oGS As New sGridSystem2D(New sGridLines2D(0), New sMargins2D, GridSystemTypes.Ortho, 1)
+                    oGS.ReadFromXML(inFile, "/GridSystem2D")
+                    iCount += 1
+                    ReDim Preserve GridSys(iCount)
+                    GridSys(iCount) = oGS
+                Case inEndTag, "/GridSystems2D"
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+
     Public Sub AssignDispTag(ByVal inTag As String) Implements iGraphicEntities2D.AssignDispTag
         For lCount As Integer = 1 To Count()
             GridSys(lCount).DisplayTag = inTag
@@ -193,7 +215,7 @@ Public Structure sGridSystems2D
     End Sub
 
 
-    Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double)
+    Public Sub CopyCurrentToPrevious(ByVal inDx As Double, ByVal inDy As Double) Implements iGraphicEntities2D.CopyCurrentToPrevious
 
     End Sub
 

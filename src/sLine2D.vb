@@ -149,7 +149,7 @@ Public Structure sLine2D
 
         Dim DelFrac As Double = 1 / (NPt + 1)
         For ipt As Integer = 1 To NPt
-            GetPointsAlongLength(ipt) = GetPointAtXFraction(DelFrac * ipt)
+            GetPointsAlongLength.Points(ipt) = GetPointAtXFraction(DelFrac * ipt)
 
         Next
 
@@ -179,7 +179,7 @@ Public Structure sLine2D
                 GetPointsAlongLength = New sPoints2D(PtIdx)
                 Dim DelFrac As Double = 1 / NPt
                 For ipt As Integer = 1 To PtIdx
-                    GetPointsAlongLength(ipt) = GetPointAtXFraction(DelFrac * ipt)
+                    GetPointsAlongLength.Points(ipt) = GetPointAtXFraction(DelFrac * ipt)
                 Next
             End If
 
@@ -188,16 +188,16 @@ Public Structure sLine2D
             ' them.
             Dim PtIdx As Integer = NPt + 1
             GetPointsAlongLength = New sPoints2D(PtIdx)
-            GetPointsAlongLength(1) = Pt1
+            GetPointsAlongLength.Points(1) = Pt1
 
             If NPt > 1 Then
                 Dim DelFrac As Double = 1 / NPt
                 For ipt As Integer = 1 To NPt - 1
-                    GetPointsAlongLength(ipt + 1) = GetPointAtXFraction(DelFrac * ipt)
+                    GetPointsAlongLength.Points(ipt + 1) = GetPointAtXFraction(DelFrac * ipt)
                 Next
             End If
 
-            GetPointsAlongLength(PtIdx) = Pt2
+            GetPointsAlongLength.Points(PtIdx) = Pt2
 
         End If
 
@@ -550,6 +550,14 @@ Public Structure sLine2D
         GetOffsetLine.Pt2.Y = inPt1.Y + aVec.Y
 
 
+    End Function
+
+    ''' <summary>
+    ''' A copy of this line moved square to itself by inDist, to the left of Pt1 to Pt2 when
+    ''' positive (the side GetNomalPoint takes).
+    ''' </summary>
+    Public Function GetOffsetLine(ByVal inDist As Double) As sLine2D
+        Return GetOffsetLine(GetNomalPoint(0, inDist))
     End Function
 
     ''' <summary>

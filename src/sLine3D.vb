@@ -17,6 +17,19 @@ Public Structure sLine3D
         If n > 5 Then Pt2.Z = inVars(6)
     End Sub
 
+    Public Sub New(ByVal inX1 As Double, ByVal inY1 As Double, ByVal inZ1 As Double, _
+                   ByVal inX2 As Double, ByVal inY2 As Double, ByVal inZ2 As Double)
+        Pt1 = New sPoint3D(inX1, inY1, inZ1)
+        Pt2 = New sPoint3D(inX2, inY2, inZ2)
+    End Sub
+
+    ''' <summary>
+    ''' The plan line at its level: both ends take LevelZ as Z (the reverse of ToLine2D).
+    ''' </summary>
+    Public Sub New(ByVal inLine As sLine2D)
+        Me.New(inLine.Pt1.X, inLine.Pt1.Y, inLine.LevelZ, inLine.Pt2.X, inLine.Pt2.Y, inLine.LevelZ)
+    End Sub
+
     Public Function Length() As Double
         Length = Math.Sqrt((Pt2.X - Pt1.X) ^ 2 + (Pt2.Y - Pt1.Y) ^ 2 + (Pt2.Z - Pt1.Z) ^ 2)
     End Function

@@ -29,6 +29,25 @@ Public Structure sMovement
         End With
     End Function
     ''' <summary>
+    ''' Reads back what WriteToXML writes, up to inEndTag.
+    ''' </summary>
+    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "MoveType" : MoveType = inFile.ValString
+                Case "MinVal" : MinVal = inFile.ValDouble
+                Case "MaxVal" : MaxVal = inFile.ValDouble
+                Case "CurrVal" : RelCurrVal = inFile.ValDouble
+                Case "Pt1" : RefLine.Pt1.Model.FromAttrPairList(inFile.AttributesPairString(","))
+                Case "Pt2" : RefLine.Pt2.Model.FromAttrPairList(inFile.AttributesPairString(","))
+                Case inEndTag
+                    Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
+    ''' <summary>
     ''' 0 gives MinVal and 1 gives MaxVal. For example, MinVal 10, MaxVal 30 and RelCurrVal 0.25
     ''' give 15. Values outside 0 to 1 extrapolate, with no clamping.
     ''' </summary>

@@ -46,6 +46,16 @@ Public Structure sPoint3D
         Z += inDz
     End Sub
 
+    ''' <summary>
+    ''' Turns about the Z axis by the cosine inCX and sine inCY, as sGMPoint.RotateAboutZ.
+    ''' </summary>
+    Public Sub RotateAboutZ(ByVal inCX As Double, ByVal inCY As Double)
+        Dim tX As Double = X
+        Dim tY As Double = Y
+        X = tX * inCX + tY * inCY
+        Y = -tX * inCY + tY * inCX
+    End Sub
+
     Public Function DistanceFromPoint(ByVal inPt As sPoint3D) As Double
         Return Math.Sqrt((X - inPt.X) ^ 2 + (Y - inPt.Y) ^ 2 + (Z - inPt.Z) ^ 2)
     End Function

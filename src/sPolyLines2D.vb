@@ -7,7 +7,7 @@ Imports System.Drawing
 ''' is also the count.
 ''' </summary>
 Public Structure sPolyLines2D
-    Implements iGraphicEntities2D, iTransform2D, iDrawable2D, iPersistence
+    Implements iGraphicEntities2D, iTransform2D
     Public IDName As String
     Public PLines() As sPolyLine2D
     Public XMLTag As String
@@ -292,7 +292,7 @@ skipPl2:
             PLines(i).MirrorAboutY()
         Next i
     End Sub
-    Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iDrawable2D.Draw2D, iGraphicEntities2D.Draw2D
+    Public Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iDrawable2D.Draw2D
         Dim iCount As Integer, i As Integer
 
         iCount = Me.Count()
@@ -304,7 +304,7 @@ skipPl2:
 skipPl:
         Next i
     End Function
-    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iPersistence.WriteToXML, iGraphicEntities2D.WriteToXML
+    Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iPersistence.WriteToXML
         Dim cnt As Integer
         Dim i As Integer
         If XMLTag = "" Then XMLTag = "Polylines2D"
@@ -322,7 +322,7 @@ skipPl:
             .WriteNodeEnd(XMLTag, inTabs)
         End With
     End Function
-    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iPersistence.ReadFromXML, iGraphicEntities2D.ReadFromXML
+    Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iPersistence.ReadFromXML
         Dim iCount As Integer, i As Integer
         Do While inFile.EOF = False
             inFile.ReadNextLine()

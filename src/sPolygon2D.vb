@@ -29,7 +29,7 @@ Public Structure sPolygon2D
     Public ShapeType As BasicShapeTypes
 
     ' Decimal places Clipper2 keeps when it rounds coordinates to whole numbers internally.
-    Private Const ClipPrecision As Integer = 6
+    Friend Const ClipPrecision As Integer = 6
 
 #Region "Instancing"
     ''' <summary>
@@ -430,6 +430,13 @@ Public Structure sPolygon2D
     End Function
 
     ''' <summary>
+    ''' The parts of one line that lie inside the outline (as ClipLine).
+    ''' </summary>
+    Public Function GetLinesInside(ByVal inLine As sLine2D) As sLines2D
+        Return ClipLine(inLine)
+    End Function
+
+    ''' <summary>
     ''' The parts of the given lines that lie inside the outline.
     ''' </summary>
     Public Function GetLinesInside(ByVal inLins As sLines2D) As sLines2D
@@ -548,7 +555,7 @@ Public Structure sPolygon2D
 #End Region
 
 #Region "Clipping and offsetting"
-    Private Function ToClipperPaths() As Clipper2Lib.PathsD
+    Friend Function ToClipperPaths() As Clipper2Lib.PathsD
         Dim tPath As New Clipper2Lib.PathD
         Dim tPts() As sPoint2D = RingPoints()
         For i As Integer = 1 To tPts.GetUpperBound(0)
@@ -563,7 +570,7 @@ Public Structure sPolygon2D
     ''' Each result path as a closed counter-clockwise outline with the properties of inFrom; paths
     ''' that Clipper gives clockwise are openings, so they get IsHole.
     ''' </summary>
-    Private Shared Function FromClipperPaths(ByVal inPaths As Clipper2Lib.PathsD, ByVal inFrom As sPolygon2D) As sPolygons2D
+    Friend Shared Function FromClipperPaths(ByVal inPaths As Clipper2Lib.PathsD, ByVal inFrom As sPolygon2D) As sPolygons2D
         Dim tOut As New sPolygons2D(0)
         For Each tPath As Clipper2Lib.PathD In inPaths
             If tPath.Count < 3 Then Continue For

@@ -60,6 +60,41 @@ Public Structure sPolygons2D
             End If
         End Set
     End Property
+    ''' <summary>
+    ''' The polygon array itself (1-based), as the other collections' Items.
+    ''' </summary>
+    Public ReadOnly Property Items() As sPolygon2D()
+        Get
+            Return Polygons
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The outlines of the area the polygons cover together: the solids joined, the holes taken
+    ''' out. Outer outlines come first in the order found, openings are marked IsHole; all are
+    ''' closed and counter-clockwise.
+    ''' </summary>
+    Public Function GetBoundaryPaths() As sPolygons2D
+        Dim aSolids As New Clipper2Lib.PathsD
+        Dim aHoles As New Clipper2Lib.PathsD
+        Dim aFirst As sPolygon2D = Nothing
+        For I As Integer = 1 To Count()
+            If Polygons(I).IsValid Then
+                If Polygons(I).IsHole Then
+                    aHoles.AddRange(Polygons(I).ToClipperPaths)
+                Else
+                    If aSolids.Count = 0 Then aFirst = Polygons(I)
+                    aSolids.AddRange(Polygons(I).ToClipperPaths)
+                End If
+            End If
+        Next I
+        If aSolids.Count = 0 Then Return New sPolygons2D(0)
+        Dim aRes As Clipper2Lib.PathsD = Clipper2Lib.Clipper.Union(aSolids, Clipper2Lib.FillRule.NonZero)
+        If aHoles.Count > 0 Then aRes = Clipper2Lib.Clipper.Difference(aRes, aHoles, Clipper2Lib.FillRule.NonZero, sPolygon2D.ClipPrecision)
+        aFirst.IsHole = False
+        Return sPolygon2D.FromClipperPaths(aRes, aFirst)
+    End Function
+
     Public Sub Add(ByVal inPg As sPolygon2D)
         Dim aNew As Integer
 

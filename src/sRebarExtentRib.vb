@@ -139,6 +139,35 @@ Public Structure sRebarExtentRib
         Return rDotCall
     End Function
 
+    ''' <summary>
+    ''' The bar in elevation: its shape from X1 at level 0 (the caller moves it to bar level),
+    ''' mirrored for FlipX and FlipY, called out at CallX along it with a leader rising inDy and
+    ''' running inDx. A positive inCallX replaces the stored CallX.
+    ''' </summary>
+    Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, _
+                                          ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
+        Dim i As Integer
+        Dim vDsgs As String
+        Dim vMarks As String
+        Dim vPlaceCodes As String
+        For i = 1 To NBars1 + NBars2
+            vDsgs &= "|" & Rebar.Desig
+            If Rebar.Mark = "" Then Rebar.Mark = " "
+            vMarks &= "|" & Rebar.Mark
+            vPlaceCodes &= "|" & Rebar.PlaceCode.ToString
+        Next
+        Dim vIDs As String = cAppDet.GenerateRebarCall(vMarks, vDsgs, vPlaceCodes, "|")
+        If inCallX > 0 Then CallX = inCallX
+        Dim vPline As sPolyLine2D = Rebar.GetElevationViewPline
+        If FlipX Then vPline.MirrorAboutX()
+        If FlipY Then vPline.MirrorAboutY()
+        vPline.Move(X1, 0)
+        Dim vPlines As New sPolyLines2D(0)
+        vPlines.Add(vPline)
+        Dim vX As Double = X1 + (X2 - X1) * CallX
+        Return New sLineDotCall(New sCallOut2D(vIDs, vX, 0, inDx, inDy), vPlines)
+    End Function
+
     Public Property IDName() As String Implements iRebarExtent.IDName
         Get
             Return myIDName

@@ -65,13 +65,13 @@ Public Structure sRebarExtentSingle
     Public Sub New(ByVal inDesig As String, ByVal inShape As RebarShapeCodes, ByVal inParams As String)
 
     End Sub
-    Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall
+    Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
         '
         Return Nothing
 
         '
     End Function
-    Public Function GetCalloutInSection(ByVal inVPlane As sPlane, ByVal inVDepth As Double, ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall
+    Public Function GetCalloutInSection(ByVal inVPlane As sPlane, ByVal inVDepth As Double, ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
         'Note: This rebar extent is at 0,0,0
         'Ignore inVPlane 'vplane contains section line info.
         'Ignore inVDepth 'vdepth contains scale info.
@@ -86,6 +86,29 @@ Public Structure sRebarExtentSingle
         tmpPoints(1) = New sPoint2D(bX, bY)
         tmpPoints.Points(1).Dia = Rebar.Dia
         Return New sLineDotCall(tmpCallout, tmpPoints)
+        '
+    End Function
+    ''' <summary>
+    ''' The bar in elevation, placed at Origin (X along the member, Y up) and flipped about X when
+    ''' FlipX is set, with one callout marking the bar at fraction inCallX of its length. The text
+    ''' sits inDx across and inDy up from the mark. A zero argument takes the extent's own CallX,
+    ''' CallDx or CallDy.
+    ''' </summary>
+    Public Function GetCalloutInElevation(ByVal inCallX As Double, ByVal inDx As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations) As sLineDotCall Implements iRebarExtent.GetCalloutInElevation
+        Dim tmpCallX As Double = inCallX, tmpDx As Double = inDx, tmpDy As Double = inDy
+        If tmpCallX = 0 Then tmpCallX = CallX
+        If tmpDx = 0 Then tmpDx = CallDx
+        If tmpDy = 0 Then tmpDy = CallDy
+        Dim flip As FlipAxisTypes = FlipAxisTypes.None
+        If FlipX Then flip = FlipAxisTypes.GlobalX
+        Dim tmpPLines As New sPolyLines2D(1)
+        tmpPLines.PLines(1) = Rebar.GetElevationViewPline(flip, 0, myOrigin.Point.X, myOrigin.Point.Y)
+        Dim tmpBounds As New sBounds2D(0)
+        tmpPLines.PLines(1).UpdateBounds(tmpBounds)
+        Dim markX As Double = tmpBounds.MinX + tmpCallX * tmpBounds.Width
+        Dim tmpCallout As New sCallOut2D(cAppDet.GenerateRebarCall(Rebar.Mark, Rebar.Desig, Rebar.PlaceCode), markX, myOrigin.Point.Y, tmpDx, tmpDy)
+        tmpCallout.PointsGlobal = True
+        Return New sLineDotCall(tmpCallout, tmpPLines)
         '
     End Function
     Public Property IDName As String Implements iRebarExtent.IDName
@@ -224,7 +247,7 @@ Public Structure sRebarExtentSingle
     ''' Keeps origin X equal to X1, as SynchoriseWithPrevious also does. The one-argument
     ''' SetDistances moves origin X without changing X1.
     ''' </summary>
-    Public Sub SetDistancesX1X2(ByVal inX1 As Double, ByVal inX2 As Double)
+    Public Sub SetDistancesX1X2(ByVal inX1 As Double, ByVal inX2 As Double) Implements iRebarExtent.SetDistancesX1X2
         myOrigin.Point.X = inX1
         X1 = inX1
         X2 = inX2
@@ -243,10 +266,10 @@ Public Structure sRebarExtentSingle
     End Sub
     Public Property RebarParamValue(ByVal inID As String) As Double Implements iRebarExtent.RebarParamValue
         Get
-            Return Rebar.Params(inID)
+            Return Rebar.Value(inID)
         End Get
         Set(ByVal Value As Double)
-            Rebar.Params(inID) = Value
+            Rebar.Value(inID) = Value
         End Set
     End Property
     Public Sub RotateZ(ByVal inRz As Double) Implements iRebarExtent.RotateZ
@@ -347,7 +370,7 @@ Public Structure sRebarExtentSingle
         End Set
     End Property
 
-    Public Property BarMark2 As String
+    Public Property BarMark2 As String Implements iRebarExtent.BarMark2
         Get
             Return Nothing
         End Get
@@ -356,7 +379,7 @@ Public Structure sRebarExtentSingle
         End Set
     End Property
 
-    Public Function AssignBarMark2(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String
+    Public Function AssignBarMark2(ByVal inDetObj As cDetailedObject, ByVal inNos As Integer) As String Implements iRebarExtent.AssignBarMark2
         Return Nothing
     End Function
 #End Region
@@ -384,7 +407,7 @@ Public Structure sRebarExtentSingle
                 FlipY = .FlipY
                 FlipX = .FlipX
                 ' L is the span between the ends. X1 = 200 and X2 = 1400 give L = 1200.
-                Rebar.Params("L") = X2 - X1
+                Rebar.Value("L") = X2 - X1
                 myOrigin.Point.X = X1
 
             End With

@@ -34,8 +34,8 @@ Public Structure sRebarShape
     Private myDims() As Double
     Private myDimID() As String
     ''' <summary>
-    ''' Set only by GetCodeBasedDims under BS 8666 and by the round-lipped builders. CutLength
-    ''' returns whatever was stored last.
+    ''' Set to the polyline length by every builder, and replaced by the code formula when
+    ''' GetCodeBasedDims runs under BS 8666. CutLength returns whatever was stored last.
     ''' </summary>
     Private myCutLength As Double
     ''' <summary>
@@ -205,6 +205,26 @@ Public Structure sRebarShape
                     End Select
                 End If
             End If
+        End Set
+    End Property
+    ''' <summary>
+    ''' The parameter of that ID, as ParamVal: shape("L") reads the length, and setting it rebuilds
+    ''' the bar to that length.
+    ''' </summary>
+    Default Public Property Value(ByVal inID As String) As Double
+        Get
+            Return ParamVal(inID)
+        End Get
+        Set(ByVal inVal As Double)
+            ParamVal(inID) = inVal
+        End Set
+    End Property
+    Public Property PropAsDbl(ByVal inID As String) As Double
+        Get
+            Return ParamVal(inID)
+        End Get
+        Set(ByVal inVal As Double)
+            ParamVal(inID) = inVal
         End Set
     End Property
     Public Function CutLength() As Double
@@ -967,6 +987,170 @@ Public Structure sRebarShape
         myCutLength = Pline.ComputeLength()
     End Sub
     ''' <summary>
+    ''' A plain bar from (0, 0) to (inL, 0). Shape and end codes are left to the caller.
+    ''' </summary>
+    Private Sub MakeStraight(ByVal inL As Double)
+        MakePline(Line(inL))
+    End Sub
+    ''' <summary>
+    ''' Takes the 2D points as the bar's polyline, in the XY plane at Z 0, and stores its length as
+    ''' the cut length. The dimension lines of the previous shape are dropped; the builders add
+    ''' theirs after this.
+    ''' </summary>
+    Private Sub MakePline(ByVal inPts As sPoints2D)
+        Dim n As Integer = inPts.Count
+        Pline = New sGMPline
+        ReDim Pline.Points.Points(n)
+        For i As Integer = 1 To n
+            Pline.Points.Points(i).Model.X = inPts.Points(i).X
+            Pline.Points.Points(i).Model.Y = inPts.Points(i).Y
+            Pline.Points.Points(i).Alive = True
+        Next
+        Pline.Alive = True
+        Pline.Length = Pline.ComputeLength()
+        myCutLength = Pline.Length
+        myDLs = New sDimLines2D(0)
+    End Sub
+    ''' <summary>
+    ''' A bar of overall length inL whose right end is cranked up by inJoggle and runs level for
+    ''' inLap. The crank rises over twice its height, as the joggled ends of MakeStraight. For
+    ''' example, inL 1000, inJoggle 24 and inLap 432 run level to 520, rise to 24 at 568 and end at
+    ''' (1000, 24).
+    ''' </summary>
+    Public Sub MakeJoggleRight(ByVal inL As Double, ByVal inJoggle As Double, ByVal inLap As Double)
+        Dim myPts As New sPoints2D
+        myPts.Add(New sPoint2D(0, 0))
+        myPts.Add(JoggleRight(inL - inLap - 2 * inJoggle, 0, 2 * inJoggle, inLap, inJoggle))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.JoggleSingle
+        MakeParamList("L", inL)
+    End Sub
+    ''' <summary>
+    ''' A bar cranked at both ends: level runs inL1 (raised by inDy1), inL3 (at 0) and inL5 (raised
+    ''' by inDy2), joined by cranks whose level runs are inL2 and inL4. L is stored without the
+    ''' crank runs, so the standard double joggle of length L keeps that L: with Dia 12 and L 2000
+    ''' the runs are 432, 48, 1136, 48 and 432, and L is 2000.
+    ''' </summary>
+    Public Sub MakeJoggleDouble(ByVal inL1 As Double, ByVal inL2 As Double, ByVal inL3 As Double, _
+                                ByVal inL4 As Double, ByVal inL5 As Double, _
+                                ByVal inDy1 As Double, ByVal inDy2 As Double)
+        Dim myPts As New sPoints2D
+        myPts.Add(JoggleLeft(inL1 + inL2, 0, inL1, inL2, inDy1))
+        myPts.Add(JoggleRight(inL1 + inL2 + inL3, 0, inL4, inL5, inDy2))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.JoggleDouble
+        MakeParamList("L", inL1 + inL3 + inL5)
+    End Sub
+    ''' <summary>
+    ''' A closed tie B wide and H high, measured to the bar centreline from (0, 0), with corners
+    ''' of radius inR. Both ends hook 135 degrees round the top-left corner and run inLip into the
+    ''' core at 45 degrees.
+    ''' </summary>
+    Public Sub MakeTieRect45End(ByVal inB As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim c As Double = Math.Cos(Math.PI / 4)
+        Dim myPts As New sPoints2D
+        Dim ptsTL As sPoints2D = ArcPoints(inR, inH - inR, inR, 225, 90)
+        myPts.Add(New sPoint2D(ptsTL(1).X + inLip * c, ptsTL(1).Y - inLip * c))
+        myPts.Add(ptsTL)
+        AddTieSides(myPts, inB, inH, inR)
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 45))
+        Dim ptEnd As sPoint2D = myPts(myPts.Count)
+        myPts.Add(New sPoint2D(ptEnd.X + inLip * c, ptEnd.Y - inLip * c))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.Rectangular
+        StartCode = RebarEndCodes.Bend135
+        EndCode = RebarEndCodes.Bend135
+        MakeParamList("B", inB, "H", inH)
+    End Sub
+    ''' <summary>
+    ''' As MakeTieRect45End, with 90 degree hooks: the start lip runs up the left side and the end
+    ''' lip along the top.
+    ''' </summary>
+    Public Sub MakeTieRect90End(ByVal inB As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim myPts As New sPoints2D
+        myPts.Add(New sPoint2D(0, inH - inR - inLip))
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 90))
+        AddTieSides(myPts, inB, inH, inR)
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 90))
+        myPts.Add(New sPoint2D(inR + inLip, inH))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.Rectangular
+        StartCode = RebarEndCodes.Bend90
+        EndCode = RebarEndCodes.Bend90
+        MakeParamList("B", inB, "H", inH)
+    End Sub
+    ''' <summary>
+    ''' A lapped tie: the top side is run twice, so the end hooks 135 degrees round the top-right
+    ''' corner while the start hooks round the top-left one.
+    ''' </summary>
+    Public Sub MakeTieRectLap45End(ByVal inB As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim c As Double = Math.Cos(Math.PI / 4)
+        Dim myPts As New sPoints2D
+        Dim ptsTL As sPoints2D = ArcPoints(inR, inH - inR, inR, 225, 90)
+        myPts.Add(New sPoint2D(ptsTL(1).X + inLip * c, ptsTL(1).Y - inLip * c))
+        myPts.Add(ptsTL)
+        AddTieSides(myPts, inB, inH, inR)
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 90))
+        myPts.Add(ArcPoints(inB - inR, inH - inR, inR, 90, -45))
+        Dim ptEnd As sPoint2D = myPts(myPts.Count)
+        myPts.Add(New sPoint2D(ptEnd.X - inLip * c, ptEnd.Y - inLip * c))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.RectangularLapped
+        StartCode = RebarEndCodes.Bend135
+        EndCode = RebarEndCodes.Bend135
+        MakeParamList("B", inB, "H", inH)
+    End Sub
+    ''' <summary>
+    ''' A lapped tie with 90 degree hooks: the start lip runs up the left side, the top side is run
+    ''' twice and the end lip runs down the right side.
+    ''' </summary>
+    Public Sub MakeTieRectLap90End(ByVal inB As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
+        Dim myPts As New sPoints2D
+        myPts.Add(New sPoint2D(0, inH - inR - inLip))
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 90))
+        AddTieSides(myPts, inB, inH, inR)
+        myPts.Add(ArcPoints(inR, inH - inR, inR, 180, 90))
+        myPts.Add(ArcPoints(inB - inR, inH - inR, inR, 90, 0))
+        myPts.Add(New sPoint2D(inB, inH - inR - inLip))
+        MakePline(myPts)
+        ShapeCode = RebarShapeCodes.RectangularLapped
+        StartCode = RebarEndCodes.Bend90
+        EndCode = RebarEndCodes.Bend90
+        MakeParamList("B", inB, "H", inH)
+    End Sub
+    ''' <summary>
+    ''' A closed circular tie of radius inR about the origin.
+    ''' </summary>
+    Public Sub MakeRoundRing(ByVal inR As Double)
+        MakePline(ArcPoints(0, 0, inR, 0, 360))
+        ShapeCode = RebarShapeCodes.Circle
+        MakeParamList("R", inR)
+    End Sub
+    ''' <summary>
+    ''' The three corners a tie passes between its hooks, clockwise from the top side: top-right,
+    ''' bottom-right and bottom-left. The straight sides are the segments between them.
+    ''' </summary>
+    Private Sub AddTieSides(ByRef inPts As sPoints2D, ByVal inB As Double, ByVal inH As Double, ByVal inR As Double)
+        inPts.Add(ArcPoints(inB - inR, inH - inR, inR, 90, 0))
+        inPts.Add(ArcPoints(inB - inR, inR, inR, 0, -90))
+        inPts.Add(ArcPoints(inR, inR, inR, -90, -180))
+    End Sub
+    ''' <summary>
+    ''' Points on the arc of radius inR about (inCX, inCY) from inA1 to inA2 degrees, counter-
+    ''' clockwise when inA2 is the larger, at most 22.5 degrees apart as in the bends above.
+    ''' </summary>
+    Private Function ArcPoints(ByVal inCX As Double, ByVal inCY As Double, ByVal inR As Double, _
+                               ByVal inA1 As Double, ByVal inA2 As Double) As sPoints2D
+        Dim n As Integer = CInt(Math.Ceiling(Math.Abs(inA2 - inA1) / 22.5))
+        If n < 1 Then n = 1
+        Dim retPoints2D As New sPoints2D(n + 1)
+        For i As Integer = 0 To n
+            Dim a As Double = cApp.DegToRadDouble(inA1 + (inA2 - inA1) * i / n)
+            retPoints2D.Item(i + 1) = New sPoint2D(inCX + inR * Math.Cos(a), inCY + inR * Math.Sin(a))
+        Next
+        Return retPoints2D
+    End Function
+    ''' <summary>
     ''' Params is the text form "ID=value". myDims and myDimID are parallel 1-based arrays with slot
     ''' 0 unused.
     ''' </summary>
@@ -1028,7 +1212,7 @@ Public Structure sRebarShape
         End Set
     End Property
 
-    Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As CSINAControls.cGraphicViewerGDI) As Boolean Implements iGraphicEntity2D.Draw2D
+    Public Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean Implements iGraphicEntity2D.Draw2D
 
     End Function
 
