@@ -1150,7 +1150,7 @@ Partial Public Class cDetObjMatRC
         aCount = 0
         For i = 1 To noSegs
             aActivity.Caption = " Region " & CStr(i) & " of " & CStr(noSegs)
-            aActivity.ChangeStatus()
+            aActivity.ChangeStatus(aActivity.Status)
             Call mySDObj.RebarStrips.Items(i).GenerateSegmentsOutline(mySDObj.Slabs)
             ' DoEvents keeps the progress display live and lets a cancel request reach
             ' cApp.UserAction before the check below.

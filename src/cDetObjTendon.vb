@@ -17,6 +17,16 @@ Public Class cDetObjTendon
         Me.MemberType = MemberTypes.Tendon
     End Sub
 
+    ''' <summary>
+    ''' A tendon named inIDName in the slab inSlab, whose thickness profile its elevation shows.
+    ''' </summary>
+    Public Sub New(ByVal inIDName As String, ByVal inType As MemberTypes, ByVal inSlab As cDetailedObject)
+        Me.New()
+        IDName = inIDName
+        Me.MemberType = inType
+        mySlab = inSlab
+    End Sub
+
     Public Property SDTendonObject() As sSDTendon
         Get
             SDTendonObject = mySDObj
@@ -504,6 +514,13 @@ Public Class cDetObjTendon
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' Traces a step of reading the tendon to the debug output.
+    ''' </summary>
+    Private Sub logMsg(ByVal inMsg As String)
+        System.Diagnostics.Debug.WriteLine(XMLTag & ": " & inMsg)
+    End Sub
 
 #Region "Get Graphic Entity"
     Public Overrides Function GetRebarCage() As sRebarPlines3D

@@ -75,6 +75,56 @@ Partial Public Class cDetSubModelFootings
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
         inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
     End Function
+    ''' <summary>
+    ''' A typical footing section drawn under the footings table, in the table's units: the
+    ''' footing with a column stub on it, the layer-A bottom bars along the section with the
+    ''' layer-B bars as dots on them, and labels for the table's Lx, T, Rebars-A and Rebars-B.
+    ''' </summary>
+    Private Function TypicalFootingView() As sView2D
+        Dim tView As New sView2D("Typical Footing")
+        Dim tW As Double = 4        ' footing width
+        Dim tT As Double = 0.8      ' footing depth
+        Dim tC As Double = 0.12     ' cover
+        Dim tTop As Double = -2     ' top of the footing
+        Dim tBot As Double = tTop - tT
+        Dim tPts(5) As sPoint2D
+        tPts(1) = New sPoint2D(0, tBot)
+        tPts(2) = New sPoint2D(tW, tBot)
+        tPts(3) = New sPoint2D(tW, tTop)
+        tPts(4) = New sPoint2D(0, tTop)
+        tPts(5) = tPts(1)
+        Dim tPg As New sPolygon2D(tPts)
+        tPg.DispTag = RCDetViewItems.FootingOL.ToString
+        tView.Areas.Add(tPg)
+
+        Dim tLine As New sLine2D(tW / 2 - 0.4, tTop, tW / 2 - 0.4, tTop + 1)
+        tLine.DispTag = RCDetViewItems.ColumnOL.ToString
+        tView.Lines.Add(tLine)
+        tLine = New sLine2D(tW / 2 + 0.4, tTop, tW / 2 + 0.4, tTop + 1)
+        tLine.DispTag = RCDetViewItems.ColumnOL.ToString
+        tView.Lines.Add(tLine)
+
+        Dim tBarY As Double = tBot + tC
+        tLine = New sLine2D(tC, tBarY, tW - tC, tBarY)
+        tLine.DispTag = RCDetViewItems.RebarSlabXSEle.ToString
+        tView.Lines.Add(tLine)
+        Dim tNDots As Integer = 8
+        For i As Integer = 0 To tNDots - 1
+            Dim tDot As New sPoint2D(tC + 0.1 + i * (tW - 2 * tC - 0.2) / (tNDots - 1), tBarY + 0.06)
+            tDot.Dia = 0.08
+            tDot.DispTag = RCDetViewItems.RebarSlabXSXs.ToString
+            tView.Points.Add(tDot)
+        Next
+
+        tView.Annotations.Add(New sTextBox("Lx", New sPoint2D(tW / 2, tBot - 0.3), 0, RCDetViewItems.TableText.ToString))
+        tView.Annotations.Add(New sTextBox("T", New sPoint2D(tW + 0.3, (tTop + tBot) / 2), 0, RCDetViewItems.TableText.ToString))
+        tView.Annotations.Add(New sTextBox("Rebars-A", New sPoint2D(tW / 4, tBarY + 0.3), 0, RCDetViewItems.TableText.ToString))
+        tView.Annotations.Add(New sTextBox("Rebars-B", New sPoint2D(3 * tW / 4, tBarY + 0.3), 0, RCDetViewItems.TableText.ToString))
+        tView.Caption.MainText = "Typical Footing"
+        tView.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
+        Return tView
+    End Function
+
     Private Function GenerateTableView(ByRef inView As cDetBaseView) As FunctionResponse
 
         Dim newView As New sView2D(inView.Caption)

@@ -175,7 +175,7 @@ Partial Public Class cDetSubModelTendons
             ' Both ends of a tendon show the same jacking force text, but only ends of type Jack
             ' display it.
             txtLoc = cApp.WorkUnits.ConvertUnitAndFormatNumber(slbs.Tendons.Item(ifr).JackingForce, DataTypes.Force)
-            txtLoc &= " " & cApp.WorkUnits.UnitLabel(DataTypes.Force)
+            txtLoc &= " " & cApp.WorkUnits.UnitLabel(DataTypes.Force, False)
 
             ' An end type other than Anchor or Jack keeps the default symbol, which is still
             ' tagged and added below.
@@ -257,6 +257,49 @@ Partial Public Class cDetSubModelTendons
 
     End Function
 
+    ''' <summary>
+    ''' The slab framing plan with one indicative line per group of similar tendons: the plan
+    ''' centre line of each master tendon (of every tendon when none is grouped), labelled with the
+    ''' number of tendons it stands for and their type at the middle of its first segment.
+    ''' </summary>
+    Private Function AddIndicativeTendonsToPlanView(ByRef inView As cDetBaseView) As FunctionResponse
+        Dim emptybnds As New sBounds3D
+        Dim ln3d As New sLine3D
+        Dim pln3d As New sPoint3D
+        Dim aView As New cDetBaseView("ID", "Slab Framing Plan", MemberDetViewTypes.PlanNoBars, inView.ScaleX, inView.ScaleY, emptybnds, Me, ln3d, pln3d)
+        Dim obj As cDetSubModelSlabs = cAppDet.DetModel.Item(DetModelTypes.Slabs)
+        Dim oSlab As cDetObjectSlab = obj.DetObjects.Item(0)
+        oSlab.GenerateNewView(aView)
+        Dim vw As New sView2D("")
+        vw.Add(aView.View2D)
+
+        Dim slbs As sSDModel = cAppDet.DetModel.GetSDModel
+        Dim anyMaster As Boolean = False
+        For ifr As Integer = 1 To slbs.Tendons.Count
+            If slbs.Tendons.Item(ifr).IsMaster Then anyMaster = True
+        Next
+        Dim cls As New sPolyLines2D(0)
+        Dim annot As New sAnnotations2D(0)
+        For ifr As Integer = 1 To slbs.Tendons.Count
+            Dim tdn As sSDTendon = slbs.Tendons.Item(ifr)
+            If (tdn.IsMaster Or Not anyMaster) And tdn.CLPlan.Points.Count > 1 Then
+                cls.Add(tdn.CLPlan.Duplicate)
+                Dim nos As Integer = 1
+                If tdn.SimilarList <> "" Then nos = tdn.SimilarList.Split(","c).Length
+                Dim ln2d As New sLine2D(tdn.CLPlan.Points.Item(1), tdn.CLPlan.Points.Item(2))
+                Dim txtBox As New sTextBox(nos.ToString & " x " & tdn.PropType, ln2d.GetMidPoint, ln2d.AngleDeg)
+                txtBox.DisplayTag = RCDetViewItems.BeamNo.ToString
+                annot.Add(txtBox)
+            End If
+        Next
+        cls.AssignDispTag(RCDetViewItems.TendonCLine.ToString)
+        vw.Annotations.Add(annot)
+        vw.Plines.Add(cls)
+        vw.FinalizeView()
+        inView.View2D = vw
+        Return FunctionResponse.OK
+    End Function
+
     Private Function GetSlabSurfaceLevel(ByVal inOls As sSDSlabOutlines, ByVal inPt As sPoint2D, ByVal inBot As Boolean) As Double
 
         For I As Integer = 1 To inOls.Count
@@ -299,9 +342,9 @@ Partial Public Class cDetSubModelTendons
 
         Dim grtb As cGrEntTable
         Dim wd As Double = 3
-        Dim lenUnit As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQLength)
-        Dim wpLU As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWPerL)
-        Dim wtUn As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWeight)
+        Dim lenUnit As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQLength, False)
+        Dim wpLU As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWPerL, False)
+        Dim wtUn As String = cApp.WorkUnits.UnitLabel(DataTypes.BOQWeight, False)
 
         grtb = New cGrEntTable(0.0, 0.0, wd, ht, rowsPerCol, ncols, True, True, True, "1111", False)
         grtb.HeaderLines = 1

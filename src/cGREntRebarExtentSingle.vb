@@ -40,6 +40,24 @@ Friend Class cGREntRebarExtentSingle
     Protected myShowCordsInDetUnits As Boolean = True
 
     Private myDetObj As cDetObjBeamRC
+
+    ''' <summary>
+    ''' The extent of a beam's bar, drawn with its call from (inX0, inY0) at the view's scale.
+    ''' </summary>
+    Public Sub New(ByVal inExt As sRebarExtentSingle, ByVal inScaleFact As Double, ByVal inLineTag As String, _
+                   ByVal inCOTag As String, ByVal inX0 As Double, ByVal inY0 As Double, ByVal inBeam As cDetObjBeamRC)
+        MyBase.New()
+        myExt = inExt
+        myScaleFact = inScaleFact
+        myLineTag = inLineTag
+        myCOTag = inCOTag
+        myRefPt = New sPoint2D(inX0, inY0)
+        myOldRefPt = myRefPt
+        myDetObj = inBeam
+        GenerateRebarCall()
+        InitializeSizingHandles()
+    End Sub
+
     Public Function GetRebarExtent() As sRebarExtentSingle
         Return myExt
     End Function

@@ -10,6 +10,15 @@ Public Structure sCircle2D
     Dim DrawProps As sDrawProperties   'drawing properties
     Dim Alive As Boolean        'Has this entity been deleted
 
+    ''' <summary>
+    ''' A live circle of radius inRad about (inX, inY).
+    ''' </summary>
+    Public Sub New(ByVal inRad As Double, ByVal inX As Double, ByVal inY As Double)
+        Rad = inRad
+        P0 = New sPoint2D(inX, inY)
+        Alive = True
+    End Sub
+
     '***************************************
     'Points
     '***************************************

@@ -980,7 +980,7 @@ Public Structure sDetailRegionSlab
         Dim effDepth As Double
         Dim L As Integer
         Dim Line As sLine2D
-        Dim M As sPoint2Ds
+        Dim M As sLines2D
 
         effDepth = Me.ComputeEffectiveLyOfQuads(inX, inLoc)
         ' When the covering quads total 12 or less in height, the ratio is 0, which zeroes every

@@ -1611,8 +1611,8 @@ Public Structure sDetailTrapezoid
                     lText = cAppDet.GenerateRebarCall(Ext.Rebar1.Mark, Ext.Rebar1.Desig, Ext.NumbBarsTot, Ext.Spacing, _
                                                       Location, LayerID, Ext.Rebar1.PlaceCode)
                 End If
-                Dim lCallS As Double = lS1 + (lS2 - lS1) * inCallX
-                Dim lCall As New sLineDotCall(New sCallOut2D(lText, lCallS, lLevel, inDx, inDy), lPlines)
+                Dim lCallX As Double = lS1 + (lS2 - lS1) * inCallX
+                Dim lCall As New sLineDotCall(New sCallOut2D(lText, lCallX, lLevel, inDx, inDy), lPlines)
                 lCall.ParentTag = Ext.IDName
                 lCalls.Add(lCall)
             Next

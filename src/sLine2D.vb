@@ -508,9 +508,9 @@ Public Structure sLine2D
     ''' <summary>
     ''' inDx1 acts at the Pt1 end and inDx2 at the Pt2 end; positive values extend and negative
     ''' values shrink. Example: length 10, absolute 2 and 3 gives length 15, and relative 0.1 and
-    ''' 0.2 gives 13.
+    ''' 0.2 gives 13. Gives True, or False for a line of no length, which is left as it is.
     ''' </summary>
-    Public Sub ExpandShrink(ByVal inDx1 As Double, ByVal inDx2 As Double, Optional ByVal isRelative As Boolean = False)
+    Public Function ExpandShrink(ByVal inDx1 As Double, ByVal inDx2 As Double, Optional ByVal isRelative As Boolean = False) As Boolean
         'Expands a line based on the values specified
         'If isRelative is sent as TRUE then the indx value is treated as ratio
         'otherwise the dx is the actual change in length
@@ -518,7 +518,7 @@ Public Structure sLine2D
 
         Dim curLen As Double = Length()
         ' A zero-length line has no direction and would divide by zero, so it is left unchanged.
-        If curLen < cApp.Tol.PointMerge Then Exit Sub
+        If curLen < cApp.Tol.PointMerge Then Exit Function
 
         Dim dx As Double = Pt2.X - Pt1.X
         Dim dy As Double = Pt2.Y - Pt1.Y
@@ -535,7 +535,8 @@ Public Structure sLine2D
             Pt2.Y = Pt2.Y + dy * (inDx2 / curLen)
         End If
 
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Keeps the direction, length and other properties of this line, translated to start at inPt1.

@@ -1488,10 +1488,21 @@ ExitFunction:
     Function Count1() As Integer Implements iGraphicEntities2D.Count
         Return Me.Count
     End Function
-    Function Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
+    Private Function iGraphicEntities2D_Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
         ' Out-of-range indexes give Nothing, as the default property does.
         Return Me(Index)
     End Function
+    ''' <summary>
+    ''' The line at Index, as the default property Line.
+    ''' </summary>
+    Property Item(ByVal Index As Integer) As sLine2D
+        Get
+            Return Line(Index)
+        End Get
+        Set(ByVal Value As sLine2D)
+            Line(Index) = Value
+        End Set
+    End Property
     Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
 
     End Sub

@@ -359,9 +359,21 @@ skipPl:
         Return Me.Count
     End Function
 
-    Function Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
+    Private Function iGraphicEntities2D_Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
         Return Me.Pline(Index)
     End Function
+
+    ''' <summary>
+    ''' The polyline at Index, as the default property Pline.
+    ''' </summary>
+    Property Item(ByVal Index As Integer) As sPolyLine2D
+        Get
+            Return Pline(Index)
+        End Get
+        Set(ByVal Value As sPolyLine2D)
+            Pline(Index) = Value
+        End Set
+    End Property
 
     Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
 
