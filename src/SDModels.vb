@@ -796,6 +796,22 @@ Public Structure sSDXSBarSlots
             Next i
         Next j
     End Sub
+    ''' <summary>
+    ''' inNBars slots across a width inW centred on the origin, in as few layers as the least
+    ''' spacing inMinSp allows; layers are inMinSp apart and a slot's W is its layer (1, 2, ...),
+    ''' which groups the bars of one call. The call's line length and tolerance don't move the slots.
+    ''' </summary>
+    Public Sub New(ByVal inW As Double, ByVal inCallLine As Double, ByVal inTolCall As Double, ByVal inNBars As Integer, ByVal inMinSp As Double)
+        myNRow = Math.Max(1, Math.Min(inNBars, CInt(Math.Floor(inW / inMinSp)) + 1))
+        myNCol = CInt(Math.Ceiling(inNBars / myNRow))
+        Slots = New sPoints2D(inNBars)
+        For k As Integer = 1 To inNBars
+            Dim tAlong As Integer = (k - 1) Mod myNRow
+            Dim tLayer As Integer = (k - 1) \ myNRow
+            Slots.Points(k) = New sPoint2D(If(myNRow = 1, 0, -inW / 2 + tAlong * inW / (myNRow - 1)), tLayer * inMinSp)
+            Slots.Points(k).W = tLayer + 1
+        Next k
+    End Sub
     Public Sub FlipAboutX()
         Slots.FlipAboutX()
     End Sub

@@ -647,7 +647,7 @@ Public Class cDetailedModel
             ReDim allProv(nTot * 2)
             ind = 0
             For i = 0 To tSubModel.DetObjects.Count - 1
-                tModel = CType(tSubModel.DetObjects.Item(i), cDetObjSlabRC)
+                tModel = CType(tSubModel.DetObjects.Item(i), cDetObjectSlab)
                 tModel.UpdatedComputedAstProfile()
                 For j = 1 To nTot
                     tProvided = tModel.GetProvidedReinforcement(x(j), y(j))

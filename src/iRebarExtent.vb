@@ -24,7 +24,7 @@ Public Interface iRebarExtent
     Property BarMark2() As String
     Property BarPlace() As RebarPlacementCodes
     Property BarPlace2() As RebarPlacementCodes
-    Property RebarParamValue(ByVal inID As String) As Double
+    Default Property RebarParamValue(ByVal inID As String) As Double
 
     Function Duplicate() As iRebarExtent
     Function LocateInGlobal() As FunctionResponse

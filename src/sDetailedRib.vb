@@ -310,7 +310,7 @@ Partial Public Structure sDetailedRib
             ' This is the minimum provision: the preferred top bar count times the area of one
             ' top-size bar. For example, 2 bars of 0.31 gives 0.62.
             xApplAst = (xNBar * cApp.RebarSet.Area(xBarSize1))
-            xDesigGen = cApp.RebarSet.GetBarChoiceForAst(xReqAst, System.Math.Max(xBars, xBars2))
+            xDesigGen = cApp.RebarSet.GetBarChoiceForAst(xReqAst, CInt(System.Math.Max(xBars, xBars2)))
             xBarGen = cApp.RebarSet.ExpandBarListToArray(xDesigGen)
             xNApplied = xBarGen.GetUpperBound(0)
 
@@ -711,7 +711,7 @@ Partial Public Structure sDetailedRib
             ' Bottom peaks carry a 5% margin, so 2.0 becomes 2.1.
             xReqAst = BotAstProf.Peaks.Items(I).High.Req * 1.05
             xApplAst = (xNBar * cApp.RebarSet.Area(xBarSize2))
-            xDesigGen = cApp.RebarSet.GetBarChoiceForAst(xReqAst, System.Math.Max(xBars, xBars2))
+            xDesigGen = cApp.RebarSet.GetBarChoiceForAst(xReqAst, CInt(System.Math.Max(xBars, xBars2)))
             xBarGen = cApp.RebarSet.ExpandBarListToArray(xDesigGen)
 
             xNApplied = xBarGen.GetUpperBound(0)

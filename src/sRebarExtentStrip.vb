@@ -344,8 +344,9 @@ Public Structure sRebarExtentStrip
 
   ''' <summary>
   ''' Every bar of the strip as a plan line in the frame of the quad: bars sit at equal spacing
-  ''' across the width, with the bar-2 bars spread evenly among them. Ends that reach a quad edge
-  ''' follow that edge at the bar's Y. Hidden or empty strips give no lines.
+  ''' across the width, with the bar-2 bars spread evenly among them. In a quad with slanted
+  ''' edges, ends that reach an edge follow it at the bar's Y. Hidden or empty strips give no
+  ''' lines.
   ''' </summary>
   Public Function GenerateAllBarsAsLines(ByVal inQuad As sDetailTrapezoid) As sRebarShapeClines
     Dim lLines As New sRebarShapeClines(0)
@@ -360,6 +361,8 @@ Public Structure sRebarExtentStrip
     Dim lIsBar2 As Boolean
     Dim lX1, lX2, lY, lEdge As Double
     Dim lShape As sRebarShape
+    ' Only a quad that is not its own bounds rectangle has slanted edges for the ends to follow.
+    Dim lIsRect As Boolean = Math.Abs(Math.Abs(inQuad.Quad.ComputeArea) - lBound.Width * lBound.Height) <= 0.01 * lBound.Width * lBound.Height
     For lp As Integer = 1 To NumbBarsTot
       lY = lY0 - YLeft + lSp * (lp - 0.5)
       ' Bar lp belongs to bar 2 when the running share of bar-2 bars steps up at it.
@@ -373,11 +376,11 @@ Public Structure sRebarExtentStrip
         lX2 = lX0 + Bar1X2
         lShape = Rebar1
       End If
-      If lX1 <= lBound.MinX + inQuad.CoverSide Then
+      If Not lIsRect And lX1 <= lBound.MinX + inQuad.CoverSide Then
         lEdge = GetBarStartForAllBarsinQuad(lX1, lX2, lY, inQuad, lBound)
         If lEdge >= Math.Min(lX1, lBound.MinX) - 1 And lEdge < lX2 Then lX1 = lEdge
       End If
-      If lX2 >= lBound.MaxX - inQuad.CoverSide Then
+      If Not lIsRect And lX2 >= lBound.MaxX - inQuad.CoverSide Then
         lEdge = GetBarEndForAllBarsinQuad(lX1, lX2, lY, inQuad, lBound)
         If lEdge <= Math.Max(lX2, lBound.MaxX) + 1 And lEdge > lX1 Then lX2 = lEdge
       End If

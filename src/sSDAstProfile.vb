@@ -1017,7 +1017,7 @@ Public Structure sSDAstProfile
     ''' alone. An empty XMLTag gets a default.
     ''' </summary>
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
-        If XMLTag = "" Then XMLTag = "SDAstProfile "
+        If XMLTag = "" Then XMLTag = "SDAstProfile"
         With inFile
             .WriteNodeStart(XMLTag, inTabs)
             Peaks.WriteToXML(inFile, inTabs + 1)
