@@ -965,4 +965,20 @@ Public Structure sGridLines2D
 
   End Function
 
+  Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+    Dim tLine As sGridLine2D
+    Do While Not inFile.EOF
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "GridLine2D"
+          tLine = New sGridLine2D
+          tLine.ReadFromXML(inFile, "/GridLine2D")
+          Me.Add(tLine)
+        Case inEndTag
+          Exit Do
+      End Select
+    Loop
+    Return True
+  End Function
+
 End Structure

@@ -166,7 +166,7 @@ Public Class cDetRegionMat
         Dim res As Double
         Dim myPLine2D As sLine2D
         Dim olPLine As sPolygon2D
-        Dim myQuad As sQuadrilateral
+        Dim myQuad As sPolygon2D
         Dim myDTrap As sDetailTrapezoid
         Dim myView As sView2D
         myView = New sView2D("Test")
@@ -207,7 +207,7 @@ Public Class cDetRegionMat
         'just adds the plan view region to the view
         Dim s As Integer, N As Integer
         Dim res As Double
-        Dim myQuad As sQuadrilateral
+        Dim myQuad As sPolygon2D
         Dim olPLine As sPolygon2D
         Dim myDTrap As sDetailTrapezoid
         Dim myView As sView2D

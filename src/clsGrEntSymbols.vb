@@ -48,6 +48,18 @@ Public Class cGRSymSectionLine
         Me.Caption = inSymb.Caption
         Initialize()
     End Sub
+    ''' <summary>
+    ''' A section line between two points of the drawn plan or elevation. The view depth comes in
+    ''' model units and is held in drawing units (divided by inScale); inMinX and inMinY are the
+    ''' drawing's origin in the model, which the points already have taken off.
+    ''' </summary>
+    Public Sub New(ByVal inCaption As String, ByVal inMembTag As String, ByVal inPt1 As sPoint2D, ByVal inPt2 As sPoint2D, _
+                   ByVal inViewDepth As Double, ByVal inScale As Double, ByVal inMinX As Double, ByVal inMinY As Double)
+        Me.New(New sSectionCut2D(inCaption, DetModelTypes.Main, "", New sLine2D(inPt1, inPt2)))
+        mySymb.MembTag = inMembTag
+        myScale = inScale
+        If inScale <> 0 Then mySymb.ViewDepth = inViewDepth / inScale
+    End Sub
     Public Property Symbol2D() As sSectionCut2D
         Get
             Return mySymb

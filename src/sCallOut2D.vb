@@ -121,6 +121,16 @@ Public Structure sCallOut2D
     End Sub
 
     ''' <summary>
+    ''' The same two-dot callout with the text line given by its two end points.
+    ''' </summary>
+    Public Sub MakeTwoDotCall(ByVal inText As String, ByVal inPt1 As sPoint2D, ByVal inPt2 As sPoint2D, ByVal inPt3 As sPoint2D, ByVal inPt4 As sPoint2D)
+        MakeTwoDotCall(inText, inPt1, inPt2, inPt3.X - inPt1.X, inPt3.Y - inPt1.Y)
+        Points.Points(4) = inPt4
+        PtsPrev = Points.Duplicate
+        Call PlaceText()
+    End Sub
+
+    ''' <summary>
     ''' Sets where the text goes for the callout type: at the leader's first point (aligned away
     ''' from the leader), at the middle of the line from Points 3 to 4, or at TextOffset along the
     ''' extent.

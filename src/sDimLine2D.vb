@@ -28,6 +28,10 @@ Public Structure sDimLine2D
     Private myEdited As Boolean
 
 #Region " Constructors "
+    Public Sub New(ByVal inCaption As String)
+        Caption = inCaption
+    End Sub
+
     ''' <summary>
     ''' A dimension from (inX1, inY1) to (inX2, inY2) with no extension lines.
     ''' </summary>

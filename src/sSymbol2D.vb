@@ -75,7 +75,7 @@ Partial Public Structure sSymbol2D
       Dim sCap As String = Caption
       If TextProps.AllCaps = True Then sCap = sCap.ToUpper
       '==============================================================
-      Dim TempMatrix As Matrix = New Matrix()
+      Dim TempMatrix As Drawing2D.Matrix = New Drawing2D.Matrix()
       ' Matrix operations prepend by default, so each point is rotated about the local origin
       ' first and then shifted to Pt1. The local x axis runs along the section line from Pt1,
       ' which puts the far end mark at x = TempW.
@@ -159,7 +159,7 @@ Partial Public Structure sSymbol2D
       Dim myPen As System.Drawing.Pen = myDrawProps.GetPen
 
       '==============================================================
-      Dim TempMatrix As Matrix = New Matrix()
+      Dim TempMatrix As Drawing2D.Matrix = New Drawing2D.Matrix()
       TempMatrix.Translate(CSng(TempLine.Pt1.X), CSng(TempLine.Pt1.Y))
       TempMatrix.Rotate(CSng(CRot))
       inPaper.Transform = TempMatrix
@@ -193,7 +193,7 @@ Partial Public Structure sSymbol2D
     Dim aBrush As Brush = New SolidBrush(DrawProps.LineColor)
     Dim TempF As Font = TextProps.GetFont
     Dim TempBr As Brush = TextProps.GetBrush
-    Dim TempMatrix As New Matrix()
+    Dim TempMatrix As New Drawing2D.Matrix()
     TempMatrix.Translate(CSng(TempLine.Pt1.X), CSng(TempLine.Pt1.Y))
     TempMatrix.Rotate(CSng(-CLine.AngleDeg))
     inPaper.Transform = TempMatrix
