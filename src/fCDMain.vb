@@ -19,6 +19,8 @@ Public Class fCDMain
         cApp.StatusPanelH = sbpH
         cApp.ActivityLog.LogForm = Me
         cApp.ActivityLog.MessageLabel = lblMessage
+        Me.WindowState = FormWindowState.Maximized
+        splMain.SplitterDistance = 240
         myViewer = New cGrViewerDrawing(picMain)
         myViewer.AllowSelect = True
         myViewer.ShowHover = True

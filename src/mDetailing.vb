@@ -45,7 +45,7 @@ Module mDetailing
         cApp.CurrentApp = New cAppDet
         cApp.TempPath = IO.Path.Combine(IO.Path.GetTempPath(), "SelteVo") & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(cApp.TempPath)
-        cApp.ResurcePath = cApp.AppPath & "Resources\"
+        cApp.ResurcePath = IO.Path.Combine(cApp.AppPath, "Resources") & IO.Path.DirectorySeparatorChar
         cApp.LocalLanguage = LocalLanguages.English
         cApp.UserInterfaceLevel = UserInterfaceLevels.Advance
         cApp.UserInterfaceStyle = UserInterfaceStyle.XP
@@ -60,6 +60,7 @@ Module mDetailing
         Else
             cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.Metric)
         End If
+        cApp.WorkUnits.AssignUnitCodes(cAppDet.PrefMain.Units.ModelItemUnits, cAppDet.DetActivation.DataBaseUnits)
         cApp.RebarSet = New cRebarSetZENLELIX
         cApp.RebarSet.InitializeFromFile(cApp.ResurcePath & "General\RebarSets.ssf", cAppDet.DetActivation.RebarSet)
         cAppDet.DrgSizes = New sDODrawingSizesList(0)
@@ -67,6 +68,7 @@ Module mDetailing
         cAppDet.DetRunOptions = New sDetailRunOptions(0)
         cAppDet.PrefSets = New cDetailingPrefSets
         cAppDet.DetActivation.InitialzePreferences()
+        cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
     End Sub
 
