@@ -255,6 +255,7 @@ Public Structure sDetPrefMember
     Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
         Me.Slab.UpdateFromPrefs()
         Me.BeamRC.UpdateFromPrefs()
+        Me.ColumnRC.UpdateFromPrefs()
         Me.Footing.UpdateFromPrefs()
         Me.Mat.UpdateFromPrefs()
     End Sub

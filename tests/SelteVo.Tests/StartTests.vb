@@ -2,6 +2,7 @@ Public Class StartTests
 
     <Theory>
     <InlineData("SAFE", GetType(cDetailerSAFE))>
+    <InlineData("ETABS", GetType(cDetailerETABS))>
     <InlineData("Detailer", GetType(cDetailerStandAlone))>
     Public Sub ActivationPicksItsDetailerAndFindsTheDataFiles(ByVal inProg As String, ByVal inType As Type)
         StartApp(inProg)
