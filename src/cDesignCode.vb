@@ -289,17 +289,17 @@ Public Class cDsnCodeConcRC_ACI_05
         ' zero inDb with positive spacing makes the ratio infinite, and the cap turns it into 2.5.
         d = (inSpacing + dCs) / (inDb)
         d = Math.Min(2.5, d)
-        ' Bars of 0.74 or smaller take the 0.8 size factor.
-        If inDb <= 0.74 Then
+        ' Bars of 0.75 (#6) or smaller take the 0.8 size factor.
+        If inDb <= 0.75 Then
             dLambda = 0.8
         Else
             dLambda = 1
         End If
         ' Example: fy 60000, fc 4000, spacing 1.5 and bar 0.75 give a ratio of 2. Then 0.075 ×
-        ' 60000 / 63.25 / 2 = 35.6, and × 0.8 = 28.5. This multiple is what is returned, floored
-        ' at 12, without multiplying by inDb.
+        ' 60000 / 63.25 / 2 = 35.6, and × 0.8 = 28.5 bar diameters, 21.3 long; the length is
+        ' floored at 12.
         dMult = 0.075 * (myRebarFy / Me.FcSqrt()) * (1 / d)
-        dMult *= dLambda
+        dMult *= dLambda * inDb
         dMult = Math.Max(dMult, 12)
         Return MyBase.ConvertFromDesignToModelUnits(dMult, DataTypes.XSSize)
     End Function
@@ -990,7 +990,8 @@ Public Class cDsnCodeConcRC_IS_456_2000
         Return mLd
     End Function
     ''' <summary>
-    ''' Deformed1 bars take 1.6; every other bar type takes 1.
+    ''' Deformed1 bars have a 60 % higher bond stress, so their length is divided by 1.6; every
+    ''' other bar type takes 1.
     ''' </summary>
     Public Overrides Function DevLengthInTensionMidfier(ByVal inDb As Double, ByVal inCover As Double, ByVal inSpacing As Double, ByVal inLoc As RebarLocations, ByVal inCoating As RebarCoatingForLd, ByVal isLightWeight As Boolean) As Double
         Dim dMult As Double = 1
@@ -998,7 +999,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
             Case RebarTypesForLd.Plain
                 dMult = 1
             Case RebarTypesForLd.Deformed1
-                dMult = 1.6
+                dMult = 1 / 1.6
         End Select
         Return dMult
     End Function
@@ -1129,9 +1130,9 @@ Public Class cDsnCodeConcRC_IS_456_2000
         End Select
 
 
-        mLd = myRebarFy
-        ' Strength and bond stress are both in MPa, so the ratio is a pure multiple and the result
-        ' keeps inDb's units. For example, fy 500 and fc 25 give 500 / 4.8 = 104.2 × inDb.
+        mLd = 0.87 * myRebarFy
+        ' Bar stress 0.87 fy and bond stress are both in MPa, so the ratio is a pure multiple and
+        ' the result keeps inDb's units. For example, fy 500 and fc 25 give 435 / 4.8 = 90.6 × inDb.
         Return (inDb * mLd) / (4 * tau_bm)
 
 
