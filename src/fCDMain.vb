@@ -37,6 +37,7 @@ Public Class fCDMain
         Next
         tDrgs.Expand()
         cAppDet.DetModel.UpdateTreeNode(tvDrawings.Nodes.Add("Detailed Model"))
+        tvLog.Nodes.Clear()
         cApp.ActivityLog.PopulateTreeView(tvLog)
         ShowDrawing(Math.Max(0, Math.Min(cAppDet.CurrDrawingID, cAppDet.Drawings.Count - 1)))
     End Sub

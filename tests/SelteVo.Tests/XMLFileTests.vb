@@ -14,25 +14,15 @@ Public Class XMLFileTests
         tOut.WriteNodeEnd("Model", 0)
         tOut.CloseFile()
 
-        Dim tIn As New cXMLFile(tName, OpenMode.Input)
-        Dim tSeen As New List(Of String)
-        Do Until tIn.EOF
-            tIn.ReadNextLine()
-            Select Case tIn.GetLineType
-                Case XMLLineTypes.NodeStart, XMLLineTypes.NodeEnd
-                    tSeen.Add(tIn.GetLineType.ToString & ":" & tIn.TagText)
-                Case XMLLineTypes.ValPair
-                    tSeen.Add(tIn.TagText & "=" & tIn.ValString)
-                    If tIn.TagText = "Span" Then Assert.Equal(3.25, tIn.ValDouble)
-                Case XMLLineTypes.Attributes
-                    Dim tPairs() As String = tIn.AttributesPairString(",")
-                    Assert.Equal(1.5, cXMLFile.FindDblAttrFromPairList(tPairs, "x", 0.0))
-                    Assert.Equal(-2.0, cXMLFile.FindDblAttrFromPairList(tPairs, "Y", 0.0))
-                    tSeen.Add("attrs:" & tIn.TagText)
-            End Select
-        Loop
-        tIn.CloseFile()
-        Assert.Equal(New String() {"NodeStart:Model", "Name=Slab <A> & ""B""", "attrs:Pt", "NodeStart:Beam", "Span=3.25", "NodeEnd:/Beam", "NodeEnd:/Model"}, tSeen.ToArray())
+        Dim tRoot As New sXMLRoot(tName, "Model")
+        Assert.Equal("Name", tRoot.Vals.Items(1).Tag)
+        Assert.Equal("Slab <A> & ""B""", tRoot.Vals.Items(1).Value)
+        Assert.Equal("Pt", tRoot.Attrs.Items(1).Tag)
+        Assert.Equal("X=""1.5"" Y=""-2""", tRoot.Attrs.Items(1).Attrs)
+        Assert.Equal(1, tRoot.Nodes.Count)
+        Assert.Equal("Beam", tRoot.Nodes.Items(1).XMLTag)
+        Assert.Equal("Span", tRoot.Nodes.Items(1).Vals.Items(1).Tag)
+        Assert.Equal(3.25, CDbl(tRoot.Nodes.Items(1).Vals.Items(1).Value))
         File.Delete(tName)
     End Sub
 
