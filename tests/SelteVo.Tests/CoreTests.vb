@@ -77,6 +77,29 @@ Public Class CoreTests
         Assert.Equal(1.8, cApp.RebarSet.AreaForBarList(tBars), 6)
     End Sub
 
+    ' The drawings file carries the session state; opening it restores that state.
+    <Fact>
+    Public Sub SessionStateReadsBackFromTheDrawingsFile()
+        StartApp("SAFE")
+        cAppDet.CurrDrawingID = 2
+        cAppDet.CurrZoomWindow.MinX = 1.5
+        cAppDet.CurrZoomWindow.MaxY = 40
+        cAppDet.PrefSets.SetPrefValUnitMain(DetDimensionUnitMain.BarMarkSpacingSep, "- (Dash)")
+        cAppDet.PrefMain.Drg.Setup.DrgSizeUnits = "mm"
+        Dim tName As String = Path.GetTempFileName()
+        Dim tOut As New cXMLFile(tName, OpenMode.Output)
+        cAppDet.WriteStateToXML(tOut, 0)
+        tOut.CloseFile()
+        StartApp("SAFE")
+        Assert.True(cAppDet.InitializeStateFromXML(tName))
+        File.Delete(tName)
+        Assert.Equal(2, cAppDet.CurrDrawingID)
+        Assert.Equal(1.5, cAppDet.CurrZoomWindow.MinX)
+        Assert.Equal(40.0, cAppDet.CurrZoomWindow.MaxY)
+        Assert.Equal("- (Dash)", cAppDet.PrefSets.GetPrefValUnitMain(DetDimensionUnitMain.BarMarkSpacingSep))
+        Assert.Equal("mm", cAppDet.PrefMain.Drg.Setup.DrgSizeUnits)
+    End Sub
+
     ' The main window's log tab lists each step of the run once, with the status the run set.
     <Fact>
     Public Sub DetailingRunIsLoggedWithTheStatusOfEachStep()
@@ -119,25 +142,26 @@ Public Class CoreTests
         tForm.Dispose()
     End Sub
 
+    ' The dialog shows the catalogue's text for a known message ID, else the caller's text.
     <Theory>
-    <InlineData(ExceptionActions.AddToLog, True, False)>
-    <InlineData(ExceptionActions.ShowMessageAndLog, False, True)>
-    <InlineData(ExceptionActions.ShowMessage, True, True)>
-    Public Sub HandledExceptionIsLoggedAsAFailedActivity(ByVal inAction As ExceptionActions, ByVal inInRun As Boolean, ByVal inDialog As Boolean)
+    <InlineData(ExceptionActions.AddToLog, "cDetObjBeamRC.GenerateRebars", True, Nothing)>
+    <InlineData(ExceptionActions.ShowMessageAndLog, "mDetailing.MissingResources", False, "Resource files could not be opened. The detailer will exit now.")>
+    <InlineData(ExceptionActions.ShowMessage, "cDetObjBeamRC.GenerateRebars", True, "Can not Generate Rebars")>
+    Public Sub HandledExceptionIsLoggedAsAFailedActivity(ByVal inAction As ExceptionActions, ByVal inMsgID As String, ByVal inInRun As Boolean, ByVal inShown As String)
         StartApp("Detailer")
         If inInRun Then cApp.ActivityLog.ActivityStart("Run New Detailing")
-        Dim tDialog As Boolean = False
+        Dim tShown As String = Nothing
         Dim tTimer As New Timer With {.Interval = 100}
         AddHandler tTimer.Tick, Sub()
-                                    For Each tForm As Form In Application.OpenForms.OfType(Of fCDGenErrorMessage).ToList()
-                                        tDialog = True
+                                    For Each tForm As fCDGenErrorMessage In Application.OpenForms.OfType(Of fCDGenErrorMessage).ToList()
+                                        tShown = tForm.lblMsg.Text
                                         tForm.Close()
                                     Next
                                 End Sub
         tTimer.Start()
-        cApp.HandleException(New InvalidOperationException("no bar fits"), "cDetObjBeamRC.GenerateRebars", "Can not Generate Rebars", inAction)
+        cApp.HandleException(New InvalidOperationException("no bar fits"), inMsgID, "Can not Generate Rebars", inAction)
         tTimer.Stop()
-        Assert.Equal(inDialog, tDialog)
+        Assert.Equal(inShown, tShown)
         Dim tTree As New TreeView
         cApp.ActivityLog.PopulateTreeView(tTree)
         Dim tLogged As New List(Of String)
@@ -147,7 +171,7 @@ Public Class CoreTests
         If inAction = ExceptionActions.ShowMessage Then
             Assert.Empty(tLogged)
         Else
-            Assert.Equal(New String() {"Can not Generate Rebars =NotOK | cDetObjBeamRC.GenerateRebars: no bar fits"}, tLogged.ToArray())
+            Assert.Equal(New String() {"Can not Generate Rebars =NotOK | " & inMsgID & ": no bar fits"}, tLogged.ToArray())
         End If
     End Sub
 
