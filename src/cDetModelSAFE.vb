@@ -161,6 +161,15 @@ Public Class cDetModelSAFE
         GenerateBeamModel()
         GenerateTendonModel()
     End Function
+    ''' <summary>
+    ''' A SAFE model is one storey at elevation 0: every object made here has StoryID 1.
+    ''' </summary>
+    Public Overrides Function Storys() As sEDStorys
+        Dim tStorys As sEDStorys
+        ReDim tStorys.Items(1)
+        tStorys.Items(1) = New sEDStory(1, "Story1", 0, 0)
+        Return tStorys
+    End Function
     Public Overrides Sub DefineDefaultViews()
         DefineLocalDefaultViews()
         ' The six table views are added before the base class adds its own.

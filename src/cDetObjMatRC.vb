@@ -33,7 +33,9 @@ Partial Public Class cDetObjMatRC
     End Sub
     ''' <summary>
     ''' The plan with the bar callouts of both layers, and the plans of the top and of the bottom
-    ''' bars, at the slab plan scale. Views defined before are dropped.
+    ''' bars, at the slab plan scale, then the slab's "Sections in each direction" (NoOfXS) cuts
+    ''' along X and along Y, spread evenly over the slab and overhanging it by 10% each side, as
+    ''' the section editor's default cuts. Views defined before are dropped.
     ''' </summary>
     Private Sub DefineDefaultViews()
         Dim aScale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
@@ -47,6 +49,18 @@ Partial Public Class cDetObjMatRC
                        MemberDetViewTypes.PlanTop, aScale, aScale, aBounds, aLine, aPt)
         AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), Caption & ":Bottom Bars", _
                        MemberDetViewTypes.PlanBot, aScale, aScale, aBounds, aLine, aPt)
+        Dim aPB As sBounds2D = PlaneBounds()
+        Dim aDef As sDODefObjScale = cAppDet.PrefMain.Memb.Slab.DefScales
+        For i = 1 To 2 * aDef.NoOfXS
+            Dim aF As Double = ((i - 1) Mod aDef.NoOfXS + 1) / (aDef.NoOfXS + 1)
+            If i <= aDef.NoOfXS Then
+                aLine = New sLine3D(aPB.MinX - aPB.Width * 0.1, aPB.MinY + aPB.Height * aF, 0, aPB.MaxX + aPB.Width * 0.1, aPB.MinY + aPB.Height * aF, 0)
+            Else
+                aLine = New sLine3D(aPB.MinX + aPB.Width * aF, aPB.MinY - aPB.Height * 0.1, 0, aPB.MinX + aPB.Width * aF, aPB.MaxY + aPB.Height * 0.1, 0)
+            End If
+            AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aDef.GetSectionCaption(i), MemberDetViewTypes.Section, _
+                           aDef.ScaleXsX, aDef.ScaleXsX / 2, New sBounds3D(-1, aPB.Far - 24, -1, aLine.Length + 2, aPB.Near + 24, 100), aLine, aPt).IDTag = i.ToString
+        Next
         myBaseViews.SetDetObject(Me)
     End Sub
     Public Overrides Property SDSlabObject() As sSDSlabObject

@@ -1537,6 +1537,9 @@ WhileEnd:
                 tDetBeam = tDrawObjs(i)
                 tSDBeam = tDetBeam.SDBeamObject
                 tLines(tAl) = tSDBeam.CLine
+                ' The model's centre line is built point by point and never made alive; a dead
+                ' line is neither drawn nor saved with the view.
+                tLines.Lines(tAl).Alive = True
                 Dim tLength As Double = tLines(tAl).Length
                 Dim tOff1 As Double = tSDBeam.Offset1 + tTextGap
                 Dim tOff2 As Double = tSDBeam.Offset2 + tTextGap

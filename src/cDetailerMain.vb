@@ -18,7 +18,7 @@ Partial Public Class cDetailerMain
     ''' </summary>
     Public Function InitializeDetailer(ByVal inAppActivation As sDetAppActivation) As Boolean
         cAppDet.DetActivation = inAppActivation
-        InitializeDetailer()
+        Return InitializeDetailer() = FunctionResponse.OK
     End Function
 
     ''' <summary>

@@ -1,0 +1,120 @@
+''' <summary>
+''' The detailer cycle as a host runs it through cDetailerMain: InitializeDetailer on an activation,
+''' RunDetailing on the model file, SaveDetailing, CloseApplication, and a re-run synchronized with
+''' the drawings file CloseApplication wrote. The sample SAFE model is copied to a temp folder so
+''' the files written beside it stay out of examples/.
+''' </summary>
+Public Class CycleTests
+
+    Private Shared ReadOnly mySheets As String() = {"Cover Sheet", "General Notes", "Slab Framing Plan", _
+        "Beam Framing Plans", "Slab Rebar Plan - Top Bars", "Slab Rebar Plan - Bottom Bars", "Slab Sections", "Beam Rebar"}
+
+    Private Shared Function Detail(ByRef outModel As String) As cDetailerMain
+        StartApp("SAFE")
+        Dim tDir As String = Path.Combine(Path.GetTempPath(), "SelteVoCycle" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(tDir)
+        outModel = Path.Combine(tDir, "model.xml")
+        File.Copy(RepoPath("examples/safe/model.xml"), outModel)
+        Dim tAct As sDetAppActivation = cAppDet.DetActivation
+        tAct.GetFileNameModel = outModel
+        Dim tMain As New cDetailerMain
+        Assert.True(tMain.InitializeDetailer(tAct))
+        tMain.RunDetailing(outModel, "")
+        Return tMain
+    End Function
+
+    Private Shared Function Captions(ByVal inDrgs As cDrawings) As String()
+        Return Enumerable.Range(0, inDrgs.Count).Select(Function(i) inDrgs(i).Caption).ToArray()
+    End Function
+
+    Private Shared Function ObjectIDs(ByVal inModel As cDetailedModel) As String()
+        Return {DetModelTypes.Slabs, DetModelTypes.BeamsRC}.SelectMany( _
+            Function(t) Enumerable.Range(0, inModel(t).DetObjects.Count).Select(Function(i) inModel(t).DetObjects(i).IDName)).ToArray()
+    End Function
+
+    Private Shared Function ViewIDs(ByVal inDrg As cDrawing) As String
+        Return String.Join("|", Enumerable.Range(0, inDrg.GrViews.Count).Select(Function(k) inDrg.GrViews(k).BaseViewID))
+    End Function
+
+    <Fact>
+    Public Sub RunDetailingGivesTheDefaultSheetsEachWithViews()
+        Dim tModel As String = Nothing
+        Detail(tModel)
+        Assert.Equal(mySheets, Captions(cAppDet.Drawings))
+        For i As Integer = 0 To cAppDet.Drawings.Count - 1
+            Assert.True(cAppDet.Drawings(i).GrViews.Count > 0, cAppDet.Drawings(i).Caption)
+        Next
+        ' One cut each way across the slab ("Sections in each direction" is 1), and a line for
+        ' each of the three beams on the beam framing plan.
+        Assert.Equal(2, cAppDet.Drawings(6).GrViews.Count)
+        Assert.Equal(3, cAppDet.Drawings(3).GrViews(0).View2D.Lines.Count)
+    End Sub
+
+    <Fact>
+    Public Sub EverySheetDrawsInTheViewer()
+        Dim tModel As String = Nothing
+        Detail(tModel)
+        Dim tPic As New Windows.Forms.PictureBox With {.Width = 600, .Height = 400}
+        Dim tViewer As New cGrViewerDrawing(tPic)
+        For i As Integer = 0 To cAppDet.Drawings.Count - 1
+            tViewer.GraphicModel = cAppDet.Drawings(i)
+            tViewer.ResetView(True)
+            tViewer.RefreshDisplay()
+        Next
+        Assert.NotNull(tViewer.DrawnImage)
+    End Sub
+
+    <Fact>
+    Public Sub SavedDetailingOpensWithTheSameSheets()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        Dim tFile As String = Path.ChangeExtension(tModel, ".det.xml")
+        Assert.Equal(FunctionResponse.OK, tMain.SaveDetailing(tFile, True, True, True))
+        Dim tOpened As cDrawings = cAppDet.Detailer.OpenDrawingsFromFile(tFile)
+        Assert.Equal(mySheets, Captions(tOpened))
+        For i As Integer = 0 To tOpened.Count - 1
+            Assert.Equal(ViewIDs(cAppDet.Drawings(i)), ViewIDs(tOpened(i)))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CloseApplicationWritesTheThreeReturnFiles()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        tMain.CloseApplication(Nothing)
+        Assert.Equal(mySheets, Captions(cAppDet.Detailer.OpenDrawingsFromFile(Path.ChangeExtension(tModel, ".csdb"))))
+        Assert.Equal(File.ReadAllText(tModel), File.ReadAllText(Path.ChangeExtension(tModel, ".csbk")))
+        Dim tMsg As New cXMLFile(Path.ChangeExtension(tModel, ".csdo"), OpenMode.Input)
+        Dim tReturn As String = Nothing
+        Do Until tMsg.EOF
+            tMsg.ReadNextLine()
+            If tMsg.TagText = "ReturnMessage" Then tReturn = tMsg.ValString
+        Loop
+        tMsg.CloseFile()
+        Assert.Equal("OK", tReturn)
+    End Sub
+
+    <Fact>
+    Public Sub ReRunSynchronizedWithThePreviousDetailingKeepsIDsAndMarksARevision()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        Dim tIDs As String() = ObjectIDs(cAppDet.DetModel)
+        Dim tRevs As Integer() = Enumerable.Range(0, cAppDet.Drawings.Count).Select(Function(i) cAppDet.Drawings(i).Revisions.Count).ToArray()
+        tMain.CloseApplication(Nothing)
+
+        ' The re-run in the same session, as the main window's re-run does: the ID counters go on,
+        ' so only the synchronization can give the objects their first IDs back.
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
+        cAppDet.DetActivation.DetAvailable = True
+        Dim tRerun As cDetailedModel = tMain.RunDetailing(tModel, "")
+
+        Assert.Equal(tIDs, ObjectIDs(tRerun))
+        Assert.Equal(mySheets, Captions(cAppDet.Drawings))
+        For i As Integer = 0 To cAppDet.Drawings.Count - 1
+            Dim tRev As sRevisions = cAppDet.Drawings(i).Revisions
+            Assert.Equal(tRevs(i) + 1, tRev.Count)
+            Assert.Equal("Drawing Updated and Synchronized", tRev.Items(tRev.Count).Desc)
+        Next
+    End Sub
+
+End Class
