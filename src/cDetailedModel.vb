@@ -717,6 +717,7 @@ Public Class cDetailedModel
             For i = 0 To tSubModel.DetObjects.Count - 1
                 tModel = tSubModel.DetObjects.Item(i)
                 If tModel.IsMaster And tModel.IsDetailed Then
+                    tModel.UpdateProvidedProfile()
                     For j = 1 To nTot
                         tProvided = tModel.GetProvidedReinforcement(x(j), y(j))
                         If tProvided.Found Then

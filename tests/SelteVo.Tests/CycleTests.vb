@@ -65,6 +65,19 @@ Public Class CycleTests
     End Sub
 
     <Fact>
+    Public Sub ProvidedBeamReinforcementIsWhatTheBarsGive()
+        Dim tModel As String = Nothing
+        Detail(tModel)
+        ' Mid-span of the first span of B1 (y = 0), and a point on no beam.
+        Dim tX() As Double = {0, 150, 150}
+        Dim tY() As Double = {0, 0, 100}
+        Dim tT(2), tB(2), tTc(2), tBc(2) As Double
+        Assert.True(cAppDet.DetModel.GetProvidedReinforcementBeam(2, tX, tY, tT, tB, tTc, tBc))
+        Assert.True(tT(1) > 0 And tB(1) > 0)
+        Assert.Equal(0.0, tB(2))
+    End Sub
+
+    <Fact>
     Public Sub SavedDetailingOpensWithTheSameSheets()
         Dim tModel As String = Nothing
         Dim tMain As cDetailerMain = Detail(tModel)
