@@ -29,6 +29,9 @@ Public Module TestStart
             cAppDet.DetActivation.GetFileNameModel = RepoPath(cAppDet.DetActivation.GetFileNameModel)
         End If
         cAppDet.Drawings = New cDrawings
+        cAppDet.PrefMain = Nothing
+        cAppDet.CurrDrawingID = 0
+        cApp.UserAction = UserResponseTypes.None
         mDetailing.InitializeApplication()
         myWatch = New Timer With {.Interval = 3000}
         myWatch.Start()
