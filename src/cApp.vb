@@ -1008,8 +1008,8 @@ Public Class cApp
             If Not btn Is Nothing Then
                 btn.Width = (btn.Width * dpi_ScaleX)
                 ' A button of exactly 22 pixels snaps to the standard combo height instead of
-                ' being scaled, and one already at that height is left alone. myStdCBO must be
-                ' assigned before this runs, because its Height is read unconditionally.
+                ' being scaled, and one already at that height is left alone. Comboh is the
+                ' height of myStdCBO, a default combo box.
                 If btn.Height = 22 Then btn.Height = Comboh Else If btn.Height <> Comboh Then btn.Height = (btn.Height * dpi_ScaleY)
                 btn.Left = btn.Left * dpi_ScaleX
                 btn.Top = btn.Top * dpi_ScaleY
@@ -1309,7 +1309,7 @@ Public Class cApp
 
     End Sub
 
-    Private Shared myStdCBO As ComboBox
+    Private Shared myStdCBO As New ComboBox
     Private Shared myTextSizes() As Double
     Private Shared myTextFonts() As String
 

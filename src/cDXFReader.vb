@@ -214,6 +214,9 @@ Public Class cDXFReader
                     Call ReadNextLine()
                     Select Case myExp
                         Case "LAYER"
+                            ' The table's own header is passed over, so that ReadLayers counts
+                            ' only the LAYER records.
+                            Call ReadNextLine()
                             Call ReadLayers()
                             ' Only the first LAYER table is read. Anything before it, including an
                             ' ENTITIES section, has already been skipped.

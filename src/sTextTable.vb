@@ -930,7 +930,8 @@ Public Structure sTextTable
                     Call Resize(0, tCol)
                     Cols(tCol).ReadFromXML(inFile, "/TableColumn")
                 Case "CellText"
-                    Dim tCell As sCellText
+                    ' New, as a Dim in a loop keeps the previous cell (its IDName) otherwise.
+                    Dim tCell As New sCellText
                     tCell.ReadFromXML(inFile, "/CellText")
                     If tCell.RowID > 0 And tCell.ColID > 0 Then
                         Call Resize(tCell.RowID, tCell.ColID)
