@@ -965,6 +965,7 @@ Public Class cApp
 
     Public Shared Sub StandardForm(ByVal parent As Control)
 
+        If myStdCBO Is Nothing Then myStdCBO = New ComboBox
         Dim Comboh As Integer = myStdCBO.Height
         Dim x As Control
         Dim grpBox As GroupBox
@@ -1008,8 +1009,8 @@ Public Class cApp
             If Not btn Is Nothing Then
                 btn.Width = (btn.Width * dpi_ScaleX)
                 ' A button of exactly 22 pixels snaps to the standard combo height instead of
-                ' being scaled, and one already at that height is left alone. myStdCBO must be
-                ' assigned before this runs, because its Height is read unconditionally.
+                ' being scaled, and one already at that height is left alone. myStdCBO is a plain
+                ' combo box made on first use, so Comboh is the standard combo height.
                 If btn.Height = 22 Then btn.Height = Comboh Else If btn.Height <> Comboh Then btn.Height = (btn.Height * dpi_ScaleY)
                 btn.Left = btn.Left * dpi_ScaleX
                 btn.Top = btn.Top * dpi_ScaleY

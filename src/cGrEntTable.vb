@@ -70,6 +70,7 @@ Partial Public Class cGrEntTable
 
         ' The table is laid out in the rectangle inX0, inY0, inW, inH with inRows by inCols cells.
         myTable = New sTextTable(inX0, inY0, inW, inH, inRows, inCols, inShowBorder, inShowHGrid, inShowVGrid, inBorderSides)
+        myTransLocal = myTable.TransLocal
         Me.UseAllCapText = inAllCap
 
         myViews = New cGrViews2D()

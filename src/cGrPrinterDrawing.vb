@@ -3,19 +3,15 @@ Option Compare Text
 ''' <summary>
 ''' Prints a drawing sheet or report page (GraphicModel) through a PrintDocument. The document's
 ''' PrintPage event draws the page with the viewer's own GDI+ drawing code, the sheet fitted to the
-''' paper (keeping its shape) and centred on it. Where no printer is installed the document cannot
-''' print, so the page is drawn the same way into a picture of letter-size paper (portrait or
-''' landscape after the sheet) at 100 dots per inch, saved as PrintedPageN.png in cApp.TempPath.
+''' paper (keeping its shape) and centred on it. The page is drawn into a picture of the paper at
+''' two dots per printer unit (200 dots per inch), as the screen viewer draws into its picture,
+''' and the picture is put on the paper: Mono's printer graphics place and size text in points
+''' whatever the page unit, so text drawn on them straight would not land where the lines are.
 ''' </summary>
 Public Class cGrPrinterDrawing
     Inherits cGraphicViewerGDI
 
     Private WithEvents myPrintDoc As System.Drawing.Printing.PrintDocument
-    ''' <summary>
-    ''' Numbers the page pictures of a session so that one print does not overwrite another.
-    ''' </summary>
-    Private Shared myImageCount As Integer
-    Private myLastImageFile As String = ""
 
     Public Sub New(ByVal inDoc As System.Drawing.Printing.PrintDocument)
         MyBase.New()
@@ -32,26 +28,12 @@ Public Class cGrPrinterDrawing
     End Property
 
     ''' <summary>
-    ''' The picture file the last print went to when no printer was installed; "" otherwise.
-    ''' </summary>
-    Public ReadOnly Property LastImageFile() As String
-        Get
-            Return myLastImageFile
-        End Get
-    End Property
-
-    ''' <summary>
     ''' Prints GraphicModel as one page. NotOK when there is nothing to print or printing failed.
     ''' </summary>
     Public Function Print() As FunctionResponse
         If myModel Is Nothing OrElse myPrintDoc Is Nothing Then Return FunctionResponse.NotOK
         Try
-            myLastImageFile = ""
-            If myPrintDoc.PrinterSettings.IsValid Then
-                myPrintDoc.Print()
-            Else
-                Call PrintToImage()
-            End If
+            myPrintDoc.Print()
         Catch ex As Exception
             Return FunctionResponse.NotOK
         End Try
@@ -64,34 +46,14 @@ Public Class cGrPrinterDrawing
         If Not myPrintDoc.OriginAtMargins Then
             e.Graphics.TranslateTransform(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY)
         End If
-        Call DrawPage(e.Graphics, e.PageBounds)
-        e.HasMorePages = False
-    End Sub
-
-    ''' <summary>
-    ''' Draws the page into a letter-size picture, in hundredths of an inch as a printer's page, and
-    ''' saves it.
-    ''' </summary>
-    Private Sub PrintToImage()
-        Dim tPage As sRectangle2D = GetPageRect()
-        Dim tW As Integer = 850
-        Dim tH As Integer = 1100
-        If tPage.Width > tPage.Height Then
-            tW = 1100
-            tH = 850
-        End If
-        Using tBM As New Bitmap(tW, tH)
-            tBM.SetResolution(100, 100)
+        Using tBM As New Bitmap(e.PageBounds.Width * 2, e.PageBounds.Height * 2)
             Using tG As Graphics = Graphics.FromImage(tBM)
                 tG.Clear(Color.White)
-                Call DrawPage(tG, New Rectangle(0, 0, tW, tH))
+                Call DrawPage(tG, New Rectangle(0, 0, tBM.Width, tBM.Height))
             End Using
-            myImageCount += 1
-            myLastImageFile = cApp.TempPath & "PrintedPage" & myImageCount.ToString & ".png"
-            Using tFile As New IO.FileStream(myLastImageFile, IO.FileMode.Create)
-                tBM.Save(tFile, System.Drawing.Imaging.ImageFormat.Png)
-            End Using
+            e.Graphics.DrawImage(tBM, e.PageBounds)
         End Using
+        e.HasMorePages = False
     End Sub
 
     ''' <summary>
@@ -123,8 +85,8 @@ Public Class cGrPrinterDrawing
         myCurrWin.OffsetX = inPaper.X + (inPaper.Width - tPage.Width * tScale) / 2 - tPage.X1 * tScale
         myCurrWin.OffsetY = (inPaper.Height - tPage.Height * tScale) / 2 - tPage.Y1 * tScale
         myCurrWin.ZoomFact = 1
-        ' Printer device units are hundredths of an inch, so one printed inch spans 100 / scale
-        ' page units; the drawing code sizes text, arrows and lines from it.
+        ' The drawing code sizes text, arrows and lines from the page units that 100 device units
+        ' span, as on screen.
         cApp.CurrentPaperCordForOneInch = 100 / tScale
         inG.SmoothingMode = Drawing2D.SmoothingMode.HighQuality
         myModel.Draw2D(inG, Me)

@@ -69,7 +69,11 @@ Module mDetailing
         cAppDet.PrefSets = New cDetailingPrefSets
         cAppDet.DetActivation.InitialzePreferences()
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
+        cAppDet.PrefMain.Drg.Symbols = New sDrawingSymbols(0)
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
+        cApp.CurrentTextSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicTextH
+        cApp.CurrentArrowSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicSymbH
+        cApp.CurrentLineThicknessInInch = cAppDet.PrefMain.Drg.Setup.BasicLineTh
     End Sub
 
     Friend Function InitializeDetailer() As FunctionResponse

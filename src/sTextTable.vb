@@ -5,8 +5,9 @@ Option Compare Text
 ''' (1-based) carry relative heights and widths: the row heights are shared out over the border
 ''' height from the top down, the column widths over its width from the left. Text(r, c) holds the
 ''' cell texts; a cell with NCols or NRows above 1 spans that many cells. Each drawing places the
-''' table through TransLocal (its scale, for tables laid out in grid units) and then TransGlobal
-''' (scale and offset of the owning entity), and leaves the resulting boundary coordinates in
+''' table through TransLocal (its offset and scale, in the grid units of a title block; the
+''' constructor puts the table's position there) and then TransGlobal (scale and offset of the
+''' owning entity), and leaves the resulting boundary coordinates in
 ''' ColXCords (left to right, NCols + 1 values) and RowYCords (top down, NRows + 1 values).
 ''' HeaderLines rows head every part made by SplitEqually. BorderSides has one "1"/"0" per border
 ''' side: left, top, right, bottom.
@@ -44,13 +45,17 @@ Public Structure sTextTable
 #Region " Constructors "
     ''' <summary>
     ''' An inRows by inCols table in the rectangle inX0, inY0, inW, inH with equal rows and
-    ''' columns; the border and the grid lines are shown as asked.
+    ''' columns; the border and the grid lines are shown as asked. The border starts at its own
+    ''' origin and inX0, inY0 become the local offset, which a title block replaces with its grid
+    ''' position.
     ''' </summary>
     Public Sub New(ByVal inX0 As Double, ByVal inY0 As Double, ByVal inW As Double, ByVal inH As Double, _
                    ByVal inRows As Integer, ByVal inCols As Integer, _
                    ByVal inShowBorder As Boolean, ByVal inShowHGrid As Boolean, ByVal inShowVGrid As Boolean, _
                    Optional ByVal inBorderSides As String = "1111")
-        Border = New sRectangle2D(inX0, inY0, inW, inH)
+        Border = New sRectangle2D(0, 0, inW, inH)
+        TransLocal.Dx = inX0 : TransLocal.Sx = 1
+        TransLocal.Dy = inY0 : TransLocal.Sy = 1
         BorderSides = inBorderSides
         BorderFmt = New sDrawProperties(Color.Black, 2)
         BorderFmt.Visible = inShowBorder
@@ -273,12 +278,13 @@ Public Structure sTextTable
     End Sub
 
     ''' <summary>
-    ''' Drawing coordinates of a point given in the table's own (border) coordinates.
+    ''' Drawing coordinates of a point given in the table's own (border) coordinates: offset and
+    ''' scaled by TransLocal, then scaled and offset by TransGlobal.
     ''' </summary>
     Public Function ToDrawing(ByVal inX As Double, ByVal inY As Double) As sPoint2D
         Dim tPt As sPoint2D
-        tPt.X = inX * ScaleOf(TransLocal.Sx) * ScaleOf(TransGlobal.Sx) + TransGlobal.Dx
-        tPt.Y = inY * ScaleOf(TransLocal.Sy) * ScaleOf(TransGlobal.Sy) + TransGlobal.Dy
+        tPt.X = (inX + TransLocal.Dx) * ScaleOf(TransLocal.Sx) * ScaleOf(TransGlobal.Sx) + TransGlobal.Dx
+        tPt.Y = (inY + TransLocal.Dy) * ScaleOf(TransLocal.Sy) * ScaleOf(TransGlobal.Sy) + TransGlobal.Dy
         tPt.Alive = True
         Return tPt
     End Function

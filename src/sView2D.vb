@@ -407,7 +407,9 @@ Partial Public Structure sView2D
 
     ''' <summary>
     ''' Reads back what WriteToXML writes, after the opening tag has been read, and rebuilds the
-    ''' entity list. A missing "Edited" node leaves the view unedited.
+    ''' entity list. Items written with a display tag in place of their draw properties get them
+    ''' from the view options again, as FinalizeView gives them. A missing "Edited" node leaves
+    ''' the view unedited.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iGraphicEntity2D.ReadFromXML
         Dim tA() As String
@@ -455,6 +457,8 @@ Partial Public Structure sView2D
         Loop
         If DrawObjectMode = GraphicObjectsDrawModes.OutlineOnly Then DrawObjectMode = GraphicObjectsDrawModes.AllObjects
         Call UpdateEntitiesList()
+        Call AssignDrawPropertiesFromViewOpts()
+        Call AssignTextPropertiesFromViewOpts()
         Return True
     End Function
 

@@ -1,0 +1,295 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+
+Public Class GraphicsTests
+
+    Private Shared Function Pt(ByVal inX As Double, ByVal inY As Double) As sPoint2D
+        Return New sPoint2D(inX, inY)
+    End Function
+
+    ''' <summary>
+    ''' Details the SAFE example as the start does and returns its sheets.
+    ''' </summary>
+    Private Shared Function DetailSafe() As cDrawings
+        StartApp("SAFE")
+        cAppDet.Detailer = New cDetailerSAFE
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Return cAppDet.Drawings
+    End Function
+
+    <Fact>
+    Public Sub ModelPicksEntityAtPointAndInRectangle()
+        StartApp("Detailer")
+        cApp.Tol.MousePickModel = 0.1
+        Dim tModel As New cGraphicModel
+        Dim tLine As New cGrEntLine(0, 0, 10, 0)
+        Dim tPLine As New cGrEntPolyLine(New sPoint2D() {Nothing, Pt(0, 5), Pt(5, 8), Pt(10, 5)})
+        Dim tDim As New cGrEntDimLine(Pt(0, -5), Pt(10, -5), "10'")
+        Dim tText As New cGrEntTextInRect(20, 20, "NOTE")
+        For Each tEnt As cGraphicObject In New cGraphicObject() {tLine, tPLine, tDim, tText}
+            tModel.GrObjects.Add(tEnt, "")
+        Next
+
+        ' A click selects as the viewer does: the hit goes to NewSelection and is then merged.
+        tModel.SelectAtPoint(2.5, 6.55)
+        tModel.AddNewSelectionToSelection()
+        Assert.Same(tPLine, tModel.SelectedObjects(0))
+        tModel.ClearSelection()
+        tModel.SelectAtPoint(5, -5.05)
+        Assert.Same(tDim, tModel.NewSelection(0))
+        tModel.SelectAtPoint(20, 20)
+        Assert.Same(tText, tModel.NewSelection(0))
+        tModel.SelectAtPoint(5, 2.5)
+        Assert.Equal(0, tModel.NewSelection.Count)
+
+        ' A drag selects what lies wholly inside the rectangle: the line and polyline, not the
+        ' dimension below it nor the text far off.
+        tModel.ClearSelection()
+        tModel.SelectInRectangle(-1, -1, 11, 9)
+        tModel.UpdateSelectionFromNewSelection()
+        Assert.Equal(New cGraphicObject() {tLine, tPLine}, tModel.SelectedObjects.Cast(Of cGraphicObject).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TableLaysOutCellsByColumnWidthsAndRowHeights()
+        StartApp("Detailer")
+        ' Built as the schedules build theirs.
+        Dim tTab As New cGrEntTable(0, 0, 10, 4, 2, 3, True, True, True, "1111", False)
+        tTab.DefineColumn(1, 1, "Mark", HorAlignTypes.Left)
+        tTab.DefineColumn(2, 1, "Size", HorAlignTypes.Mid)
+        tTab.DefineColumn(3, 2, "Length", HorAlignTypes.Right)
+        tTab.DefineRow(1, 1, VerAlignTypes.Mid, "Mark", "Size", "Length")
+        tTab.DefineRow(2, 3, VerAlignTypes.Mid, "B1", "#5", "12'-0""")
+        tTab.Cell(3, 2) = "#4"
+        tTab.Move(100, 50, 0)
+
+        Dim tModel As New cGraphicModel
+        tModel.GrObjects.Add(tTab, "")
+        Using tPic As New PictureBox With {.Width = 400, .Height = 300}
+            Dim tViewer As New cGrViewerDrawing(tPic)
+            tViewer.GraphicModel = tModel
+            tViewer.ResetView(True)
+        End Using
+
+        ' Cell(3, 2) added a third row of weight 1: heights 1, 3, 1 share the 4 units from the top.
+        Dim tT As sTextTable = tTab.TextTable
+        Assert.Equal(New Double() {100, 102.5, 105, 110}, tT.ColXCords.Skip(1).ToArray())
+        Assert.Equal(New Double() {54, 53.2, 50.8, 50}, tT.RowYCords.Skip(1).Select(Function(y) Math.Round(y, 6)).ToArray())
+        Dim tTB As sTextBox = tT.GetCellTextBox(2, 3)
+        Assert.Equal("12'-0""", tTB.Text)
+        Assert.True(tTB.RefPoint.X > 109 And tTB.RefPoint.X < 110)
+        Assert.Equal(52, tTB.RefPoint.Y, 6)
+        Assert.True(tTab.SelectAtPoint(104, 51))
+        Assert.False(tTab.SelectAtPoint(111, 51))
+    End Sub
+
+    <Theory>
+    <InlineData(StdTitleBlockStyles.DrawingTitleRightFull)>
+    <InlineData(StdTitleBlockStyles.DrawingTitleRight)>
+    <InlineData(StdTitleBlockStyles.DrawingTitleBottom)>
+    Public Sub TitleBlockTablesLieSideBySideInTheBlock(ByVal inStyle As StdTitleBlockStyles)
+        StartApp("SAFE")
+        Dim tBlock As New cGrEntTitleBlock(17.5, 0.75, 4.5, 32.5, inStyle, True)
+        Dim tTabs As sTextTables = tBlock.GetView2D().Tables
+        Dim tB(tTabs.Count) As sBounds2D
+        For i As Integer = 1 To tTabs.Count
+            tB(i) = tTabs.Tables(i).GetBounds
+            Assert.InRange(tB(i).MinX, 17.5 - 0.000001, 22)
+            Assert.InRange(tB(i).MaxX, 17.5, 22 + 0.000001)
+            Assert.InRange(tB(i).MinY, 0.75 - 0.000001, 33.25)
+            Assert.InRange(tB(i).MaxY, 0.75, 33.25 + 0.000001)
+        Next
+        ' Apart from the frames with no field to fill (the overall border and the box for the
+        ' user's initials, which the full style lays over the stamp), no two tables overlap.
+        For i As Integer = 1 To tTabs.Count
+            For j As Integer = i + 1 To tTabs.Count
+                If tTabs.Tables(i).IDName <> "Border" And tTabs.Tables(i).IDName <> "User" Then
+                    Dim tOverlap As Boolean = Math.Min(tB(i).MaxX, tB(j).MaxX) - Math.Max(tB(i).MinX, tB(j).MinX) > 0.000001 And _
+                                              Math.Min(tB(i).MaxY, tB(j).MaxY) - Math.Max(tB(i).MinY, tB(j).MinY) > 0.000001
+                    Assert.False(tOverlap, tTabs.Tables(i).IDName & " overlaps " & tTabs.Tables(j).IDName)
+                End If
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' A view holding a line, a polyline, a dimension with extension lines and a text box.
+    ''' </summary>
+    Private Shared Function MakeView() As sView2D
+        Dim tV As New sView2D("V1")
+        tV.Caption.MainText = "B1:Elevation"
+        tV.Lines.Add(New sLine2D(0, 0, 10, 0))
+        tV.Plines.Add(New sPolyLine2D(New sPoint2D() {Nothing, Pt(0, 1), Pt(4, 3), Pt(9, 1)}))
+        tV.DimLines.Add(New sDimLine2D("10'-0""", Pt(0, -2), Pt(10, -2), Pt(0, -0.5)))
+        tV.Annotations.Add(New sTextBox("TOP BARS", Pt(3, 6)))
+        tV.UpdateEntitiesList()
+        Return tV
+    End Function
+
+    <Fact>
+    Public Sub ViewBoundsCoverItsEntities()
+        StartApp("Detailer")
+        Dim tV As sView2D = MakeView()
+        tV.ComputeBounds()
+        Dim tTextTop As Double = 6 + New sTextProperties(Color.Black, "Arial", 8).GetTextHeight / 2
+        Assert.Equal(0, tV.Bounds.MinX, 6)
+        Assert.Equal(-2, tV.Bounds.MinY, 6)
+        Assert.Equal(10, tV.Bounds.MaxX, 6)
+        Assert.Equal(tTextTop, tV.Bounds.MaxY, 6)
+        Assert.Equal(tTextTop + 2, tV.Outline.Height, 6)
+
+        ' The view as drawing generation places it: moved, its bounds follow.
+        Dim tGV As New cGrView2D
+        tGV.View2D = tV
+        tGV.Move(5, 7, 0)
+        Assert.Equal(5, tGV.ProjectedBounds.MinX, 6)
+        Assert.Equal(5, tGV.ProjectedBounds.MinY, 6)
+        Assert.Equal(15, tGV.ProjectedBounds.MaxX, 6)
+    End Sub
+
+    <Fact>
+    Public Sub ViewWithTextDimensionAndPolylineReadsBackFromXML()
+        StartApp("Detailer")
+        Dim tGV As New cGrView2D
+        Dim tView As sView2D = MakeView()
+        Dim tColumn As New sPolygon2D(New sRectangle2D(0, -1, 1, 1))
+        tColumn.DispTag = "ColumnEle"
+        tView.Areas.Add(tColumn)
+        tGV.View2D = tView
+        tGV.DrawnEntities.Add(New cGrEntTextInRect(1, 2, "EDITED NOTE"), "")
+        tGV.DrawnEntities.Add(New cGrEntDimLine(Pt(0, -4), Pt(5, -4), "5'-0"""), "")
+        tGV.DrawnEntities.Add(New cGrEntPolyLine(New sPoint2D() {Nothing, Pt(0, 9), Pt(2, 9.5)}), "")
+        tGV.ComputeBounds()
+        Dim tFile As String = Path.Combine(Path.GetTempPath(), "gfx-view.xml")
+        Assert.Equal(FunctionResponse.OK, tGV.SavetoXML(tFile))
+
+        Dim tIn As New cXMLFile(tFile, OpenMode.Input)
+        tIn.ReadNextLine()
+        Assert.Equal("GrView2D", tIn.TagText)
+        Dim tBack As New cGrView2D
+        tBack.ReadFromXML(tIn, "/GrView2D")
+        tIn.CloseFile()
+
+        Dim tV As sView2D = tBack.View2D
+        Assert.Equal("B1:Elevation", tBack.Caption)
+        Assert.Equal(1, tV.Plines.Count)
+        Assert.Equal(9, tV.Plines.PLines(1).Points.Points(3).X)
+        Assert.Equal("10'-0""", tV.DimLines.DimLines(1).Caption)
+        Assert.Equal(-0.5, tV.DimLines.DimLines(1).Pt3.Y)
+        Assert.Equal(1, tV.Annotations.Count)
+        Assert.Equal("TOP BARS", CType(tV.Annotations.Items(1), sTextBox).Text)
+        Assert.Equal(tGV.ProjectedBounds.MaxY, tBack.ProjectedBounds.MaxY, 6)
+        ' The column area was written with its display tag alone; it is drawn as the view
+        ' options draw that tag.
+        Dim tLook As sDrawProperties = cApp.GetDrawPropertiesFromViewOpts("ColumnEle", cApp.OutputDevice)
+        Assert.True(tV.Areas.Polygons(1).DrawProps.Visible)
+        Assert.Equal(tLook.FillColor1.ToArgb, tV.Areas.Polygons(1).DrawProps.FillColor1.ToArgb)
+
+        Dim tEnts As cGraphicEntities = tBack.DrawnEntities
+        Assert.Equal(3, tEnts.Count)
+        Assert.Equal("EDITED NOTE", CType(tEnts(0), cGrEntTextInRect).Caption)
+        Assert.Equal(5, CType(tEnts(1), cGrEntDimLine).Line.Pt2.X)
+        Assert.Equal(9.5, CType(tEnts(2), cGrEntPolyLine).PLine.Points.Points(2).Y)
+        File.Delete(tFile)
+    End Sub
+
+    <Fact>
+    Public Sub ViewerDrawsTheSheetWhereItsViewsAre()
+        Dim tDrg As cDrawing = DetailSafe().Cast(Of cDrawing).First(Function(d) d.Caption = "Beam Rebar")
+        Using tPic As New PictureBox With {.Width = 880, .Height = 1360, .BackColor = Color.White}
+            Dim tViewer As New cGrViewerDrawing(tPic)
+            tViewer.GraphicModel = tDrg
+            tViewer.ResetView(True)
+            Using tBM As Bitmap = tViewer.DrawnImage
+                For Each tView As cGrView2D In tDrg.GrObjects
+                    Dim tB As sBounds2D = tView.ProjectedBounds
+                    Assert.True(InkRows(tBM, tViewer, tB) > 10, tView.Caption)
+                Next
+                ' Nothing lies on the empty lower half of the sheet's drawing area.
+                Assert.Equal(0, InkRows(tBM, tViewer, New sBounds2D(2, 3, 15, 15)))
+                ' The drawing number in the title block is drawn at its text size (30 in tenths of
+                ' the basic text height), its letters at least half that high.
+                Dim tNo As sTextTable = tDrg.TitleBlockView.View2D.Tables.Tables.First(Function(t) t.IDName = "DrgNo")
+                Dim tTextH As Double = tNo.GetCellTextBox(1, 1).TextProps.GetTextHeight
+                Assert.InRange(InkRows(tBM, tViewer, tNo.GetBounds), tViewer.ProjectedToDeviceH(tTextH) / 2, tViewer.ProjectedToDeviceH(tTextH) * 1.5)
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The number of pixel rows with ink inside the bounds (less their edge lines).
+    ''' </summary>
+    Private Shared Function InkRows(ByVal inBM As Bitmap, ByVal inViewer As cGraphicViewerGDI, ByVal inB As sBounds2D) As Integer
+        Dim tTL As PointF = inViewer.ProjectedToDevice(inB.MinX, inB.MaxY)
+        Dim tBR As PointF = inViewer.ProjectedToDevice(inB.MaxX, inB.MinY)
+        Dim tN As Integer
+        For y As Integer = CInt(Math.Ceiling(tTL.Y)) + 3 To CInt(Math.Floor(tBR.Y)) - 3
+            For x As Integer = CInt(Math.Ceiling(tTL.X)) + 3 To CInt(Math.Floor(tBR.X)) - 3
+                If inBM.GetPixel(x, y).ToArgb <> Color.White.ToArgb Then tN += 1 : Exit For
+            Next
+        Next
+        Return tN
+    End Function
+
+    <Fact>
+    Public Sub PrintDialogPrintsTheCurrentSheetToThePdfPrinter()
+        Dim tDrg As cDrawing = DetailSafe()(0)
+        Dim tOut As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim tBefore As String() = If(Directory.Exists(tOut), Directory.GetFiles(tOut, "*.pdf"), New String() {})
+        Dim tDlg As New fCDFilePrintDrawings
+        tDlg.CurrentDrawing = tDrg
+        Dim tStatus As String = ""
+        Dim tTimer As New Timer With {.Interval = 300}
+        AddHandler tTimer.Tick, Sub()
+                                    tTimer.Stop()
+                                    tDlg.btnStartPrinting.PerformClick()
+                                    tStatus = tDlg.lblStatus.Text
+                                    tDlg.Close()
+                                End Sub
+        tTimer.Start()
+        tDlg.ShowDialog()
+        Assert.Equal("Ready", tStatus)
+
+        ' cups-pdf writes the job's PDF a moment after the spooler takes it; it is done when its
+        ' size stops growing.
+        Dim tNew As String() = {}
+        Dim tSize As Long = -1
+        For i As Integer = 1 To 100
+            Threading.Thread.Sleep(200)
+            If Directory.Exists(tOut) Then tNew = Directory.GetFiles(tOut, "*.pdf").Except(tBefore).ToArray()
+            If tNew.Length > 0 Then
+                If New FileInfo(tNew(0)).Length > 0 And New FileInfo(tNew(0)).Length = tSize Then Exit For
+                tSize = New FileInfo(tNew(0)).Length
+            End If
+        Next
+        Assert.Single(tNew)
+        Dim tPdf As String = File.ReadAllText(tNew(0), System.Text.Encoding.ASCII)
+        Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(tPdf, "/Type\s*/Page[^s]").Count)
+
+        ' The page, looked at with Ghostscript (which cups-pdf prints with) at 100 dots per inch:
+        ' the title of the cover sheet is printed where the sheet, fitted to the paper, has it.
+        Dim tPng As String = Path.ChangeExtension(tNew(0), ".png")
+        Dim tArgs As String = "-q -dNOPAUSE -dBATCH -sDEVICE=png16m -r100 -sOutputFile=""" & tPng & """ """ & tNew(0) & """"
+        Using tGs As Process = Process.Start(New ProcessStartInfo("gs", tArgs) With {.UseShellExecute = False})
+            tGs.WaitForExit()
+        End Using
+        Dim tCover As sTextTable = CType(tDrg.GrObjects(0), cGrView2D).View2D.Tables.Tables(1)
+        Dim tRow As Integer = Enumerable.Range(1, tCover.NRows).First(Function(r) tCover.GetCellTextBox(r, 1).GetDisplayText = "SCHEMATIC DESIGN DRAWINGS")
+        Dim tR As sRectangle2D = tCover.GetCellTextBox(tRow, 1).GetTextRectangle
+        Using tBM As New Bitmap(tPng)
+            Dim tScale As Double = Math.Min(tBM.Width / tDrg.PageSize.Width, tBM.Height / tDrg.PageSize.Height)
+            Dim tX0 As Double = (tBM.Width - tDrg.PageSize.Width * tScale) / 2
+            Dim tY0 As Double = (tBM.Height - tDrg.PageSize.Height * tScale) / 2
+            Dim tInk As Integer
+            For x As Integer = CInt(tX0 + tR.X1 * tScale) To CInt(tX0 + tR.GetX2 * tScale)
+                For y As Integer = CInt(tBM.Height - tY0 - tR.GetY2 * tScale) To CInt(tBM.Height - tY0 - tR.Y1 * tScale)
+                    If tBM.GetPixel(x, y).GetBrightness < 0.5 Then tInk += 1
+                Next
+            Next
+            Assert.True(tInk > tR.Width * tR.Height * tScale * tScale / 10, "ink " & tInk)
+        End Using
+        File.Delete(tPng)
+        File.Delete(tNew(0))
+    End Sub
+
+End Class
