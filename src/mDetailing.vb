@@ -71,6 +71,9 @@ Module mDetailing
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
         cAppDet.PrefMain.Drg.Symbols = New sDrawingSymbols(0)
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
+        cApp.CurrentTextSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicTextH
+        cApp.CurrentArrowSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicSymbH
+        cApp.CurrentLineThicknessInInch = cAppDet.PrefMain.Drg.Setup.BasicLineTh
     End Sub
 
     Friend Function InitializeDetailer() As FunctionResponse
