@@ -242,21 +242,25 @@ Public Structure sDetPrefMember
     Public Sub New(ByVal inDef As Double)
 
     End Sub
-    ''' <summary>
-    ''' Only the slab, RC beam, footing and mat preferences are converted. Columns, walls and steel
-    ''' members are left as they are.
-    ''' </summary>
     Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
         Me.Slab.ConvertToModelUnits()
         Me.BeamRC.ConvertToModelUnits()
         Me.Footing.ConvertToModelUnits()
         Me.Mat.ConvertToModelUnits()
+        Me.ColumnRC.ConvertToModelUnits()
+        Me.WallGroup.ConvertToModelUnits()
+        Me.WallStack.ConvertToModelUnits()
     End Sub
     Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
         Me.Slab.UpdateFromPrefs()
         Me.BeamRC.UpdateFromPrefs()
         Me.Footing.UpdateFromPrefs()
         Me.Mat.UpdateFromPrefs()
+        Me.ColumnRC.UpdateFromPrefs()
+        Me.WallGroup.UpdateFromPrefs()
+        Me.WallStack.UpdateFromPrefs()
+        Me.BeamHRS.UpdateFromPrefs()
+        Me.ColumnHRS.UpdateFromPrefs()
     End Sub
     Public Sub InitializeForStandards(ByVal inStandards As DetStandards) Implements iDetPrefStructure.InitializeForStandards
         ' Only slab and RC beam preferences respond to a change of standard.

@@ -186,6 +186,7 @@ Public Class cDetModelETABS
         mySubModels(DetModelTypes.BeamsRC) = New cDetSubModelBeamsRC("RCBeams", DetModelTypes.BeamsRC)
         mySubModels(DetModelTypes.Mats) = New cDetailedSubModel("Mats", DetModelTypes.Mats)
         mySubModels(DetModelTypes.Footings) = New cDetailedSubModel("Footings", DetModelTypes.Footings)
+        mySubModels(DetModelTypes.Tendons) = New cDetailedSubModel("Tendons", DetModelTypes.Tendons)
 
         mySubModels(DetModelTypes.WallGroup) = New cDetSubModelWallGroups("WallGroups", DetModelTypes.WallGroup)
         mySubModels(DetModelTypes.WallStack) = New cDetSubModelWallStacks("WallStacks", DetModelTypes.WallStack)

@@ -17,8 +17,9 @@ Partial Public Class cDetObjBeamRC
 
     ''' <summary>
     ''' Lays the stirrups span by span from the shear profile of the design points. Each half span
-    ''' is laid from its support face, StartStirrupX in, toward midspan: from the left face forward
-    ''' and from the right face backward. The runs start at the preferred stirrup size and at the
+    ''' is laid from midspan out to its support face, where the runs end StartStirrupX from it:
+    ''' backward to the left face and forward to the right face, tightening the spacing where the
+    ''' required shear steel rises. The runs start at the preferred stirrup size and at the
     ''' largest spacing allowed (MaxSpacing): AddStirrupExtentsFromProfile tightens the spacing by
     ''' one SpacingIncr before its first try, so it is handed MaxSpacing plus that increment. Where
     ''' the required shear steel stays below what that spacing gives, each half span is one run at
@@ -26,11 +27,13 @@ Partial Public Class cDetObjBeamRC
     ''' </summary>
     Private Function GenerateStirrups() As FunctionResponse
         myAVProf = mySDObj.DesignPts.GetAvProfile(myTol.MinAstVal)
+        ' Points at the support faces, as the top profile gets them, so that the search from
+        ' midspan out to a face sees the rise of the shear steel up to that face.
+        myAVProf.AddPointsForSupports(mySupports)
         myAVProf.Sort()
         Dim nSpans As Integer = mySpans.Count
         Dim startNo As Integer = cApp.RebarSet.Item(myDetPref.BarSelect.PrefSizeV)
         Dim startS As Double = myDetPref.BarSelect.MaxSpacing + myTol.SpacingIncr
-        Dim startX As Double = myDetPref.BarSelect.StartStirrupX
         Dim nRuns As Integer = 0
         ' AddStirrupExtentsFromProfile fills the slots after nRuns without growing the array, so
         ' it is sized first for far more runs than a half span can give (one per spacing tried),
@@ -38,8 +41,8 @@ Partial Public Class cDetObjBeamRC
         myWebBarExts = New sRebarExtents(nSpans * 2 * 200)
         For i As Integer = 1 To nSpans
             Dim midX As Double = mySpans(i).MidSpanDist
-            AddStirrupExtentsFromProfile(nRuns, i, mySpans(i).X1 + startX, startS, startNo, midX)
-            AddStirrupExtentsFromProfile(nRuns, i, mySpans(i).X2 - startX, startS, startNo, midX)
+            AddStirrupExtentsFromProfile(nRuns, i, midX, startS, startNo, mySpans(i).X1)
+            AddStirrupExtentsFromProfile(nRuns, i, midX, startS, startNo, mySpans(i).X2)
         Next i
         ReDim Preserve myWebBarExts.Items(nRuns)
         Return FunctionResponse.OK

@@ -1425,6 +1425,7 @@ Partial Public Class cDetObjBeamRC
             ' The 3D cage is marked stale for rebuilding.
             GenerateFlexuralRebars()
             GenerateStirrups()
+            UpdateProvidedProfile()
             GenerateRebarSchedule()
             IsRebarGenerated = True
             IsDetailed = True

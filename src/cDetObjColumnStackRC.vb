@@ -37,6 +37,7 @@ Partial Public Class cDetObjColumnStackRC
             mySDObj = value
             ' mySDObj must be set first, because GetMatProps and DefineDefaultViews both read it.
             myMatProps = mySDObj.GetMatProps
+            myDetPref = cAppDet.PrefMain.Memb.ColumnRC
             Call DefineDefaultViews()
             IsDetailed = True
         End Set

@@ -69,6 +69,7 @@ Module mDetailing
         cAppDet.PrefSets = New cDetailingPrefSets
         cAppDet.DetActivation.InitialzePreferences()
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
+        cAppDet.DrgScales.ScalesID = cAppDet.PrefMain.Drg.Setup.DrgScalesID
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
     End Sub
 

@@ -5,10 +5,10 @@ Imports System.Drawing
 Partial Public Structure sRebarSchedule
 
   ''' <summary>
-  ''' Weight of steel per unit volume in model units: 490 lb per cubic foot is 0.2836 lb, or
-  ''' 0.0002836 kip, per cubic inch.
+  ''' Weight of steel per unit volume: 490 lb per cubic foot is 0.2836 lb per cubic inch.
+  ''' GenerateRebarBOQ turns it into the model weight unit (BOQWeight) per model length cubed.
   ''' </summary>
-  Private Const mySteelUnitWt As Double = 490.0# / 1728.0# / 1000.0#
+  Private Const mySteelUnitWt As Double = 490.0# / 1728.0#
 
   ''' <summary>
   ''' The bar bending schedule in the ACI 315 layout: mark, size, number, cut length, bend type and
@@ -158,11 +158,18 @@ Partial Public Structure sRebarSchedule
       Dim totNums As Integer = 0
       Dim totLen As Double = 0
       Dim totWt As Double = 0
+      ' Weights are in the model weight unit and lengths in the model length unit; the unit weight
+      ' is shown per model BOQ length, as its display factor takes it.
+      Dim mu As sDOItemUnits = cAppDet.PrefMain.Units.ModelItemUnits
+      Dim wu As cWorkUnitsZENLELIX = cApp.WorkUnits
+      Dim dens As Double = mySteelUnitWt * wu.ComputeForceConverionFactor(BasicUnitTypes.Pound, mu.BOQWeight) / _
+                           wu.ComputeLengthConverionFactor(BasicUnitTypes.Inch, mu.Length) ^ 3
+      Dim perBOQLen As Double = 1 / wu.ComputeLengthConverionFactor(mu.Length, mu.BOQLength)
       For d As Integer = 1 To NDesigs
-        Dim unitWt As Double = cApp.RebarSet.Area(desigs(d)) * mySteelUnitWt
+        Dim unitWt As Double = cApp.RebarSet.Area(desigs(d)) * dens
         .DefineRow(d + 1, 0.5, VerAlignTypes.Low, d.ToString, desigs(d), nums(d).ToString, _
                    cApp.WorkUnits.ConvertUnitAndFormatBarLengthForBOQ(lens(d)), _
-                   cApp.WorkUnits.ConvertUnitAndFormatNumber(unitWt, DataTypes.BOQWPerL), _
+                   cApp.WorkUnits.ConvertUnitAndFormatNumber(unitWt * perBOQLen, DataTypes.BOQWPerL), _
                    cApp.WorkUnits.ConvertUnitAndFormatNumber(unitWt * lens(d), DataTypes.BOQWeight))
         totNums += nums(d)
         totLen += lens(d)

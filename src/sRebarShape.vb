@@ -409,9 +409,10 @@ Public Structure sRebarShape
                                 Select Case EndCode
                                     Case RebarEndCodes.Bend90
                                         code = "22"
-                                    Case RebarEndCodes.Bend45, _
-                                         RebarEndCodes.Bend135, _
-                                         RebarEndCodes.Bend180
+                                    Case RebarEndCodes.None, _
+                                         RebarEndCodes.Cut, _
+                                         RebarEndCodes.Curtail, _
+                                         RebarEndCodes.Joggle
                                         code = "13"
                                         dims(1) = L1
                                         dims(2) = 2 * h2 + b1
@@ -431,13 +432,13 @@ Public Structure sRebarShape
                                         dims(2) = L1
                                         dims(3) = L3
                                         myCutLength = dims(1) + dims(2) + dims(3) - h2 - 2 * b1
-                                    Case RebarEndCodes.Bend45, RebarEndCodes.Bend135
+                                    Case RebarEndCodes.None, RebarEndCodes.Cut, RebarEndCodes.Curtail, RebarEndCodes.Joggle
                                         code = "11"
                                         dims(1) = L2
                                         dims(2) = L1
                                         myCutLength = dims(1) + dims(2) - 0.5 * h2 - b1
                                 End Select
-                            Case RebarEndCodes.Bend45, RebarEndCodes.Bend135
+                            Case RebarEndCodes.None, RebarEndCodes.Cut, RebarEndCodes.Curtail, RebarEndCodes.Joggle
                                 Select Case EndCode
                                     Case RebarEndCodes.Bend180
                                         code = "13"

@@ -1,0 +1,475 @@
+''' <summary>
+''' Detailing of the example models (examples/safe, examples/etabs) and of small models written here:
+''' slabs, mats, footings and tendons (part A); beams, column stacks, wall groups, rebar shapes and
+''' the schedule (part B). The SAFE file reader takes no design strips or tendons, so those models
+''' are handed over as an analysis program hands them to the detailer (an sSDModel to
+''' cDetailerMain.RunDetailing), the strips read by their own reader.
+''' </summary>
+Public Class DetailingTests
+
+#Region " Models "
+
+    ''' <summary>Starts the program for SAFE and details the model as the host hands it over.</summary>
+    Private Function Detail(ByVal inModel As sSDModel) As cDetailedModel
+        StartApp("SAFE")
+        cAppDet.Detailer = New cDetailerSAFE
+        Return New cDetailerMain().RunDetailing(inModel, Nothing, DetailingRunOpts.NewModelRunNew)
+    End Function
+
+    ''' <summary>Starts the program on an example activation and details its model file.</summary>
+    Private Function DetailExample(ByVal inProg As String) As cDetailedModel
+        StartApp(inProg)
+        If inProg = "SAFE" Then cAppDet.Detailer = New cDetailerSAFE Else cAppDet.Detailer = New cDetailerETABS
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Return cAppDet.DetModel
+    End Function
+
+    ''' <summary>The SAFEDetailingModel node of inXml, and its RebarStrips node.</summary>
+    Private Function ReadModel(ByVal inXml As String) As sSDModel
+        Dim tModel As New sSDModel
+        Dim tName As String = Path.GetTempFileName()
+        File.WriteAllText(tName, inXml)
+        Dim tFile As New cXMLFile(tName, OpenMode.Input)
+        Do Until tFile.EOF
+            tFile.ReadNextLine()
+            Select Case tFile.TagText
+                Case "SAFEDetailingModel" : tModel.ReadFromXML(tFile, "/SAFEDetailingModel")
+                Case "RebarStrips" : tModel.RebarStrips.ReadFromXML(tFile, "/RebarStrips")
+            End Select
+        Loop
+        tFile.CloseFile()
+        File.Delete(tName)
+        Return tModel
+    End Function
+
+    Private Shared Function ExampleXml() As String
+        Return File.ReadAllText(RepoPath("examples/safe/model.xml"))
+    End Function
+
+    ''' <summary>
+    ''' A one-segment design strip of width inW from (inX1, inY1) to (inX2, inY2); inStations holds
+    ''' "distance,top steel,bottom steel" per station, ";"-separated, steel over the strip width.
+    ''' </summary>
+    Private Shared Function Strip(ByVal inID As String, ByVal inLayer As String, ByVal inX1 As Double, ByVal inY1 As Double,
+                                  ByVal inX2 As Double, ByVal inY2 As Double, ByVal inW As Double, ByVal inStations As String) As String
+        Dim tS As String = "<RebarStrip>" & vbLf & "<ModelID>" & inID & "</ModelID>" & vbLf & "<IDName>" & inID & "</IDName>" & vbLf &
+            "<LayerID>" & inLayer & "</LayerID>" & vbLf & "<DsnType>ColStrip</DsnType>" & vbLf &
+            "<CovTop>0.75</CovTop>" & vbLf & "<CovBot>0.75</CovBot>" & vbLf & "<RebarFy>60</RebarFy>" & vbLf &
+            "<Segments>" & vbLf & "<Segment>" & vbLf & "<IDName>" & inID & "-1</IDName>" & vbLf &
+            String.Format("<Pt1 X=""{0}"" Y=""{1}"" WL=""{2}"" WR=""{2}""/>", inX1, inY1, inW / 2) & vbLf &
+            String.Format("<Pt2 X=""{0}"" Y=""{1}"" WL=""{2}"" WR=""{2}""/>", inX2, inY2, inW / 2) & vbLf & "<StripPoints>" & vbLf
+        For Each tSt As String In inStations.Split(";"c)
+            Dim v() As String = tSt.Split(","c)
+            tS &= "<RebarStripPoint>" & vbLf & "<Dist>" & v(0) & "</Dist>" & vbLf & "<W>" & inW & "</W>" & vbLf &
+                "<AstT>" & v(1) & "</AstT>" & vbLf & "<AstB>" & v(2) & "</AstB>" & vbLf & "</RebarStripPoint>" & vbLf
+        Next
+        Return tS & "</StripPoints>" & vbLf & "</Segment>" & vbLf & "</Segments>" & vbLf & "</RebarStrip>" & vbLf
+    End Function
+
+    Private Shared Function Outline(ByVal inCap As String, ByVal inType As String, ByVal inT As Double,
+                                    ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As String
+        Dim tPts As String = ""
+        For Each p As Double() In {New Double() {inX1, inY1}, New Double() {inX2, inY1}, New Double() {inX2, inY2}, New Double() {inX1, inY2}, New Double() {inX1, inY1}}
+            tPts &= "<Point2DFull>" & vbLf & "<X>" & p(0) & "</X>" & vbLf & "<Y>" & p(1) & "</Y>" & vbLf & "</Point2DFull>" & vbLf
+        Next
+        Return "<SDSlabOutline>" & vbLf & "<Caption>" & inCap & "</Caption>" & vbLf & "<SectionType>" & inType & "</SectionType>" & vbLf &
+            "<Thickness>" & inT & "</Thickness>" & vbLf & "<RCMaterialProps>" & vbLf & "<CoverB1>3</CoverB1>" & vbLf & "<CoverT1>2</CoverT1>" & vbLf &
+            "<ConcFc>4</ConcFc>" & vbLf & "<RebarFy>60</RebarFy>" & vbLf & "</RCMaterialProps>" & vbLf &
+            "<MidPlane>" & vbLf & "<Points2D>" & vbLf & tPts & "</Points2D>" & vbLf & "</MidPlane>" & vbLf & "</SDSlabOutline>" & vbLf
+    End Function
+
+    Private Shared Function Column(ByVal inID As String, ByVal inX As Double, ByVal inY As Double) As String
+        Return "<RCColumn>" & vbLf & "<ModelID>" & inID & "</ModelID>" & vbLf & "<IDName>" & inID & "</IDName>" & vbLf & "<Height>144</Height>" & vbLf &
+            "<Location>Below</Location>" & vbLf & "<Center X=""" & inX & """ Y=""" & inY & """/>" & vbLf & "<SDBeamXS>" & vbLf &
+            "<ShapeID>Rectangular</ShapeID>" & vbLf & "<BotB>18</BotB>" & vbLf & "<Depth>18</Depth>" & vbLf & "<TopB>18</TopB>" & vbLf &
+            "<WebT>18</WebT>" & vbLf & "</SDBeamXS>" & vbLf & "</RCColumn>" & vbLf
+    End Function
+
+    ''' <summary>
+    ''' Steel reported (GetProvidedReinforcementSlab) at the stations of a strip, per unit width,
+    ''' against the steel the strip asks for there: each item is {reported top, top asked, reported
+    ''' bottom, bottom asked}. inAlongY takes the strip along Y at inAt (layer B, T2/B2).
+    ''' </summary>
+    Private Function SteelAtStations(ByVal inModel As cDetailedModel, ByVal inStations As String, ByVal inW As Double,
+                                     ByVal inAt As Double, ByVal inStart As Double, ByVal inAlongY As Boolean) As List(Of Double())
+        Dim tSt() As String = inStations.Split(";"c)
+        Dim n As Integer = tSt.Length
+        Dim x(n), y(n), T1(n), T2(n), B1(n), B2(n), a1(n), a2(n), a3(n), a4(n), c1(n), c2(n), c3(n), c4(n) As Double
+        For i As Integer = 1 To n
+            Dim d As Double = inStart + CDbl(tSt(i - 1).Split(","c)(0))
+            If inAlongY Then x(i) = inAt : y(i) = d Else x(i) = d : y(i) = inAt
+        Next
+        Assert.True(inModel.GetProvidedReinforcementSlab(n, x, y, T1, T2, B1, B2, a1, a2, a3, a4, c1, c2, c3, c4))
+        Dim tOut As New List(Of Double())
+        For i As Integer = 1 To n
+            Dim v() As String = tSt(i - 1).Split(","c)
+            If inAlongY Then
+                Assert.Equal(90.0, a2(i), 6)
+                tOut.Add(New Double() {T2(i), CDbl(v(1)) / inW, B2(i), CDbl(v(2)) / inW})
+            Else
+                Assert.Equal(0.0, a1(i), 6)
+                tOut.Add(New Double() {T1(i), CDbl(v(1)) / inW, B1(i), CDbl(v(2)) / inW})
+            End If
+        Next
+        Return tOut
+    End Function
+
+    Private Shared Sub AssertCovers(ByVal inSteel As List(Of Double()))
+        For Each s As Double() In inSteel
+            Assert.True(s(0) >= s(1) - 0.000001, String.Format("top {0} < {1}", s(0), s(1)))
+            Assert.True(s(2) >= s(3) - 0.000001, String.Format("bottom {0} < {1}", s(2), s(3)))
+        Next
+    End Sub
+
+#End Region
+
+#Region " Part A: slabs, mats, footings, tendons "
+
+    ' Column strip along grid 2 (layer A, spans 300 between columns) and along grid B (layer B).
+    Private Const myStripA As String = "0,1.5,0.2;60,0.6,0.6;120,0,1.2;150,0,1.6;180,0,1.2;240,0.8,0.5;300,3.0,0.2;360,0.8,0.5;420,0,1.2;450,0,1.6;480,0,1.2;540,0.6,0.6;600,1.5,0.2"
+    Private Const myStripB As String = "0,1.5,0.2;60,0.6,0.6;120,0,1.4;180,0.6,0.6;240,3.0,0.2;300,0.6,0.6;360,0,1.4;420,0.6,0.6;480,1.5,0.2"
+
+    <Fact>
+    Public Sub SlabColumnStripsGetTopAndBottomBarsCoveringTheSteelAsked()
+        Dim tXml As String = ExampleXml() & "<RebarStrips>" & vbLf & Strip("CSA", "StripA", 0, 240, 600, 240, 120, myStripA) &
+            Strip("CSB", "StripB", 300, 0, 300, 480, 120, myStripB) & "</RebarStrips>" & vbLf
+        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+        Dim tSlab As cDetObjSlabRC = tDet(DetModelTypes.Slabs).DetObjects.Item(0)
+        Assert.True(tSlab.IsRebarGenerated)
+
+        ' Every station of both strips gets at least the steel asked, top and bottom, in the
+        ' strip's own layer and direction.
+        AssertCovers(SteelAtStations(tDet, myStripA, 120, 240, 0, False))
+        AssertCovers(SteelAtStations(tDet, myStripB, 120, 300, 0, True))
+
+        ' Away from the strips no bars are reported.
+        Dim x() As Double = {0, 100}, y() As Double = {0, 100}
+        Dim T1(1), T2(1), B1(1), B2(1), a1(1), a2(1), a3(1), a4(1), c1(1), c2(1), c3(1), c4(1) As Double
+        Assert.False(tDet.GetProvidedReinforcementSlab(1, x, y, T1, T2, B1, B2, a1, a2, a3, a4, c1, c2, c3, c4))
+        Assert.Equal(0.0, T1(1) + T2(1) + B1(1) + B2(1))
+    End Sub
+
+    <Fact>
+    Public Sub MatAndFootingGetTheirBars()
+        Const tMatSt As String = "0,2,1;60,3,0.5;120,1,1.5;180,0,2.5;240,1,1.5;300,3,0.5;360,2,1"
+        Const tFtgSt As String = "0,0,1.2;20,0,2;40,0,2.4;60,0,2;80,0,1.2"
+        Dim tXml As String = "<SAFEDetailingModel>" & vbLf & "<SDSlabOutlines>" & vbLf & Outline("M1", "Mat", 24, 0, 0, 360, 360) &
+            Outline("F1", "Footing", 24, 560, -40, 640, 40) & "</SDSlabOutlines>" & vbLf & "<SDRCColumns>" & vbLf &
+            Column("C1", 60, 180) & Column("C2", 300, 180) & Column("C3", 600, 0) & "</SDRCColumns>" & vbLf & "</SAFEDetailingModel>" & vbLf &
+            "<RebarStrips>" & vbLf & Strip("MA", "StripA", 0, 180, 360, 180, 120, tMatSt) &
+            Strip("FA", "StripA", 560, 0, 640, 0, 80, tFtgSt) & Strip("FB", "StripB", 600, -40, 600, 40, 80, tFtgSt) & "</RebarStrips>" & vbLf
+        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+
+        ' The mat is detailed in the slab sub-model, over its strip.
+        Dim tMat As cDetailedObject = tDet(DetModelTypes.Slabs).DetObjects.Item(0)
+        Assert.IsType(Of cDetObjMatRC)(tMat)
+        Assert.True(tMat.IsRebarGenerated)
+        AssertCovers(SteelAtStations(tDet, tMatSt, 120, 180, 0, False))
+
+        ' The footing gets bottom bars both ways that carry the 2.4 asked over its 80 width.
+        Assert.Equal(1, tDet(DetModelTypes.Footings).DetObjects.Count)
+        Dim tFtg As cDetObjFootingRC = tDet(DetModelTypes.Footings).DetObjects.Item(0)
+        Assert.True(tFtg.IsRebarGenerated)
+        For Each tLayer As Integer In {1, 2}
+            Dim tCall As String = tFtg.GetBotBarsInLayer(tLayer)
+            Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(tCall, "^(\d+)-(#\d+)")
+            Assert.True(m.Success, tCall)
+            Assert.True(CInt(m.Groups(1).Value) * cApp.RebarSet.Area(m.Groups(2).Value) >= 2.4, tCall)
+            Dim tProv As sSlabProvidedReinf = tFtg.GetProvidedReinforcement(600, 0)
+            Assert.True(If(tLayer = 1, tProv.B1, tProv.B2) >= 2.4 / 80)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub TendonGetsItsProfileAndAnchors()
+        Dim tModel As sSDModel = ReadModel(ExampleXml())
+        Dim tT As New sSDTendon With {.IDName = "T1", .Caption = "T1", .StartType = DetTendonEndTypes.Anchor, .EndType = DetTendonEndTypes.Jack}
+        ' In plan along grid 2 with a bend at grid B; draped low in the spans, high over column B2.
+        tT.CLPlan = New sPolyLine2D({New sPoint2D, New sPoint2D(0, 240), New sPoint2D(300, 240), New sPoint2D(300, 480)})
+        tT.Curve3D.Points = New sGMPoints(0)
+        Dim tCurve()() As Double = {New Double() {0, 240, 4}, New Double() {150, 240, 1.5}, New Double() {300, 240, 6.5},
+                                    New Double() {300, 360, 1.5}, New Double() {300, 480, 4}}
+        For Each p As Double() In tCurve
+            tT.Curve3D.Points.AddNew(p(0), p(1), p(2))
+        Next
+        tModel.Tendons = New sSDTendons(1)
+        tModel.Tendons.Items(1) = tT
+        Dim tDet As cDetailedModel = Detail(tModel)
+
+        Dim tTen As cDetailedObject = tDet(DetModelTypes.Tendons).DetObjects.Item(0)
+        Dim tBV As cDetBaseView = tTen.BaseViews.Item(0)
+        Assert.Equal(MemberDetViewTypes.ElvationTendonCurve, tBV.ViewType)
+        Dim tV As sView2D = tTen.GetNewViewCopy(tBV.IDName, "T1").View2D
+
+        ' The profile is the curve developed along the tendon: 0, 150, 300, 420, 540 along, at the
+        ' curve's levels, drawn at the view's scales.
+        Dim tPL As sPolyLine2D = tV.Plines.Item(1)
+        Assert.Equal(RCDetViewItems.TendonCLine.ToString, tPL.DisplayTag)
+        Assert.Equal(5, tPL.Points.Count)
+        Dim tAlong() As Double = {0, 150, 300, 420, 540}
+        For i As Integer = 1 To 5
+            Assert.Equal(tAlong(i - 1) / tBV.ScaleX, tPL.Points(i).X - tPL.Points(1).X, 3)
+            Assert.Equal((tCurve(i - 1)(2) - tCurve(0)(2)) / tBV.ScaleY, tPL.Points(i).Y - tPL.Points(1).Y, 3)
+        Next
+
+        ' An anchor at the start and a jack at the end, each at its end of the profile, pointing
+        ' along the tendon.
+        Dim tEnds As List(Of sSymbol2D) = tV.Annotations.Items.OfType(Of sSymbol2D).ToList()
+        Assert.Equal({Symbol2DTypes.Anchor, Symbol2DTypes.Jack}, tEnds.Select(Function(s) s.SymbType).ToArray())
+        Assert.Equal(tPL.Points(1).X, tEnds(0).CLine.Pt1.X, 6)
+        Assert.Equal(tPL.Points(2).X, tEnds(0).CLine.Pt2.X, 6)
+        Assert.Equal(tPL.Points(5).X, tEnds(1).CLine.Pt1.X, 6)
+        Assert.Equal(tPL.Points(4).X, tEnds(1).CLine.Pt2.X, 6)
+    End Sub
+
+#End Region
+
+#Region " Part B: beams, columns, walls, shapes, schedule "
+
+    ' The example's beams run over 18 in square columns at 0, 300 and 600: faces at 9, 291, 309
+    ' and 591, clear spans of 282.
+    Private Const myLn As Double = 282
+
+    Private Shared Function BarsOf(ByVal inProf As sSDAstProfile) As List(Of sRebarExtentSingle)
+        Dim tBars As New List(Of sRebarExtentSingle)
+        For i As Integer = 1 To inProf.Peaks.Count
+            For j As Integer = 1 To inProf.Peaks(i).BarExts.Count
+                tBars.Add(CType(inProf.Peaks(i).BarExts(j), sRebarExtentSingle))
+            Next
+        Next
+        Return tBars
+    End Function
+
+    <Fact>
+    Public Sub TwoSpanBeamGetsTopBarsOverTheSupportAndBottomBarsInTheSpansCurtailedByThePreferences()
+        Dim tDet As cDetailedModel = DetailExample("SAFE")
+        Dim tBeam As cDetObjBeamRC = tDet(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Assert.Equal(New sLine2D(0, 0, 600, 0).Length, tBeam.SDBeamObject.CLine.Length)
+
+        ' The steel reported at each design point covers what the design asks, top and bottom.
+        Dim tPts As sSDBeamDesignPoints = ReadModel(ExampleXml()).Beams(1).DesignPts
+        Dim tAll As New List(Of sSDBeamDesignPoint)(tPts.Items.Skip(1))
+        tAll.AddRange(ReadModel(ExampleXml()).Beams(2).DesignPts.Items.Skip(1))
+        Dim n As Integer = tAll.Count
+        Dim x(n), y(n), T1(n), B1(n), cT(n), cB(n) As Double
+        For i As Integer = 1 To n
+            x(i) = tAll(i - 1).X : y(i) = tAll(i - 1).Y
+        Next
+        Assert.True(tDet.GetProvidedReinforcementBeam(n, x, y, T1, B1, cT, cB))
+        For i As Integer = 1 To n
+            Assert.True(T1(i) >= tAll(i - 1).AstT, String.Format("top at {0}: {1} < {2}", x(i), T1(i), tAll(i - 1).AstT))
+            Assert.True(B1(i) >= tAll(i - 1).AstB, String.Format("bottom at {0}: {1} < {2}", x(i), B1(i), tAll(i - 1).AstB))
+        Next
+
+        ' Top bars over the interior support: all run past both faces by FracLen2 of the clear
+        ' span, and at least Percent1 of them by FracLen1.
+        Dim tTop As sDOBarCurtailRule = cAppDet.PrefMain.Memb.BeamRC.BarCurtail.TopBars.Int1
+        Dim tOver As List(Of sRebarExtentSingle) = BarsOf(tBeam.GetTopAstProf).Where(Function(b) b.X1 < 300 And b.X2 > 300).ToList()
+        Assert.True(tOver.Sum(Function(b) cApp.RebarSet.Area(b.BarDesig)) >= 1.8)
+        Assert.All(tOver, Sub(b) Assert.True(b.X1 <= 291 - tTop.FracLen2 * myLn + 0.01 And b.X2 >= 309 + tTop.FracLen2 * myLn - 0.01))
+        Dim tLong As Integer = tOver.Where(Function(b) b.X1 <= 291 - tTop.FracLen1 * myLn + 0.01 And b.X2 >= 309 + tTop.FracLen1 * myLn - 0.01).Count
+        Assert.True(tLong >= CInt(tOver.Count * tTop.Percent1 / 100), tLong.ToString)
+
+        ' Bottom bars in each span: at least Percent1 run into both supports (FracLen1 from the
+        ' faces), the rest stop no further than FracLen2 of the span from them.
+        Dim tBot As sDOBarCurtailRule = cAppDet.PrefMain.Memb.BeamRC.BarCurtail.BotBars.Int1
+        For Each tSpan As Double() In {New Double() {9, 291}, New Double() {309, 591}}
+            Dim a As Double = tSpan(0), b As Double = tSpan(1)
+            Dim tIn As List(Of sRebarExtentSingle) = BarsOf(tBeam.GetBotAstProf).Where(Function(e) e.X1 < (a + b) / 2 And e.X2 > (a + b) / 2).ToList()
+            Assert.True(tIn.Sum(Function(e) cApp.RebarSet.Area(e.BarDesig)) >= 1.25)
+            Assert.All(tIn, Sub(e) Assert.True(e.X1 <= a + tBot.FracLen2 * myLn And e.X2 >= b - tBot.FracLen2 * myLn))
+            Dim tInto As Integer = tIn.Where(Function(e) e.X1 <= a + tBot.FracLen1 * myLn And e.X2 >= b - tBot.FracLen1 * myLn).Count
+            Assert.True(tInto >= CInt(tIn.Count * tBot.Percent1 / 100), tInto.ToString)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub StirrupsRunOverEachSpanAndTightenWhereTheShearSteelAskedRises()
+        ' The example with more shear steel asked toward the supports (0.03 at the quarter points,
+        ' 0.05 at the columns) than the largest spacing gives.
+        Dim tXml As String = ExampleXml().Replace("AstV=""0.013""", "AstV=""0.03""").Replace("AstV=""0.022""", "AstV=""0.05""")
+        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+        Dim tBeam As cDetObjBeamRC = tDet(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Dim tPref As sDOBarSelectRuleBeam = cAppDet.PrefMain.Memb.BeamRC.BarSelect
+        Dim tRuns As New List(Of sRebarExtentStirrup)
+        Dim tWeb As sRebarExtents = tBeam.GetWebRebarExtents
+        For i As Integer = 1 To tWeb.Count
+            tRuns.Add(CType(tWeb(i), sRebarExtentStirrup))
+        Next
+
+        For Each tSpan As Double() In {New Double() {9, 291}, New Double() {309, 591}}
+            Dim a As Double = tSpan(0), b As Double = tSpan(1)
+            Dim tIn As List(Of sRebarExtentStirrup) = tRuns.Where(Function(r) r.CLine.Pt1.X >= a And r.CLine.Pt2.X <= b).OrderBy(Function(r) r.CLine.Pt1.X).ToList()
+            ' The runs cover the span from StartStirrupX off one face to the other, with no gap
+            ' wider than the spacing.
+            Assert.Equal(a + tPref.StartStirrupX, tIn.First.CLine.Pt1.X, 6)
+            Assert.Equal(b - tPref.StartStirrupX, tIn.Last.CLine.Pt2.X, 6)
+            For k As Integer = 1 To tIn.Count - 1
+                Assert.True(tIn(k).CLine.Pt1.X - tIn(k - 1).CLine.Pt2.X <= Math.Max(tIn(k).Spacing, tIn(k - 1).Spacing) + 0.001)
+            Next
+            Assert.All(tIn, Sub(r) Assert.True(r.Spacing <= tPref.MaxSpacing))
+            ' Where the design asks for shear steel, two legs at the run's spacing give at least that.
+            For Each tDP As sSDBeamDesignPoint In ReadModel(tXml).Beams(1).DesignPts.Items.Skip(1).Concat(ReadModel(tXml).Beams(2).DesignPts.Items.Skip(1))
+                If tDP.X > a + tPref.StartStirrupX And tDP.X < b - tPref.StartStirrupX Then
+                    Dim tRun As sRebarExtentStirrup = tIn.First(Function(r) r.CLine.Pt1.X <= tDP.X + 0.001 And r.CLine.Pt2.X >= tDP.X - tIn(0).Spacing)
+                    Assert.True(2 * cApp.RebarSet.Area(tRun.BarDesig) / tRun.Spacing >= tDP.AstV, tDP.X.ToString)
+                End If
+            Next
+            ' The spacing is tightest next to both faces, alike at each end of the span.
+            Assert.Equal(tIn.Min(Function(r) r.Spacing), tIn.First.Spacing)
+            Assert.Equal(tIn.First.Spacing, tIn.Last.Spacing)
+            Assert.True(tIn.First.Spacing < tPref.MaxSpacing)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ColumnStackGetsItsBarsAndTies()
+        Dim tDet As cDetailedModel = DetailExample("ETABS")
+        Dim tStack As cDetObjColumnStackRC = tDet(DetModelTypes.ColumnsRC).DetObjects.Item(0)
+        Assert.True(tStack.IsRebarGenerated)
+        Dim tCols As sEDColumnsRC = tStack.SDColumnObject.Columns
+        Assert.Equal(2, tCols.Count)
+        Dim tPref As sDOPrefColumn = cAppDet.PrefMain.Memb.ColumnRC
+        For i As Integer = 1 To tCols.Count
+            Dim tCol As sEDColumnRC = tCols(i)
+            ' The bars the design gives (12-#8), each the story high, on the faces of the 18 in
+            ' section at the 2.5 cover, four to a face, evenly spaced.
+            Assert.Equal("12-#8", tCol.RebarLayout.TotalBars)
+            Assert.Equal(12, tCol.EleBarExts.Count)
+            Dim tPos As New List(Of Double())
+            For j As Integer = 1 To tCol.EleBarExts.Count
+                Dim e As sRebarExtentSingle = tCol.EleBarExts(j)
+                Assert.Equal("#8", e.BarDesig)
+                Assert.Equal(tCol.Height, e.X2 - e.X1, 6)
+                tPos.Add(New Double() {e.Origin.Point.Z, e.Origin.Point.Y})
+            Next
+            Assert.All(tPos, Sub(p) Assert.Equal(6.5, Math.Max(Math.Abs(p(0)), Math.Abs(p(1))), 6))
+            Dim tFace As Double() = tPos.Where(Function(p) Math.Abs(p(1) + 6.5) < 0.001).Select(Function(p) p(0)).OrderBy(Function(v) v).ToArray()
+            Assert.Equal(New Double() {-6.5, -2.16667, 2.16667, 6.5}, tFace.Select(Function(v) Math.Round(v, 5)).ToArray())
+
+            ' Ties of the preferred bar at the largest spacing allowed (the least section size or the
+            ' preference, whichever is less); the first is a closed tie round all the bars.
+            Dim tSp As Double = Math.Min(18, tPref.BarSelect.TMaxSpacing)
+            Assert.Equal(cApp.RebarSet.FindMatchingDesig(tPref.BarSelect.PrefTSize) & " @ " & cApp.WorkUnits.ConvertUnitAndFormatNumber(tSp, DataTypes.RebarSpacing), tCol.TransBarCapMid)
+            Assert.True(tCol.TieBarExts.Count >= 1)
+            Dim tTie As sRebarExtentStirrup = tCol.TieBarExts(1)
+            Assert.Equal(RebarShapeCodes.Rectangular, tTie.Rebar.ShapeCode)
+            Assert.Equal(tSp, tTie.Spacing, 6)
+            Dim tB As New sBounds3D(0)
+            tTie.Rebar.Pline.UpdateBounds3D(tB, CoordinateTypes.Model)
+            Assert.True(tB.MaxX - tB.MinX >= 13 + 1 And tB.MaxY - tB.MinY >= 13 + 1, String.Format("{0} x {1}", tB.MaxX - tB.MinX, tB.MaxY - tB.MinY))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub WallGroupPanelGetsItsBars()
+        Dim tDet As cDetailedModel = DetailExample("ETABS")
+        Dim tWalls As cDetailedSubModel = tDet(DetModelTypes.WallGroup)
+        Dim tWall As cDetObjWallGroupRC = Enumerable.Range(0, tWalls.DetObjects.Count).Select(Function(i) tWalls.DetObjects.Item(i)).OfType(Of cDetObjWallGroupRC).First(Function(w) w.IsRebarGenerated)
+        Dim tPanel As sEDWallPanel = tWall.SDWallObject.Panels(1)
+        Assert.Equal(240, tPanel.CLine.Length, 6)
+
+        ' The panel's elevation: vertical bars of the section's side bar (#5), as many on a face as
+        ' carry the steel ratio asked (at least 0.003) over the panel's length and thickness, spread
+        ' over its length; and the horizontal bars.
+        Dim tBV As cDetBaseView = Enumerable.Range(0, tWall.BaseViews.Count).Select(Function(i) tWall.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Elevation)
+        Dim tV As sView2D = tWall.GetNewViewCopy(tBV.IDName, "P").View2D
+        Dim tVer As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.EndsWith("-#5"))
+        Dim tN As Integer = CInt(tVer.CallOut.TextPt.Text.Split("-"c)(0))
+        Assert.Equal(tN, tVer.Lines.Count)
+        Assert.True(tN * cApp.RebarSet.Area("#5") >= 0.003 * 240 * 12 / 2)
+        Dim tXs() As Double = tVer.Lines.PLines.Skip(1).Select(Function(p) p.Points(1).X * tBV.ScaleX).OrderBy(Function(v) v).ToArray()
+        Assert.True(tXs.Last - tXs.First >= 240 - 2 * 2 - 0.01 And tXs.Last - tXs.First <= 240)
+        Assert.All(tVer.Lines.PLines.Skip(1), Sub(p) Assert.Equal(144, Math.Abs(p.Points(p.Points.Count).Y - p.Points(1).Y) * tBV.ScaleY, 3))
+        Assert.Contains(tV.RebarCalls.Items.Skip(1), Function(c) c.CallOut.TextPt.Text.StartsWith("#4") And c.Lines.Count > 0)
+    End Sub
+
+    ''' <summary>
+    ''' Bars as the detailing makes them (straight, L and U with 90 degree hooks, a 135 degree
+    ''' stirrup), scheduled under each standard: the shape code of the standard, its dimensions,
+    ''' and a cut length within a bar diameter of the bar's developed length.
+    ''' </summary>
+    <Theory>
+    <InlineData(DetStandards.ACI_315_05, "straight", "00")>
+    <InlineData(DetStandards.ACI_315_05, "L", "11")>
+    <InlineData(DetStandards.ACI_315_05, "U", "12")>
+    <InlineData(DetStandards.ACI_315_05, "stirrup", "52")>
+    <InlineData(DetStandards.BS_8666_05, "straight", "00")>
+    <InlineData(DetStandards.BS_8666_05, "L", "11")>
+    <InlineData(DetStandards.BS_8666_05, "U", "21")>
+    <InlineData(DetStandards.BS_8666_05, "stirrup", "51")>
+    Public Sub RebarShapesGiveTheCutLengthAndShapeCodeOfTheStandard(ByVal inStd As DetStandards, ByVal inShape As String, ByVal inCode As String)
+        StartApp("SAFE")
+        cAppDet.DetActivation.DetStandards = inStd
+        If inStd = DetStandards.BS_8666_05 Then cApp.DesignCodeRC = New cDsnCodeConcRC_BS_97(40, 60, 40) Else cApp.DesignCodeRC = New cDsnCodeConcRC_ACI_05(4, 60, 40)
+        Dim tBar As New sRebarShape("#6", 0.75)
+        Select Case inShape
+            Case "straight" : tBar.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Cut, 120)
+            Case "L" : tBar.MakeStraight(RebarEndCodes.Bend90, RebarEndCodes.Cut, 120)
+            Case "U" : tBar.MakeStraight(RebarEndCodes.Bend90, RebarEndCodes.Bend90, 120)
+            Case "stirrup" : tBar.MakeTieRect45End(9, 21)
+        End Select
+        Dim tDeveloped As Double = tBar.Pline.ComputeLength()
+        Dim tSched As New sRebarSchedule(0)
+        tSched.AssignBarMark(tBar, 1)
+        Dim tDims() As Double = tSched.Items(1).BarShape.GetCodeBasedDims(inStd)
+        Dim tRow As sTextTable = tSched.RebarScheduleView("Schedule").Tables.Tables(1)
+
+        Assert.Equal(inCode, tRow.Text(2, 5).Text)
+        Dim tCut As Double = tSched.Items(1).BarShape.CutLength
+        Assert.Equal(cApp.WorkUnits.ConvertUnitAndFormatBarLengthForBOQ(tCut), tRow.Text(2, 4).Text)
+        Assert.True(Math.Abs(tCut - tDeveloped) <= 2 * 0.75, String.Format("cut {0}, developed {1}", tCut, tDeveloped))
+        Dim tB As New sBounds3D(0)
+        tBar.Pline.UpdateBounds3D(tB, CoordinateTypes.Model)
+        If inStd = DetStandards.BS_8666_05 And (inShape = "L" Or inShape = "U") Then
+            ' The legs (A, and C for the U) and the length (B) as BS 8666 measures them: from the
+            ' outside of the bar.
+            Assert.Equal(tB.MaxY - tB.MinY + 0.75 / 2, tDims(1), 3)
+            Assert.Equal(120, tDims(2), 6)
+            If inShape = "U" Then Assert.Equal(tDims(1), tDims(3), 6)
+        End If
+    End Sub
+
+    <Fact>
+    Public Sub BeamScheduleAndBillOfQuantitiesTotalTheBars()
+        Dim tDet As cDetailedModel = DetailExample("SAFE")
+        Dim tBeams As cDetailedSubModel = tDet(DetModelTypes.BeamsRC)
+
+        ' Every bar of the master beams, times the beams it stands for, is in the schedule; a run of
+        ' stirrups counts its length over its spacing, rounded once per run.
+        Dim tCount As Integer = 0
+        For i As Integer = 0 To tBeams.DetObjects.Count - 1
+            Dim b As cDetObjBeamRC = tBeams.DetObjects.Item(i)
+            If Not (b.IsMaster And b.IsRebarGenerated) Then Continue For
+            Dim tOf As Integer = b.SDBeamObject.SimilarList.Split(","c).Length
+            Dim tWeb As sRebarExtents = b.GetWebRebarExtents
+            Dim tStirrups As Integer = Enumerable.Range(1, tWeb.Count).Sum(Function(k) CInt(tOf * CType(tWeb(k), sRebarExtentStirrup).CLine.Length / CType(tWeb(k), sRebarExtentStirrup).Spacing))
+            tCount += tOf * (BarsOf(b.GetTopAstProf).Count + BarsOf(b.GetBotAstProf).Count) + tStirrups
+        Next
+        Dim tSched As sRebarSchedule = tBeams.GetRebarSchedule
+        Assert.Equal(tCount, tSched.Items.Skip(1).Sum(Function(s) s.Numbers))
+
+        ' The bill of quantities: per bar size the number, length and weight (bar area times 490
+        ' pcf) of the scheduled bars, and their totals.
+        Dim tBOQ As sTextTable = tSched.GenerateRebarBOQ("BOQ").Tables.Tables(1)
+        Dim tSizes As String() = tSched.Items.Skip(1).Select(Function(s) s.BarShape.Desig).Distinct().ToArray()
+        Dim tRows As Integer = tBOQ.Text.GetUpperBound(0)
+        Assert.Equal(tSizes.Length + 2, tRows)
+        Dim tWt As Double = 0
+        For r As Integer = 2 To tRows - 1
+            Dim tSize As String = tBOQ.Text(r, 2).Text
+            Dim tItems = tSched.Items.Skip(1).Where(Function(s) s.BarShape.Desig = tSize).ToList()
+            Assert.Equal(tItems.Sum(Function(s) s.Numbers).ToString, tBOQ.Text(r, 3).Text)
+            Dim tLen As Double = tItems.Sum(Function(s) s.Numbers * s.BarShape.CutLength)
+            Assert.Equal(cApp.WorkUnits.ConvertUnitAndFormatBarLengthForBOQ(tLen), tBOQ.Text(r, 4).Text)
+            tWt += tLen * cApp.RebarSet.Area(tSize) * 490 / 1728
+        Next
+        Assert.Equal(tCount.ToString, tBOQ.Text(tRows, 3).Text)
+        ' Weights are in the model's weight unit (lb here) before they are shown.
+        Assert.Equal(cApp.WorkUnits.ConvertUnitAndFormatNumber(tWt, DataTypes.BOQWeight), tBOQ.Text(tRows, 6).Text)
+        Assert.True(tWt > 1000)
+    End Sub
+
+#End Region
+
+End Class
