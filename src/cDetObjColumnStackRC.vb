@@ -37,6 +37,7 @@ Partial Public Class cDetObjColumnStackRC
             mySDObj = value
             ' mySDObj must be set first, because GetMatProps and DefineDefaultViews both read it.
             myMatProps = mySDObj.GetMatProps
+            myDetPref = cAppDet.PrefMain.Memb.ColumnRC
             Call DefineDefaultViews()
             IsDetailed = True
         End Set
@@ -774,7 +775,6 @@ Partial Public Class cDetObjColumnStackRC
 #Region " Generate Rebar and Rebar Schedule "
     Public Overrides Function GenerateRebars() As FunctionResponse
         cAppDet.CurrentDetObj = Me
-        myDetPref = cAppDet.PrefMain.Memb.ColumnRC
         Dim i As Integer
         Dim StoryCount As Integer
         Dim StoryIDAt As Integer

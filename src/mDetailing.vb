@@ -70,6 +70,7 @@ Module mDetailing
         cAppDet.DetActivation.InitialzePreferences()
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
         cAppDet.PrefMain.Drg.Symbols = New sDrawingSymbols(0)
+        cAppDet.DrgScales.ScalesID = cAppDet.PrefMain.Drg.Setup.DrgScalesID
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
         cApp.CurrentTextSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicTextH
         cApp.CurrentArrowSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicSymbH
