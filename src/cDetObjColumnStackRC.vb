@@ -775,6 +775,7 @@ Partial Public Class cDetObjColumnStackRC
 #Region " Generate Rebar and Rebar Schedule "
     Public Overrides Function GenerateRebars() As FunctionResponse
         cAppDet.CurrentDetObj = Me
+        myDetPref = cAppDet.PrefMain.Memb.ColumnRC
         Dim i As Integer
         Dim StoryCount As Integer
         Dim StoryIDAt As Integer
