@@ -28,6 +28,7 @@ Public Class cGrEntLine : Inherits cGraphicEntity
         End Get
         Set(ByVal value As sLine2D)
             myPointPattern.AssignLine(value)
+            If myLines.Count = 0 Then myLines.Add(value)
             myLines.Lines(1) = value
         End Set
     End Property

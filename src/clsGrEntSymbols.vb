@@ -147,6 +147,23 @@ Public Class cGRSymSectionLine
                 End If
         End Select
     End Function
+    ''' <summary>
+    ''' A line sized along X has its one handle at its middle, where OnMouseMove puts it; the line
+    ''' itself is drawn as the base line, whose end handles it does not have.
+    ''' </summary>
+    Public Overrides Function Draw2D(ByVal inPaper As Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+        If mySizing <> SizingDirectionTypes.AlongX Then Return MyBase.Draw2D(inPaper, inViewer)
+        Dim tSizeable As Boolean = Sizeable
+        Sizeable = False
+        MyBase.Draw2D(inPaper, inViewer)
+        Sizeable = tSizeable
+        If Selected And Sizeable Then
+            SizingHandles(0).SetPosition(myLin.GetMidPoint.X, myLin.GetMidPoint.Y)
+            SizingHandles.SetVisible(True)
+            SizingHandles.Draw2D(inPaper, inViewer)
+        End If
+        Return True
+    End Function
     Private myOffsetX As Double = 0  'The offsets for the associated text of a tagged symbol
     Private myOffsetY As Double = 0
     Public Property OffsetX() As Double

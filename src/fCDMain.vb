@@ -230,22 +230,23 @@ Public Class fCDMain
     End Sub
 
     ''' <summary>
-    ''' Lays the chosen kinds of view of the chosen sub models out on new drawings.
+    ''' Lays the chosen kinds of view of the chosen sub models out on new drawings. The selection
+    ''' dialog's lists are 1-based, slot 0 unused, both ways.
     ''' </summary>
     Private Sub miAddViews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAddViews.Click
         Dim tSubs() As cDetailedSubModel = cAppDet.DetModel.GetSubModels()
-        Dim tCaps(tSubs.GetUpperBound(0)) As String
+        Dim tCaps(tSubs.GetUpperBound(0) + 1) As String
         For i As Integer = 0 To tSubs.GetUpperBound(0)
-            tCaps(i) = tSubs(i).Caption
+            tCaps(i + 1) = tSubs(i).Caption
         Next
         Dim tDlg As New fCDGenListSelectionDouble
-        tDlg.SetDataLists(tCaps, [Enum].GetNames(GetType(MemberDetViewTypes)))
+        tDlg.SetDataLists(tCaps, New String() {""}.Concat([Enum].GetNames(GetType(MemberDetViewTypes))).ToArray())
         tDlg.ShowDialog(Me)
         If tDlg.UserResponse <> UserResponseTypes.OK Then Return
         Dim tViews As New cGrViews2D
-        For Each tCap As String In tDlg.GetSelectedList1()
-            For Each tType As String In tDlg.GetSelectedList2()
-                Dim tGVs As cGrViews2D = tSubs(Array.IndexOf(tCaps, tCap)).GetViews(DetMaterialTypes.RC, _
+        For Each tCap As String In tDlg.GetSelectedList1().Skip(1)
+            For Each tType As String In tDlg.GetSelectedList2().Skip(1)
+                Dim tGVs As cGrViews2D = tSubs(Array.IndexOf(tCaps, tCap) - 1).GetViews(DetMaterialTypes.RC, _
                     CType([Enum].Parse(GetType(MemberDetViewTypes), tType), MemberDetViewTypes))
                 For i As Integer = 0 To tGVs.Count - 1
                     tViews.Add(tGVs(i), "")
@@ -309,19 +310,22 @@ Public Class fCDMain
         tDlg.ShowDialog(Me)
     End Sub
 
-    ''' <summary>Opens the chosen general or member preference as a form built from its XML.</summary>
+    ''' <summary>
+    ''' Opens the chosen general preference as a form built from its XML. Member preferences build
+    ''' no form of their own (their pages show in fCDPrefGenObject).
+    ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
         Dim tPrefs As New List(Of cDetPreferance)
-        For Each tSet As cDetailingPrefSet In New cDetailingPrefSet() {cAppDet.PrefSets.Gen, cAppDet.PrefSets.Memb}
+        For Each tSet As cDetailingPrefSet In New cDetailingPrefSet() {cAppDet.PrefSets.Gen}
             For i As Integer = 0 To tSet.Preferences.Count - 1
                 tPrefs.Add(tSet.Preferences(i))
             Next
         Next
         Dim tList As New fCDGenListSelection
-        tList.SetDataList(tPrefs.Select(Function(p) p.Caption).ToArray())
+        tList.SetDataList(New String() {""}.Concat(tPrefs.Select(Function(p) p.Caption)).ToArray())
         tList.ShowDialog(Me)
         If tList.UserResponse <> UserResponseTypes.OK Then Return
-        For Each tCap As String In tList.GetSelectedList()
+        For Each tCap As String In tList.GetSelectedList().Skip(1)
             Dim tDlg As New frmRCDGeneralXMLBasedForm
             tDlg.DetPrefernce = tPrefs.First(Function(p) p.Caption = tCap)
             tDlg.ShowDialog(Me)

@@ -49,6 +49,7 @@ Module mDetailing
         cApp.LocalLanguage = LocalLanguages.English
         cApp.UserInterfaceLevel = UserInterfaceLevels.Advance
         cApp.UserInterfaceStyle = UserInterfaceStyle.XP
+        cApp.TextSizes = New Double() {0, 6, 8, 9, 10, 12, 14, 15, 18, 20, 24}
         cApp.ActivityLog = New cActivityLog
         cApp.UndoList = New cOperations
         cApp.PrintDocDrg = New Printing.PrintDocument
@@ -66,6 +67,7 @@ Module mDetailing
         cAppDet.DrgSizes = New sDODrawingSizesList(0)
         cAppDet.DrgScales = New sDODrawingScalesList(0)
         cAppDet.DetRunOptions = New sDetailRunOptions(0)
+        cAppDet.PrefMain.Drg.ViewPlaceOpts = New sDOViewPlaceOpts(0)
         cAppDet.PrefSets = New cDetailingPrefSets
         cAppDet.DetActivation.InitialzePreferences()
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)

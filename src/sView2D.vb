@@ -70,14 +70,17 @@ Partial Public Structure sView2D
 
 
     ''' <summary>
-    ''' An empty view named inIDName, drawn with all its objects at scale 1, with its entity list
-    ''' set up.
+    ''' An empty view named inIDName, drawn with all its objects at scale 1 and the sheet setup's
+    ''' basic text, symbol and line sizes, with its entity list set up.
     ''' </summary>
     Public Sub New(ByVal inIDName As String)
         IDName = inIDName
         XMLTag = "View2D"
         ScaleX = 1
         ScaleY = 1
+        BasicTextH = cAppDet.PrefMain.Drg.Setup.BasicTextH
+        BasicSymbH = cAppDet.PrefMain.Drg.Setup.BasicSymbH
+        BasicLineTh = cAppDet.PrefMain.Drg.Setup.BasicLineTh
         DrawObjectMode = GraphicObjectsDrawModes.AllObjects
         Caption.Visible = True
         Points = New sPoints2D(0)
