@@ -6,7 +6,7 @@
 ''' </summary>
 Public Class CycleTests
 
-    Private Shared ReadOnly mySheets As String() = {"Cover Sheet", "General Notes", "Slab Framing Plan", _
+    Private Shared ReadOnly mySheets As String() = {"Cover Sheet", "General Notes - 1", "General Notes - 2", "Slab Framing Plan", _
         "Beam Framing Plans", "Slab Rebar Plan - Top Bars", "Slab Rebar Plan - Bottom Bars", "Slab Sections", "Beam Rebar"}
 
     Private Shared Function Detail(ByRef outModel As String) As cDetailerMain
@@ -46,8 +46,8 @@ Public Class CycleTests
         Next
         ' One cut each way across the slab ("Sections in each direction" is 1), and a line for
         ' each of the three beams on the beam framing plan.
-        Assert.Equal(2, cAppDet.Drawings(6).GrViews.Count)
-        Assert.Equal(3, cAppDet.Drawings(3).GrViews(0).View2D.Lines.Count)
+        Assert.Equal(2, cAppDet.Drawings(7).GrViews.Count)
+        Assert.Equal(3, cAppDet.Drawings(4).GrViews(0).View2D.Lines.Count)
     End Sub
 
     <Fact>
