@@ -506,7 +506,7 @@ Partial Public Structure sEDWallPanel 'RC Wall Panel (Pier, Sprandel, Beams)
       Next i
 
       'Assign the detail quads
-      barDia = Math.Max(inSect.TotAstRShearH, 0.03)
+      barDia = Math.Max(inSect.TotAstRShearH, 0.003)
 
       outHQs = outPolys.GetNetStripMesh()
       iMax = outHQs.Count()

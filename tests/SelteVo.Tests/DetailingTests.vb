@@ -371,7 +371,8 @@ Public Class DetailingTests
 
         ' The panel's elevation: vertical bars of the section's side bar (#5), as many on a face as
         ' carry the steel ratio asked (at least 0.003) over the panel's length and thickness, spread
-        ' over its length; and the horizontal bars.
+        ' over its length; and the horizontal #4 bars at the spacing that carries that ratio (at
+        ' least 0.003) on each face.
         Dim tBV As cDetBaseView = Enumerable.Range(0, tWall.BaseViews.Count).Select(Function(i) tWall.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Elevation)
         Dim tV As sView2D = tWall.GetNewViewCopy(tBV.IDName, "P").View2D
         Dim tVer As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.EndsWith("-#5"))
@@ -381,7 +382,8 @@ Public Class DetailingTests
         Dim tXs() As Double = tVer.Lines.PLines.Skip(1).Select(Function(p) p.Points(1).X * tBV.ScaleX).OrderBy(Function(v) v).ToArray()
         Assert.True(tXs.Last - tXs.First >= 240 - 2 * 2 - 0.01 And tXs.Last - tXs.First <= 240)
         Assert.All(tVer.Lines.PLines.Skip(1), Sub(p) Assert.Equal(144, Math.Abs(p.Points(p.Points.Count).Y - p.Points(1).Y) * tBV.ScaleY, 3))
-        Assert.Contains(tV.RebarCalls.Items.Skip(1), Function(c) c.CallOut.TextPt.Text.StartsWith("#4") And c.Lines.Count > 0)
+        Dim tHor As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.StartsWith("#4 @ ") And c.Lines.Count > 0)
+        Assert.Equal(cApp.RebarSet.Area("#4") / (0.003 * 12 / 2), Val(tHor.CallOut.TextPt.Text.Substring(5)), 0)
     End Sub
 
     ''' <summary>
