@@ -2,15 +2,10 @@ Option Compare Text
 Option Explicit On
 
 ''' <summary>
-''' Section properties of a cross section: area, centroid and second moments about the centroid.
+''' Section properties of a cross section (only the type is used).
 ''' </summary>
 Public Structure sXSProperties
   Public Area As Double
-  Public Cx As Double
-  Public Cy As Double
-  Public Ixx As Double
-  Public Iyy As Double
-  Public Ixy As Double
 End Structure
 
 ''' <summary>
@@ -24,12 +19,10 @@ Public Structure sXSParameter
 End Structure
 
 ''' <summary>
-''' What a point of a cross section holds: a bar (designation, diameter, area) or a cable.
+''' What a point of a cross section holds: a bar or a cable (only the type is used).
 ''' </summary>
 Public Structure sXSPointProperties
   Public Desig As String
-  Public Dia As Double
-  Public Area As Double
 End Structure
 
 Public Class cXSection

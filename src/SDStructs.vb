@@ -659,14 +659,10 @@ Public Structure sSDAstPeaks
     End Function
 End Structure
 ''' <summary>
-''' Required top and bottom steel at one point of a slab or strip, at distance Dist.
+''' Required top and bottom steel at one point of a slab or strip (only the type is used).
 ''' </summary>
 Public Structure sSDAstPointTB
-    Public X As Double
-    Public Y As Double
     Public Dist As Double
-    Public Top As sSDAstPoint
-    Public Bot As sSDAstPoint
 End Structure
 Public Structure sSDAstPointsTB
     Public Items() As sSDAstPointTB

@@ -133,12 +133,10 @@ Public Structure sEDPointRebar
     End Sub
 End Structure
 ''' <summary>
-''' A row of bars of one designation along a line of a cross section.
+''' A row of bars of one designation along a line of a cross section (only the type is used).
 ''' </summary>
 Public Structure sEDLineRebar
     Public Desig As String
-    Public CLine As sLine2D
-    Public NBars As Integer
 End Structure
 Public Structure sEDPointRebars
     Public Rebars() As sEDPointRebar
