@@ -13,7 +13,6 @@ Public Class cReportPage
     Protected mySize As sRectangle2D
     Protected myMargins As sMargins2D
 
-    Private myStyle As StdReportPageStyles
     Private myGrViews As cGrViews2D
     Private myTables As cGrEntTables
     ''' <summary>
@@ -44,7 +43,6 @@ Public Class cReportPage
         Me.New()
         mySize = New sRectangle2D(0, 0, inW, inH)
         myMargins = inMargins
-        myStyle = inStyle
         Select Case inStyle
             Case StdReportPageStyles.SingleView
                 Dim tArea As sRectangle2D = mySize

@@ -45,45 +45,6 @@ Public Class cSizingHandle
         End Set
     End Property
 
-    Public ReadOnly Property X() As Double
-        Get
-            Return myX0
-        End Get
-    End Property
-
-    Public ReadOnly Property Y() As Double
-        Get
-            Return myY0
-        End Get
-    End Property
-
-    Public Property Size() As Double
-        Get
-            Return mySize
-        End Get
-        Set(ByVal Value As Double)
-            mySize = Value
-        End Set
-    End Property
-
-    Public Property Shape() As BasicShapeTypes
-        Get
-            Return myShape
-        End Get
-        Set(ByVal Value As BasicShapeTypes)
-            myShape = Value
-        End Set
-    End Property
-
-    Public Property Direction() As SizingDirectionTypes
-        Get
-            Return myDirection
-        End Get
-        Set(ByVal Value As SizingDirectionTypes)
-            myDirection = Value
-        End Set
-    End Property
-
     Public Property Selected() As Boolean
         Get
             Return mySelected

@@ -26,16 +26,6 @@ Public Class cTransformHistory
         End Set
     End Property
 
-    Public Function Count() As Integer
-        Return mySteps.Count
-    End Function
-
-    Default Public ReadOnly Property Item(ByVal Index As Integer) As sTransformStep
-        Get
-            Return mySteps(Index)
-        End Get
-    End Property
-
     Public Sub AddStep(ByVal inOperation As String, ByVal inCoordSys As String, _
                        ByVal inV1 As Double, ByVal inV2 As Double, ByVal inV3 As Double)
         Dim tStep As sTransformStep
@@ -45,10 +35,6 @@ Public Class cTransformHistory
         tStep.V2 = inV2
         tStep.V3 = inV3
         mySteps.Add(tStep)
-    End Sub
-
-    Public Sub Clear()
-        mySteps.Clear()
     End Sub
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean

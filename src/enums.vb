@@ -1331,14 +1331,6 @@ Public Enum RebarPlacementCodes
     TI2 = 8
 End Enum
 
-Public Enum RebarSetTypes
-    None = 0
-End Enum
-
-Public Enum RebarSetTypesCSI
-    None = 0
-End Enum
-
 Public Enum RebarSetTypesZENLELIX
     Canadian = 0
     SI = 1

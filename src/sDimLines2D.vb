@@ -8,16 +8,12 @@ Public Structure sDimLines2D
     Implements iGraphicEntities2D
 
     Public DimLines() As sDimLine2D
-    Public IDName As String
-    Public Tag As String
-    Public XMLTag As String
 
     ''' <summary>
     ''' inCount default dimension lines in slots 1 to inCount.
     ''' </summary>
     Public Sub New(ByVal inCount As Integer)
         ReDim DimLines(inCount)
-        XMLTag = "DimLines2D"
     End Sub
 
     Public ReadOnly Property Items() As sDimLine2D()

@@ -10,12 +10,6 @@ Public Structure sPointPatternPolyline
     Public DiaScale As Double
     Public Alive As Boolean
 
-    Public Sub New(ByVal inPattern As sPointPattern)
-        Pattern = inPattern
-        DiaScale = 1
-        Alive = inPattern.Alive
-    End Sub
-
     Public Sub AssignLine(ByVal inLine As sLine2D)
         Line = inLine
     End Sub

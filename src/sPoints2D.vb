@@ -7,10 +7,8 @@ Option Compare Text
 Public Structure sPoints2D
     Implements iGraphicEntities2D, IComparable
 
-    Public IDName As String
     Public Points() As sPoint2D
     Public XMLTag As String
-    Public Tag As String
 
     Public Sub New(ByVal inCount As Integer)
         ReDim Points(inCount)

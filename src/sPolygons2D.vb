@@ -1639,20 +1639,9 @@ Public Structure sPolygons2D
     Public Function Count1() As Integer Implements iGraphicEntities2D.Count
         Return Count()
     End Function
-    Private Function iGraphicEntities2D_Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
+    Public Function Item(ByVal Index As Integer) As iGraphicEntity2D Implements iGraphicEntities2D.Item
         Return Me(Index)
     End Function
-    ''' <summary>
-    ''' The polygon at Index, as the default property Polygon.
-    ''' </summary>
-    Public Property Item(ByVal Index As Integer) As sPolygon2D
-        Get
-            Return Polygon(Index)
-        End Get
-        Set(ByVal Value As sPolygon2D)
-            Polygon(Index) = Value
-        End Set
-    End Property
     Public Sub ScaleToFitInRectangle(ByVal inRect As sRectangle2D, ByVal inKeepAspect As Boolean) Implements iGraphicEntities2D.ScaleToFitInRectangle
     End Sub
     Public Sub SetItemDrawProperties(ByVal Index As Integer, ByVal inProps As sDrawProperties) Implements iGraphicEntities2D.SetItemDrawProperties
