@@ -1210,7 +1210,7 @@ L0:
                         myModel.SelectAtPoint(X0, Y0)
                         ' Shift-click adds the objects under the cursor to the current selection.
                         ' A Shift-click on empty space clears it.
-                        If myKeyDown And myKeyEventArgs.Shift Then
+                        If myKeyDown AndAlso myKeyEventArgs.Shift Then
                            If myModel.NewSelection.Count > 0 Then
                               myModel.SelectAtPoint(X0, Y0)
                               myModel.AddNewSelectionToSelection()

@@ -37,6 +37,7 @@ Public Class fCDSectionLineProps
             lblU3.Visible = False
             lblY2.Visible = False
             txtY2.Visible = False
+            txtY2.CausesValidation = False
             lblBox4.Visible = False
             lblU4.Visible = False
             Me.grpCord.Height = 57
