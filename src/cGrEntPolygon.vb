@@ -61,7 +61,6 @@ Public Class cGrEntPolygon
             .WriteNodeStart(XMLTag, inTabs)
             .WriteValueLine("Caption", Caption, inTabs + 1)
             If DisplayTag <> "" Then .WriteValueLine("DispTag", DisplayTag, inTabs + 1)
-            Call WriteLocalDataToXML(inFile, inTabs + 1)
             tPg.XMLTag = "Outline"
             tPg.WriteToXML(inFile, inTabs + 1)
             Me.DrawProperties.WriteToXML(inFile, inTabs + 1)
@@ -88,23 +87,9 @@ Public Class cGrEntPolygon
                     Call myPgs.SetDrawProps(myDrawProps)
                 Case inEndTag, "/" & XMLTag
                     Exit Do
-                Case Else
-                    Call ReadLocalDataFromXML(inFile)
             End Select
         Loop
         Return True
     End Function
-
-    ''' <summary>
-    ''' Lines of their own that derived entities write between the caption and the outline.
-    ''' </summary>
-    Protected Overridable Sub WriteLocalDataToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer)
-    End Sub
-
-    ''' <summary>
-    ''' Reads one line written by WriteLocalDataToXML.
-    ''' </summary>
-    Protected Overridable Sub ReadLocalDataFromXML(ByRef inFile As cXMLFile)
-    End Sub
 
 End Class
