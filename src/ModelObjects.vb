@@ -31,6 +31,13 @@ Public Structure sMatPropRC
         RebarSuffix = ""
         MatStdName = ""
     End Sub
+    ''' <summary>
+    ''' Covers are multiplied by inL and strengths by inS (see sSDModel.Scale).
+    ''' </summary>
+    Public Sub Scale(ByVal inL As Double, ByVal inS As Double)
+        CoverT *= inL : CoverB *= inL : CoverS *= inL
+        ConcFc *= inS : RebarFy *= inS : RebarFys *= inS
+    End Sub
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Do Until inFile.EOF
             inFile.ReadNextLine()

@@ -46,6 +46,15 @@ Public Class cDetModelSAFE
             End Select
         Loop
         myXmlReader.CloseFile()
+        ' The model file is in the activation's data base units; the detailer works in kip-inch.
+        ' Computing the factors assigns unit names, so the present ones are kept.
+        Dim tLenName As String = cApp.WorkUnits.LengthName
+        Dim tForceName As String = cApp.WorkUnits.ForceName
+        cApp.WorkUnits.ComputeUnitConversionFactorsAToB(cAppDet.DetActivation.DataBaseUnits, eDataBaseUnits.Eng_Kip_in, cAppDet.PrefMain.Units)
+        cApp.WorkUnits.LengthName = tLenName
+        cApp.WorkUnits.ForceName = tForceName
+        mySDModel.Scale(cAppDet.PrefMain.Units.UnitConvertors.FromAToB)
+        FactorLength = cAppDet.PrefMain.Units.UnitConvertors.FromAToB.Length
         tCurrentActivity.ChangeStatus(FunctionResponse.OK)
         ' The reading activity is made current so the object counts below are logged under it. The
         ' stored activity is restored before the additional objects are generated.

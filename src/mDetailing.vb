@@ -55,13 +55,18 @@ Module mDetailing
         cApp.PrintDocDrg = New Printing.PrintDocument
         cApp.PrintDocView = New Printing.PrintDocument
         cApp.ErrorMessages.OpenFromXML(cAppDet.GetPathPrefixMessageFile() & "ErrorMessages.CSFD")
+        ' The activation's present units pick the US or metric defaults; the model itself is
+        ' detailed in kip-inch units (GenerateMainModelFromFile brings it there).
+        Dim tUnits As String = "Metric"
+        If cAppDet.DetActivation.PresentUnits <= eDataBaseUnits.Eng_Kip_ft Then tUnits = "US"
         cApp.WorkUnits = New cWorkUnitsZENLELIX
-        If cAppDet.DetActivation.DataBaseUnits <= eDataBaseUnits.Eng_Kip_ft Then
+        cApp.WorkUnits.AssignUnitCodes(cAppDet.PrefMain.Units.ModelItemUnits, eDataBaseUnits.Eng_Kip_in)
+        If tUnits = "US" Then
             cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.US)
         Else
             cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.Metric)
+            cApp.WorkUnits.PresentUnits = cAppDet.DetActivation.PresentUnits
         End If
-        cApp.WorkUnits.AssignUnitCodes(cAppDet.PrefMain.Units.ModelItemUnits, cAppDet.DetActivation.DataBaseUnits)
         cApp.RebarSet = New cRebarSetZENLELIX
         cApp.RebarSet.InitializeFromFile(cApp.ResurcePath & "General\RebarSets.ssf", cAppDet.DetActivation.RebarSet)
         cAppDet.DrgSizes = New sDODrawingSizesList(0)
@@ -73,7 +78,11 @@ Module mDetailing
         cAppDet.PrefMain.Drg.Setup = New sDODrawingSetup(0)
         cAppDet.PrefMain.Drg.Symbols = New sDrawingSymbols(0)
         cAppDet.DrgScales.ScalesID = cAppDet.PrefMain.Drg.Setup.DrgScalesID
+        ' SetDetStandardDefaults covers ACI_315_05 and BS_8666_05 (units, rebar marks, sheet and
+        ' scale lists, member preferences in those units); the other standards get the units alone.
+        cAppDet.SetDetUnitsDefaults(tUnits)
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
+        cAppDet.SetDetStandardDefaults(cAppDet.DetActivation.DetStandards, tUnits, True)
         cApp.CurrentTextSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicTextH
         cApp.CurrentArrowSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicSymbH
         cApp.CurrentLineThicknessInInch = cAppDet.PrefMain.Drg.Setup.BasicLineTh

@@ -240,6 +240,13 @@ Public Structure sSDBeamXS
         Return aPlanBnds.Width
     End Function
 
+    ''' <summary>
+    ''' Multiplies every dimension by inL (see sSDModel.Scale).
+    ''' </summary>
+    Public Sub Scale(ByVal inL As Double)
+        BotB *= inL : BotT *= inL : Depth *= inL : Depth2 *= inL : TopB *= inL : TopT *= inL : myWebT *= inL
+    End Sub
+
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         While inFile.EOF() = False
             inFile.ReadNextLine()

@@ -135,6 +135,63 @@ Partial Public Structure sSDModel
     End Function
 
     ''' <summary>
+    ''' Brings a model read in other units to the kip-inch units the detailer works in (those of
+    ''' the rebar sets, the preferences after ConvertToModelUnits, the tolerances and the design
+    ''' codes). inFact holds the factors from the model's units, e.g. 1 / 25.4 for lengths in mm
+    ''' and about 0.145 for stresses in N/mm^2. What a model file holds is scaled: grids, slabs,
+    ''' openings, waffles, beams with their design points, columns and walls.
+    ''' </summary>
+    Public Sub Scale(ByVal inFact As sDOUnitFactors)
+        Dim i, j As Integer
+        Dim tL As Double = inFact.Length
+        GridSystems.Scale(tL, tL)
+        For i = 1 To GridSystems.Count
+            For j = 1 To GridSystems.GridSys(i).GridLines.Count
+                With GridSystems.GridSys(i).GridLines.GridLines(j)
+                    .Cord *= tL : .BubbleSize *= tL : .StartPt.Scale(tL, tL) : .EndPt.Scale(tL, tL)
+                End With
+            Next
+        Next
+        For i = 1 To Slabs.Count
+            With Slabs.Items(i)
+                .MidPlane.Scale(tL, tL) : .Thickness *= tL : .OffsetZ *= tL : .MatProps.Scale(tL, inFact.Stress)
+            End With
+        Next
+        For i = 1 To Openings.Count
+            Openings.Items(i).MidPlane.Scale(tL, tL) : Openings.Items(i).Thickness *= tL
+        Next
+        For i = 1 To Waffles.Count
+            With Waffles.Items(i)
+                .MidPlane.Scale(tL, tL) : .Depth *= tL : .TopSlab *= tL : .RibTopB *= tL : .RibBotB *= tL
+                .RibSpacing1 *= tL : .RibSpacing2 *= tL : .OffsetZ *= tL : .MatProps.Scale(tL, inFact.Stress)
+            End With
+        Next
+        For i = 1 To Beams.Count
+            With Beams.Items(i)
+                .CLine.Scale(tL, tL) : .OffsetZ *= tL : .OffsetI *= tL : .OffsetJ *= tL : .Offset2 *= tL : .Offset3 *= tL
+                .XSection.Scale(tL) : .MatProps.Scale(tL, inFact.Stress)
+                For j = 1 To .DesignPts.Count
+                    With .DesignPts.Items(j)
+                        .X *= tL : .Y *= tL : .Dist *= tL
+                        .AstB *= inFact.AreaSteel : .AstT *= inFact.AreaSteel : .AstAL *= inFact.AreaSteel
+                        .AstV *= inFact.AstPerL : .AstVT *= inFact.AstPerL
+                    End With
+                Next
+            End With
+        Next
+        For i = 1 To Columns.Count
+            With Columns.Items(i)
+                .Center.Scale(tL, tL) : .Height *= tL : .Offset2 *= tL : .Offset3 *= tL : .XSection.Scale(tL)
+            End With
+        Next
+        For i = 1 To Walls.Count
+            With Walls.Items(i)
+                .CLine.Scale(tL, tL) : .Height *= tL : .Thickness *= tL : .ZOffset *= tL
+            End With
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Get the number of slabs of specified type from this SAFE model.
     ''' </summary>
     ''' <param name="inSlabType">The type of slabs</param>
