@@ -111,7 +111,10 @@ Public Class cDetailer
     ''' </summary>
     Public Function RunDetailingFromFile() As FunctionResponse
         Dim tResp As FunctionResponse
+        Dim tFile As String = cAppDet.DetActivation.GetFileNameModel
 
+        ' A model file that is not there ends the run with its name (the start reports it).
+        If Not IO.File.Exists(tFile) Then Throw New IO.FileNotFoundException("The model file " & tFile & " was not found.", tFile)
         tResp = GenerateDetailingModel()
         If tResp <> FunctionResponse.OK Then Return tResp
 
