@@ -242,6 +242,11 @@ Public Structure sDetPrefMember
     Public Sub New(ByVal inDef As Double)
 
     End Sub
+    ''' <summary>
+    ''' The slab, RC beam, footing, mat, RC column and wall preferences are converted; steel members
+    ''' hold no lengths. Columns and walls are converted too, since with metric units their splice
+    ''' and kicker lengths are read in mm.
+    ''' </summary>
     Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
         Me.Slab.ConvertToModelUnits()
         Me.BeamRC.ConvertToModelUnits()
@@ -703,6 +708,8 @@ Public Structure sDetTolerences
     Public Sub UpdateFromDetPrefSets() Implements iDetPrefStructure.UpdateFromDetPrefSets
     End Sub
     Public Sub ConvertToModelUnits() Implements iDetPrefStructure.ConvertToModelUnits
+        ' Nothing to convert: the tolerances are set in inches, the units the model is detailed in
+        ' whatever the activation's units (cDetModelSAFE.GenerateMainModelFromFile scales a model).
     End Sub
     Public Sub InitializeForStandards(ByVal inStandards As DetStandards) Implements iDetPrefStructure.InitializeForStandards
         Gen.PointMerge = 0.01
