@@ -18,4 +18,29 @@ Public Class StartTests
         Assert.True(cAppDet.Drawings.Count > 0)
     End Sub
 
+    ' The metric example (an N-mm model to BS 8110-97) is detailed in the detailer's kip-inch units
+    ' and shown in metric: its 40 mm beam cover and 30 N/mm^2 concrete read back as such, and its
+    ' stirrups come from the standard's T bars.
+    <Fact>
+    Public Sub MetricActivationIsDetailedAndShownInMetric()
+        StartApp("safe-metric")
+        cAppDet.Detailer = New cDetailerSAFE
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Dim tBeam As cDetObjBeamRC = cAppDet.DetModel(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Assert.Equal("40", cApp.WorkUnits.ConvertUnitAndFormatNumber(tBeam.GetMatProps().CoverT, DataTypes.XSSize).Trim)
+        Assert.Equal("30.00", cApp.WorkUnits.ConvertUnitAndFormatNumber(tBeam.GetMatProps().ConcFc, DataTypes.Stress))
+        Assert.StartsWith("T", CType(tBeam.GetWebRebarExtents()(1), sRebarExtentStirrup).BarDesig)
+        Assert.Equal("mm", cAppDet.PrefMain.Drg.Setup.DrgSizeUnits)
+    End Sub
+
+    ' A model file that is not there stops the run with its name, before any detailing.
+    <Fact>
+    Public Sub MissingModelFileStopsTheRunWithItsName()
+        StartApp("SAFE")
+        cAppDet.DetActivation.GetFileNameModel = RepoPath("examples/safe/none.xml")
+        cAppDet.Detailer = New cDetailerSAFE
+        Dim tEx As FileNotFoundException = Assert.Throws(Of FileNotFoundException)(Function() cAppDet.Detailer.RunDetailingFromFile())
+        Assert.Equal(cAppDet.DetActivation.GetFileNameModel, tEx.FileName)
+    End Sub
+
 End Class
