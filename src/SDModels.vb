@@ -808,7 +808,9 @@ Public Structure sSDXSBarSlots
         For k As Integer = 1 To inNBars
             Dim tAlong As Integer = (k - 1) Mod myNRow
             Dim tLayer As Integer = (k - 1) \ myNRow
-            Slots.Points(k) = New sPoint2D(If(myNRow = 1, 0, -inW / 2 + tAlong * inW / (myNRow - 1)), tLayer * inMinSp)
+            Dim tX As Double = 0
+            If myNRow > 1 Then tX = -inW / 2 + tAlong * inW / (myNRow - 1)
+            Slots.Points(k) = New sPoint2D(tX, tLayer * inMinSp)
             Slots.Points(k).W = tLayer + 1
         Next k
     End Sub

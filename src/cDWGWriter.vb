@@ -371,8 +371,12 @@ Public Class cDWGWriter
             ' The object-side ends lie tOff along the left normal of Pt1 to Pt2.
             Dim tNx As Double = -(tLine.Pt2.Y - tLine.Pt1.Y) / tLen * tOff
             Dim tNy As Double = (tLine.Pt2.X - tLine.Pt1.X) / tLen * tOff
-            WriteLine2D(New sLine2D(tLine.Pt1.X + tNx, tLine.Pt1.Y + tNy, tLine.Pt1.X, tLine.Pt1.Y) With {.DrawProps = inObj.DrawProps})
-            WriteLine2D(New sLine2D(tLine.Pt2.X + tNx, tLine.Pt2.Y + tNy, tLine.Pt2.X, tLine.Pt2.Y) With {.DrawProps = inObj.DrawProps})
+            Dim tExt As New sLine2D(tLine.Pt1.X + tNx, tLine.Pt1.Y + tNy, tLine.Pt1.X, tLine.Pt1.Y)
+            tExt.DrawProps = inObj.DrawProps
+            WriteLine2D(tExt)
+            tExt = New sLine2D(tLine.Pt2.X + tNx, tLine.Pt2.Y + tNy, tLine.Pt2.X, tLine.Pt2.Y)
+            tExt.DrawProps = inObj.DrawProps
+            WriteLine2D(tExt)
         End If
         WriteLine2D(tLine)
         If inObj.Caption <> "" Then

@@ -21,7 +21,9 @@ Partial Public Class cDetObjBeamHRS
         ' The dimension and the size text sit 6 and 12 below the beam, as the section view does.
         Dim inDimY As Double = inBounds.MinY - 6
         Dim inDimText As String = cApp.WorkUnits.ConvertUnitAndFormatNumber(inLength, DataTypes.Length)
-        inView2D.DimLines.Add(New sDimLine2D(inDimText, 0, inDimY, inLength, inDimY) With {.DispTag = RCDetViewItems.BeamDim.ToString})
+        Dim inDim As New sDimLine2D(inDimText, 0, inDimY, inLength, inDimY)
+        inDim.DispTag = RCDetViewItems.BeamDim.ToString
+        inView2D.DimLines.Add(inDim)
 
         Dim inCuts As New sAnnotations2D(0)
         For i As Integer = 0 To myBaseViews.Count - 1
@@ -30,7 +32,9 @@ Partial Public Class cDetObjBeamHRS
                     Dim inX As Double = .ViewLine.Pt1.X
                     Dim inCutLine As New sLine2D(inX, inBounds.MinY - 3, inX, inBounds.MaxY + 3)
                     Dim inMark As String = cAppDet.PrefMain.Memb.BeamHRS.DefScales.GetSectionName(CType(.IDTag, Integer))
-                    inCuts.Add(New sSectionCut2D(inMark, DetModelTypes.BeamsHRS, .IDName, inCutLine) With {.DisplayTag = RCDetViewItems.SectionMarkBeam.ToString})
+                    Dim inCut As New sSectionCut2D(inMark, DetModelTypes.BeamsHRS, .IDName, inCutLine)
+                    inCut.DisplayTag = RCDetViewItems.SectionMarkBeam.ToString
+                    inCuts.Add(inCut)
                 End If
             End With
         Next

@@ -1,4 +1,6 @@
 Option Compare Text
+Option Explicit On
+Option Strict On
 
 Partial Public Class cDetSubModelColumnsHRS
 
@@ -10,14 +12,17 @@ Partial Public Class cDetSubModelColumnsHRS
     Private Function GenerateElevationTable(ByVal inView As cDetBaseView) As FunctionResponse
         Dim mStorys As sEDStorys = cAppDet.DetModel.Storys
         Dim nStorys As Integer = mStorys.Count
-        Dim stacks As New List(Of cDetObjColumnStackHRS)
+        Dim stacks(-1) As cDetObjColumnStackHRS
         For j As Integer = 0 To myObjs.Count - 1
             Dim tmpColumn As cDetObjColumnStackHRS = DirectCast(myObjs.Item(j), cDetObjColumnStackHRS)
-            If tmpColumn.IsMaster Then stacks.Add(tmpColumn)
+            If tmpColumn.IsMaster Then
+                ReDim Preserve stacks(stacks.Length)
+                stacks(stacks.Length - 1) = tmpColumn
+            End If
         Next
-        Dim nCols As Integer = stacks.Count + 1
+        Dim nCols As Integer = stacks.Length + 1
         Dim nRows As Integer = nStorys + 1
-        Dim w As Double = 1.0 + 1.25 * stacks.Count
+        Dim w As Double = 1.0 + 1.25 * stacks.Length
         Dim h As Double = 0.5 + 0.3 * nStorys
 
         Dim gt As New cGrEntTable(0, 0, w, h, nRows, nCols, True, True, True, "1111", False)
@@ -27,7 +32,7 @@ Partial Public Class cDetSubModelColumnsHRS
         gt.DefineColumn(1, 1.0, "Story", HorAlignTypes.Left)
         Dim texts(nCols - 1) As String
         texts(0) = "Story"
-        For c As Integer = 1 To stacks.Count
+        For c As Integer = 1 To stacks.Length
             gt.DefineColumn(c + 1, 1.25, stacks(c - 1).Caption, HorAlignTypes.Mid)
             texts(c) = stacks(c - 1).Caption
         Next
@@ -35,7 +40,7 @@ Partial Public Class cDetSubModelColumnsHRS
         For i As Integer = 1 To nStorys
             texts = New String(nCols - 1) {}
             texts(0) = mStorys.Item(i).IDName
-            For c As Integer = 1 To stacks.Count
+            For c As Integer = 1 To stacks.Length
                 Dim tmpSDColumn As sEDColumnStackHRS = stacks(c - 1).SDColumnObject
                 texts(c) = ""
                 For k As Integer = 1 To tmpSDColumn.Columns.Count

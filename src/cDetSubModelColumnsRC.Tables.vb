@@ -1,4 +1,6 @@
 Option Compare Text
+Option Explicit On
+Option Strict On
 
 Partial Public Class cDetSubModelColumnsRC
 
@@ -12,14 +14,17 @@ Partial Public Class cDetSubModelColumnsRC
     Private Function GenerateColumnSectionTable(ByVal inView As cDetBaseView) As FunctionResponse
         Dim mStorys As sEDStorys = cAppDet.DetModel.Storys
         Dim nStorys As Integer = mStorys.Count
-        Dim stacks As New List(Of cDetObjColumnStackRC)
+        Dim stacks(-1) As cDetObjColumnStackRC
         For j As Integer = 0 To myObjs.Count - 1
             Dim tmpColumn As cDetObjColumnStackRC = DirectCast(myObjs.Item(j), cDetObjColumnStackRC)
-            If tmpColumn.IsMaster Then stacks.Add(tmpColumn)
+            If tmpColumn.IsMaster Then
+                ReDim Preserve stacks(stacks.Length)
+                stacks(stacks.Length - 1) = tmpColumn
+            End If
         Next
-        Dim nCols As Integer = stacks.Count + 1
+        Dim nCols As Integer = stacks.Length + 1
         Dim nRows As Integer = nStorys + 1
-        Dim w As Double = 1.0 + 1.5 * stacks.Count
+        Dim w As Double = 1.0 + 1.5 * stacks.Length
         Dim h As Double = 0.5 + 1.5 * nStorys
         Dim mar As New sMargins2D(0.05, 0.05, 0.05, 0.05, False)
 
@@ -30,7 +35,7 @@ Partial Public Class cDetSubModelColumnsRC
         gt.DefineColumn(1, 1.0, "Story", HorAlignTypes.Left)
         Dim heads(nCols - 1) As String
         heads(0) = "Story"
-        For c As Integer = 1 To stacks.Count
+        For c As Integer = 1 To stacks.Length
             gt.DefineColumn(c + 1, 1.5, stacks(c - 1).Caption, HorAlignTypes.Mid)
             heads(c) = stacks(c - 1).Caption
         Next
@@ -38,7 +43,7 @@ Partial Public Class cDetSubModelColumnsRC
         For i As Integer = 1 To nStorys
             gt.DefineRow(i + 1, 1.5, VerAlignTypes.Mid, mStorys.Item(i).IDName)
         Next
-        For c As Integer = 1 To stacks.Count
+        For c As Integer = 1 To stacks.Length
             Dim sectViews As sViews2D = stacks(c - 1).GenerateSectionViewsForTable()
             For k As Integer = 1 To sectViews.Count
                 Dim storyIDs() As String = CStr(sectViews.Items(k).Tag).Split(",".ToCharArray)

@@ -71,6 +71,7 @@ Public Class cPaperGrid
         Dim tN As Integer
         Dim tStep As Double
         Dim tMajor As Boolean
+        Dim tProps As sDrawProperties
 
         If myDivX <= 0 Or myDivY <= 0 Then Return False
 
@@ -81,7 +82,8 @@ Public Class cPaperGrid
         If inViewer.ProjectedToDeviceW(tStep) >= 4 Then
             For k As Long = CLng(Math.Ceiling(myX1 / tStep)) To CLng(Math.Floor(myX2 / tStep))
                 tMajor = (tStep > myDivX) OrElse (k Mod tN = 0)
-                inViewer.DrawLine(inPaper, If(tMajor, myMajorProps, myMinorProps), k * tStep, myY1, k * tStep, myY2)
+                If tMajor Then tProps = myMajorProps Else tProps = myMinorProps
+                inViewer.DrawLine(inPaper, tProps, k * tStep, myY1, k * tStep, myY2)
             Next
         End If
 
@@ -92,7 +94,8 @@ Public Class cPaperGrid
         If inViewer.ProjectedToDeviceH(tStep) >= 4 Then
             For k As Long = CLng(Math.Ceiling(myY1 / tStep)) To CLng(Math.Floor(myY2 / tStep))
                 tMajor = (tStep > myDivY) OrElse (k Mod tN = 0)
-                inViewer.DrawLine(inPaper, If(tMajor, myMajorProps, myMinorProps), myX1, k * tStep, myX2, k * tStep)
+                If tMajor Then tProps = myMajorProps Else tProps = myMinorProps
+                inViewer.DrawLine(inPaper, tProps, myX1, k * tStep, myX2, k * tStep)
             Next
         End If
 

@@ -148,13 +148,14 @@ End Class
 ''' The sizing handles of one graphic object, indexed from 0 in the order they were added.
 ''' </summary>
 Public Class cSizingHandles
-    Private myHandles As New List(Of cSizingHandle)
+    Private myHandles(-1) As cSizingHandle
 
     Public Function AddNew(ByVal inX As Double, ByVal inY As Double, ByVal inSize As Double, _
                            Optional ByVal inShape As BasicShapeTypes = BasicShapeTypes.Rectangle, _
                            Optional ByVal inDirection As SizingDirectionTypes = SizingDirectionTypes.All) As cSizingHandle
         Dim tH As New cSizingHandle(inX, inY, inSize, inShape, inDirection)
-        myHandles.Add(tH)
+        ReDim Preserve myHandles(myHandles.Length)
+        myHandles(myHandles.Length - 1) = tH
         Return tH
     End Function
 
@@ -171,11 +172,11 @@ Public Class cSizingHandles
     End Property
 
     Public Function Count() As Integer
-        Return myHandles.Count
+        Return myHandles.Length
     End Function
 
     Public Sub Clear()
-        myHandles.Clear()
+        ReDim myHandles(-1)
     End Sub
 
     Public Sub SetVisible(ByVal inVisible As Boolean)
@@ -199,7 +200,7 @@ Public Class cSizingHandles
     ''' Index of the first selected handle, or -1 when none is selected.
     ''' </summary>
     Public Function SelectedIndex() As Integer
-        For i As Integer = 0 To myHandles.Count - 1
+        For i As Integer = 0 To myHandles.Length - 1
             If myHandles(i).Selected Then Return i
         Next
         Return -1

@@ -14,7 +14,7 @@ Public Class cTransformHistory
         Dim V3 As Double
     End Structure
 
-    Private mySteps As New List(Of sTransformStep)
+    Private mySteps(0) As sTransformStep
     Private myXMLTag As String = "TransformHistory"
 
     Public Property XMLTag() As String
@@ -34,15 +34,16 @@ Public Class cTransformHistory
         tStep.V1 = inV1
         tStep.V2 = inV2
         tStep.V3 = inV3
-        mySteps.Add(tStep)
+        ReDim Preserve mySteps(mySteps.GetUpperBound(0) + 1)
+        mySteps(mySteps.GetUpperBound(0)) = tStep
     End Sub
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         With inFile
             .WriteNodeStart(myXMLTag, inTabs)
-            For Each tStep As sTransformStep In mySteps
-                .WriteAttributeLine("Step", inTabs + 1, "Op", tStep.Operation, "Sys", tStep.CoordSys, _
-                                    "V1", cApp.DblToStr(tStep.V1), "V2", cApp.DblToStr(tStep.V2), "V3", cApp.DblToStr(tStep.V3))
+            For i As Integer = 1 To mySteps.GetUpperBound(0)
+                .WriteAttributeLine("Step", inTabs + 1, "Op", mySteps(i).Operation, "Sys", mySteps(i).CoordSys, _
+                                    "V1", cApp.DblToStr(mySteps(i).V1), "V2", cApp.DblToStr(mySteps(i).V2), "V3", cApp.DblToStr(mySteps(i).V3))
             Next
             .WriteNodeEnd(myXMLTag, inTabs)
         End With
@@ -51,7 +52,7 @@ Public Class cTransformHistory
 
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim tAttrs() As String
-        mySteps.Clear()
+        ReDim mySteps(0)
         Do While Not inFile.EOF
             inFile.ReadNextLine()
             Select Case inFile.TagText

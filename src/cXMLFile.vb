@@ -328,20 +328,24 @@ Public Class cXMLFile
     ''' Takes name="value" pairs apart.
     ''' </summary>
     Private Sub ParseAttributes(ByVal inText As String)
-        Dim tNames As New List(Of String)
-        Dim tVals As New List(Of String)
+        Dim tNames(-1) As String
+        Dim tVals(-1) As String
+        Dim tN As Integer = 0
         Dim i As Integer = 0
         Do
             Dim tEq As Integer = inText.IndexOf("=""", i)
             If tEq < 0 Then Exit Do
             Dim tEnd As Integer = inText.IndexOf(""""c, tEq + 2)
             If tEnd < 0 Then Exit Do
-            tNames.Add(Unescape(inText.Substring(i, tEq - i).Trim))
-            tVals.Add(Unescape(inText.Substring(tEq + 2, tEnd - tEq - 2)))
+            ReDim Preserve tNames(tN)
+            ReDim Preserve tVals(tN)
+            tNames(tN) = Unescape(inText.Substring(i, tEq - i).Trim)
+            tVals(tN) = Unescape(inText.Substring(tEq + 2, tEnd - tEq - 2))
+            tN += 1
             i = tEnd + 1
         Loop
-        myAttrNames = tNames.ToArray
-        myAttrVals = tVals.ToArray
+        myAttrNames = tNames
+        myAttrVals = tVals
     End Sub
 
     Private Function SplitValue(ByVal inSep As String) As String()

@@ -412,8 +412,12 @@ Module mVectors
 
         ' A line of no length meets the other only where it lies on it.
         If sqrLen0 = 0 Or sqrLen1 = 0 Then
-            Dim tPt As sPoint2D = If(sqrLen0 = 0, inLine1.Pt1, inLine2.Pt1)
-            Dim tOther As sLine2D = If(sqrLen0 = 0, inLine2, inLine1)
+            Dim tPt As sPoint2D = inLine2.Pt1
+            Dim tOther As sLine2D = inLine1
+            If sqrLen0 = 0 Then
+                tPt = inLine1.Pt1
+                tOther = inLine2
+            End If
             If tPt.CheckOnPoint(tOther.Pt1) OrElse tPt.CheckOnPoint(tOther.Pt2) OrElse _
                PointDistFromLineSegment2D(tPt, tOther.Pt1, tOther.Pt2) <= tol Then
                 ReDim outPts(1)

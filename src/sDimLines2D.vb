@@ -83,18 +83,20 @@ Public Structure sDimLines2D
     ''' Drops dimension lines whose ends repeat an earlier one's.
     ''' </summary>
     Public Function RemoveDuplicates() As FunctionResponse Implements iGraphicEntities2D.RemoveDuplicates
-        Dim tKeep As New List(Of sDimLine2D)
+        Dim tKeep(Count()) As sDimLine2D
+        Dim tN As Integer = 0
         For i As Integer = 1 To Count()
             Dim tDup As Boolean = False
-            For Each tK As sDimLine2D In tKeep
-                If tK.CompareTo(DimLines(i)) = 0 Then tDup = True : Exit For
+            For k As Integer = 1 To tN
+                If tKeep(k).CompareTo(DimLines(i)) = 0 Then tDup = True : Exit For
             Next
-            If Not tDup Then tKeep.Add(DimLines(i))
+            If Not tDup Then
+                tN += 1
+                tKeep(tN) = DimLines(i)
+            End If
         Next
-        ReDim DimLines(tKeep.Count)
-        For i As Integer = 1 To tKeep.Count
-            DimLines(i) = tKeep(i - 1)
-        Next
+        ReDim Preserve tKeep(tN)
+        DimLines = tKeep
         Return FunctionResponse.OK
     End Function
 

@@ -289,11 +289,13 @@ Public Structure sGMArea
         Dim n As Integer = Points.Count
         GetLines = New sGMLines(0)
         If n < 2 Then Exit Function
-        Dim nLins As Integer = If(n = 2, 1, n)
+        Dim nLins As Integer = n
+        If n = 2 Then nLins = 1
         If n > 2 AndAlso Points(1).CheckOnPoint(Points(n), cApp.Tol.PointMerge) Then nLins = n - 1
         GetLines = New sGMLines(nLins)
         For i As Integer = 1 To nLins
-            Dim j As Integer = If(i = n, 1, i + 1)
+            Dim j As Integer = i + 1
+            If i = n Then j = 1
             GetLines.Lines(i) = New sGMLine(Points(i), Points(j), DispTag)
             GetLines.Lines(i).DrawProps = DrawProps
         Next

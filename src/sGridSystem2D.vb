@@ -568,17 +568,26 @@ Partial Public Structure sGridSystem2D
     End Sub
 
     ''' <summary>
-    ''' The sorted distinct Cord values of the grid lines of one direction.
+    ''' The sorted distinct Cord values of the grid lines of one direction, in slots 1..n.
     ''' </summary>
-    Private Function GetCords(ByVal inDir As GridLineDirections) As List(Of Double)
-        Dim oCords As New List(Of Double)
+    Private Function GetCords(ByVal inDir As GridLineDirections) As Double()
+        Dim oCords(0) As Double
+        Dim lN As Integer = 0
         For lCount As Integer = 1 To myGLs.Count
             If myGLs(lCount).Direction = inDir Then
                 Dim dCord As Double = myGLs(lCount).Cord
-                If Not oCords.Exists(Function(c As Double) Math.Abs(c - dCord) <= cApp.Tol.PointMerge) Then oCords.Add(dCord)
+                Dim bFound As Boolean = False
+                For k As Integer = 1 To lN
+                    If Math.Abs(oCords(k) - dCord) <= cApp.Tol.PointMerge Then bFound = True
+                Next k
+                If Not bFound Then
+                    lN += 1
+                    ReDim Preserve oCords(lN)
+                    oCords(lN) = dCord
+                End If
             End If
         Next lCount
-        oCords.Sort()
+        Array.Sort(oCords, 1, lN)
         Return oCords
     End Function
 
@@ -588,13 +597,13 @@ Partial Public Structure sGridSystem2D
     ''' spacings are dimensioned half way into that room, and AddDimMargin doubles the room.
     ''' </summary>
     Private Sub GenerateLinesForOrthoSystem(ByVal inBufDist As Double)
-        Dim oXs As List(Of Double) = GetCords(GridLineDirections.X)
-        Dim oYs As List(Of Double) = GetCords(GridLineDirections.Y)
+        Dim oXs() As Double = GetCords(GridLineDirections.X)
+        Dim oYs() As Double = GetCords(GridLineDirections.Y)
         Dim dBuf As Double = inBufDist
         If AddDimMargin Then dBuf *= 2
         Dim dMinX, dMaxX, dMinY, dMaxY As Double
-        If oXs.Count > 0 Then dMinX = oXs(0) : dMaxX = oXs(oXs.Count - 1)
-        If oYs.Count > 0 Then dMinY = oYs(0) : dMaxY = oYs(oYs.Count - 1)
+        If oXs.GetUpperBound(0) > 0 Then dMinX = oXs(1) : dMaxX = oXs(oXs.GetUpperBound(0))
+        If oYs.GetUpperBound(0) > 0 Then dMinY = oYs(1) : dMaxY = oYs(oYs.GetUpperBound(0))
 
         For lCount As Integer = 1 To myGLs.Count
             Dim dCord As Double = myGLs(lCount).Cord
@@ -609,12 +618,12 @@ Partial Public Structure sGridSystem2D
         myDLs = New sDimLines2D(0)
         If AddDimesions Then
             Dim oP1, oP2 As sPoint2D
-            For k As Integer = 0 To oXs.Count - 2
+            For k As Integer = 1 To oXs.GetUpperBound(0) - 1
                 oP1 = ToGlobal(oXs(k), dMinY - dBuf / 2)
                 oP2 = ToGlobal(oXs(k + 1), dMinY - dBuf / 2)
                 myDLs.Add(GetDimensionLine(oP1.X, oP1.Y, oP2.X, oP2.Y))
             Next k
-            For k As Integer = 0 To oYs.Count - 2
+            For k As Integer = 1 To oYs.GetUpperBound(0) - 1
                 oP1 = ToGlobal(dMinX - dBuf / 2, oYs(k))
                 oP2 = ToGlobal(dMinX - dBuf / 2, oYs(k + 1))
                 myDLs.Add(GetDimensionLine(oP1.X, oP1.Y, oP2.X, oP2.Y))
@@ -629,13 +638,13 @@ Partial Public Structure sGridSystem2D
     ''' curve segment.
     ''' </summary>
     Private Sub GenerateLinesForCylidrical()
-        Dim oAngs As List(Of Double) = GetCords(GridLineDirections.X)
-        Dim oRads As List(Of Double) = GetCords(GridLineDirections.Y)
+        Dim oAngs() As Double = GetCords(GridLineDirections.X)
+        Dim oRads() As Double = GetCords(GridLineDirections.Y)
         Dim dR1, dR2 As Double
-        If oRads.Count > 0 Then dR1 = oRads(0) : dR2 = oRads(oRads.Count - 1)
+        If oRads.GetUpperBound(0) > 0 Then dR1 = oRads(1) : dR2 = oRads(oRads.GetUpperBound(0))
         Dim dA1 As Double = 0
         Dim dA2 As Double = 359
-        If oAngs.Count > 1 Then dA1 = oAngs(0) : dA2 = oAngs(oAngs.Count - 1)
+        If oAngs.GetUpperBound(0) > 1 Then dA1 = oAngs(1) : dA2 = oAngs(oAngs.GetUpperBound(0))
 
         For lCount As Integer = 1 To myGLs.Count
             Dim dCord As Double = myGLs(lCount).Cord

@@ -949,29 +949,41 @@ Public Structure sLine2D
     ''' over) and returns the pieces from Pt1 to Pt2 in slots 1..n, each a copy of this line.
     ''' </summary>
     Public Function DivideByPointsOnLine(ByVal inPts() As sPoint2D) As sLine2D()
-        Dim aDists As New List(Of Double)
+        Dim aDists(0) As Double
+        Dim aN As Integer = 0
         Dim aLen As Double = Length()
         If inPts IsNot Nothing Then
             For i As Integer = 1 To inPts.GetUpperBound(0)
                 If IsPointOnLine(inPts(i), cApp.Tol.PointMerge) Then
                     Dim aD As Double = Pt1.DistanceFromPoint(inPts(i))
-                    If aD > cApp.Tol.PointMerge And aD < aLen - cApp.Tol.PointMerge Then aDists.Add(aD)
+                    If aD > cApp.Tol.PointMerge And aD < aLen - cApp.Tol.PointMerge Then
+                        aN += 1
+                        ReDim Preserve aDists(aN)
+                        aDists(aN) = aD
+                    End If
                 End If
             Next
         End If
-        aDists.Sort()
-        Dim aCuts As New List(Of Double)
-        aCuts.Add(0)
-        For Each aD As Double In aDists
-            If aD - aCuts(aCuts.Count - 1) > cApp.Tol.PointMerge Then aCuts.Add(aD)
+        Array.Sort(aDists, 1, aN)
+        ' The cuts from 0 (slot 0) to the length (slot aC), points within tolerance merged.
+        Dim aCuts(0) As Double
+        Dim aC As Integer = 0
+        For i As Integer = 1 To aN
+            If aDists(i) - aCuts(aC) > cApp.Tol.PointMerge Then
+                aC += 1
+                ReDim Preserve aCuts(aC)
+                aCuts(aC) = aDists(i)
+            End If
         Next
-        aCuts.Add(aLen)
+        aC += 1
+        ReDim Preserve aCuts(aC)
+        aCuts(aC) = aLen
 
-        Dim aLines(aCuts.Count - 1) As sLine2D
-        For i As Integer = 1 To aCuts.Count - 1
+        Dim aLines(aC) As sLine2D
+        For i As Integer = 1 To aC
             aLines(i) = Me.Duplicate
             If i > 1 Then aLines(i).Pt1 = GetPointAtDistanceFromP1(aCuts(i - 1))
-            If i < aCuts.Count - 1 Then aLines(i).Pt2 = GetPointAtDistanceFromP1(aCuts(i))
+            If i < aC Then aLines(i).Pt2 = GetPointAtDistanceFromP1(aCuts(i))
         Next
         Return aLines
     End Function

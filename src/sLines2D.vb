@@ -1388,16 +1388,21 @@ ExitFunction:
         Next
     End Sub
 
-    Private Shared Function GridOrdinates(ByVal inLen As Double, ByVal inStep As Double) As List(Of Double)
-        Dim aOrds As New List(Of Double)
-        aOrds.Add(0)
+    Private Shared Function GridOrdinates(ByVal inLen As Double, ByVal inStep As Double) As Double()
+        Dim aOrds(0) As Double
         If inStep > 0 Then
             Dim aN As Integer = CInt(Math.Floor(inLen / inStep + 0.000001))
             For I As Integer = 1 To aN
-                If I * inStep < inLen - cApp.Tol.PointMerge Then aOrds.Add(I * inStep)
+                If I * inStep < inLen - cApp.Tol.PointMerge Then
+                    ReDim Preserve aOrds(aOrds.Length)
+                    aOrds(aOrds.Length - 1) = I * inStep
+                End If
             Next
         End If
-        If inLen > cApp.Tol.PointMerge Then aOrds.Add(inLen)
+        If inLen > cApp.Tol.PointMerge Then
+            ReDim Preserve aOrds(aOrds.Length)
+            aOrds(aOrds.Length - 1) = inLen
+        End If
         Return aOrds
     End Function
 

@@ -207,19 +207,27 @@ Public Structure sPoints2D
                 Case Else : tKeys(i - 1) = Points(i).X
             End Select
         Next
-        Dim tOrder(tCount - 1) As Integer
-        For i As Integer = 0 To tCount - 1
-            tOrder(i) = i
+        ' A stable insertion sort: a point moves down only past strictly greater (or, Descending,
+        ' smaller) keys, so ties keep their original order.
+        For i As Integer = 1 To tCount - 1
+            Dim tKey As Double = tKeys(i)
+            Dim tPt As sPoint2D = tPts(i)
+            Dim j As Integer = i - 1
+            Do While j >= 0
+                If Descending Then
+                    If tKeys(j) >= tKey Then Exit Do
+                Else
+                    If tKeys(j) <= tKey Then Exit Do
+                End If
+                tKeys(j + 1) = tKeys(j)
+                tPts(j + 1) = tPts(j)
+                j -= 1
+            Loop
+            tKeys(j + 1) = tKey
+            tPts(j + 1) = tPt
         Next
-        ' A stable order: ties fall back to the original position.
-        Array.Sort(tOrder, Function(a As Integer, b As Integer)
-                               Dim c As Integer = tKeys(a).CompareTo(tKeys(b))
-                               If Descending Then c = -c
-                               If c = 0 Then c = a.CompareTo(b)
-                               Return c
-                           End Function)
         For i As Integer = 0 To tCount - 1
-            Points(i + 1) = tPts(tOrder(i))
+            Points(i + 1) = tPts(i)
         Next
     End Sub
 

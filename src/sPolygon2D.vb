@@ -164,7 +164,8 @@ Public Structure sPolygon2D
         If n < 3 Then Return 0
         Dim tSum As Double = 0
         For i As Integer = 1 To n
-            Dim j As Integer = If(i = n, 1, i + 1)
+            Dim j As Integer = i + 1
+            If i = n Then j = 1
             tSum += tPts(i).X * tPts(j).Y - tPts(j).X * tPts(i).Y
         Next
         Return tSum / 2
@@ -181,7 +182,8 @@ Public Structure sPolygon2D
         Dim tX, tY As Double
         If Math.Abs(tA) > 1.0E-12 Then
             For i As Integer = 1 To n
-                Dim j As Integer = If(i = n, 1, i + 1)
+                Dim j As Integer = i + 1
+                If i = n Then j = 1
                 Dim tC As Double = tPts(i).X * tPts(j).Y - tPts(j).X * tPts(i).Y
                 tX += (tPts(i).X + tPts(j).X) * tC
                 tY += (tPts(i).Y + tPts(j).Y) * tC
@@ -205,7 +207,8 @@ Public Structure sPolygon2D
         If n < 3 Then Return False
         Dim tIn As Boolean = False
         For i As Integer = 1 To n
-            Dim j As Integer = If(i = n, 1, i + 1)
+            Dim j As Integer = i + 1
+            If i = n Then j = 1
             Dim a As sPoint2D = tPts(i)
             Dim b As sPoint2D = tPts(j)
             If inPt.CheckOnPoint(a) Then Return True
@@ -320,28 +323,24 @@ Public Structure sPolygon2D
         Dim tPts() As sPoint2D = RingPoints()
         Dim n As Integer = tPts.GetUpperBound(0)
         If n < 4 Then Exit Sub
-        Dim tList As New List(Of sPoint2D)
-        For i As Integer = 1 To n
-            tList.Add(tPts(i))
-        Next
         Dim tChanged As Boolean = True
-        Do While tChanged And tList.Count > 3
+        Do While tChanged And n > 3
             tChanged = False
-            For i As Integer = 0 To tList.Count - 1
-                Dim tPrev As sPoint2D = tList((i + tList.Count - 1) Mod tList.Count)
-                Dim tNext As sPoint2D = tList((i + 1) Mod tList.Count)
-                If tList(i).CheckOnPoint(tNext) OrElse sPolyLine2D.IsStraightThrough(tPrev, tList(i), tNext) Then
-                    tList.RemoveAt(i)
+            For i As Integer = 1 To n
+                Dim tPrev As sPoint2D = tPts((i + n - 2) Mod n + 1)
+                Dim tNext As sPoint2D = tPts(i Mod n + 1)
+                If tPts(i).CheckOnPoint(tNext) OrElse sPolyLine2D.IsStraightThrough(tPrev, tPts(i), tNext) Then
+                    For k As Integer = i To n - 1
+                        tPts(k) = tPts(k + 1)
+                    Next
+                    n -= 1
+                    ReDim Preserve tPts(n)
                     tChanged = True
                     Exit For
                 End If
             Next
         Loop
-        Dim tOut(tList.Count) As sPoint2D
-        For i As Integer = 1 To tList.Count
-            tOut(i) = tList(i - 1)
-        Next
-        Points.Points = tOut
+        Points.Points = tPts
         If tWasClosed Then ClosePolygon()
     End Sub
 
@@ -367,10 +366,12 @@ Public Structure sPolygon2D
         Dim tPts() As sPoint2D = RingPoints()
         Dim n As Integer = tPts.GetUpperBound(0)
         If n < 2 Then Return New sLines2D(0)
-        Dim tCount As Integer = If(n = 2, 1, n)
+        Dim tCount As Integer = n
+        If n = 2 Then tCount = 1
         Dim tLins As New sLines2D(tCount)
         For i As Integer = 1 To tCount
-            Dim j As Integer = If(i = n, 1, i + 1)
+            Dim j As Integer = i + 1
+            If i = n Then j = 1
             Dim tLin As New sLine2D(tPts(i), tPts(j))
             tLin.DrawProps = DrawProps
             tLin.DisplayTag = DispTag
@@ -389,24 +390,23 @@ Public Structure sPolygon2D
         Dim tOut As New sLines2D(0)
         Dim tLen As Double = inLine.Length
         If tLen <= 0 Then Return tOut
-        Dim tCuts As New List(Of Double)
-        tCuts.Add(0)
-        tCuts.Add(1)
+        Dim tCuts() As Double = {0, 1}
         Dim tEdges As sLines2D = GetLines()
         For i As Integer = 1 To tEdges.Count
             Dim tPts(0) As sPoint2D
             Select Case mVectors.SegmentIntersection2D(inLine, tEdges(i), tPts)
                 Case LineLineChecks.Intersect, LineLineChecks.SameRay
                     For k As Integer = 1 To tPts.GetUpperBound(0)
-                        tCuts.Add(inLine.Pt1.DistanceFromPoint(tPts(k)) / tLen)
+                        ReDim Preserve tCuts(tCuts.Length)
+                        tCuts(tCuts.Length - 1) = inLine.Pt1.DistanceFromPoint(tPts(k)) / tLen
                     Next
             End Select
         Next
-        tCuts.Sort()
+        Array.Sort(tCuts)
 
         Dim tStart As Double = -1
         Dim tEnd As Double = -1
-        For i As Integer = 0 To tCuts.Count - 2
+        For i As Integer = 0 To tCuts.Length - 2
             Dim t0 As Double = tCuts(i)
             Dim t1 As Double = tCuts(i + 1)
             If (t1 - t0) * tLen <= cApp.Tol.PointMerge Then Continue For
@@ -421,6 +421,15 @@ Public Structure sPolygon2D
         If tStart >= 0 Then tOut.Add(PartOfLine(inLine, tStart, tEnd))
         Return tOut
     End Function
+
+    ''' <summary>
+    ''' Adds inVal at the end of a list held in slots 1..n.
+    ''' </summary>
+    Private Shared Sub AddToList(ByRef inList() As Double, ByVal inVal As Double)
+        Dim tN As Integer = inList.GetUpperBound(0) + 1
+        ReDim Preserve inList(tN)
+        inList(tN) = inVal
+    End Sub
 
     Private Shared Function PartOfLine(ByVal inLine As sLine2D, ByVal inT0 As Double, ByVal inT1 As Double) As sLine2D
         Dim tLin As sLine2D = inLine.Duplicate
@@ -486,42 +495,47 @@ Public Structure sPolygon2D
         tAll.Add(GetLinesInside(inLines))
 
         ' The band levels: corners, line ends, given cuts, and where lines cross each other.
-        Dim tYs As New List(Of Double)
+        Dim tYs(0) As Double
         For i As Integer = 1 To tAll.Count
-            tYs.Add(tAll(i).Pt1.Y)
-            tYs.Add(tAll(i).Pt2.Y)
+            AddToList(tYs, tAll(i).Pt1.Y)
+            AddToList(tYs, tAll(i).Pt2.Y)
         Next
         If inYCuts IsNot Nothing Then
             For i As Integer = 1 To inYCuts.GetUpperBound(0)
-                If inYCuts(i) > tBnd.MinY And inYCuts(i) < tBnd.MaxY Then tYs.Add(inYCuts(i))
+                If inYCuts(i) > tBnd.MinY And inYCuts(i) < tBnd.MaxY Then AddToList(tYs, inYCuts(i))
             Next
         End If
         For i As Integer = 1 To tAll.Count
             For j As Integer = i + 1 To tAll.Count
                 Dim tPts(0) As sPoint2D
-                If mVectors.SegmentIntersection2D(tAll(i), tAll(j), tPts) = LineLineChecks.Intersect Then tYs.Add(tPts(1).Y)
+                If mVectors.SegmentIntersection2D(tAll(i), tAll(j), tPts) = LineLineChecks.Intersect Then AddToList(tYs, tPts(1).Y)
             Next
         Next
-        tYs.Sort()
-        Dim tLevels As New List(Of Double)
-        For Each tY As Double In tYs
-            If tLevels.Count = 0 OrElse tY - tLevels(tLevels.Count - 1) > tTol Then tLevels.Add(tY)
+        Array.Sort(tYs, 1, tYs.GetUpperBound(0))
+        Dim tLevels(0) As Double
+        For i As Integer = 1 To tYs.GetUpperBound(0)
+            If tLevels.GetUpperBound(0) = 0 OrElse tYs(i) - tLevels(tLevels.GetUpperBound(0)) > tTol Then AddToList(tLevels, tYs(i))
         Next
 
-        For b As Integer = 0 To tLevels.Count - 2
+        For b As Integer = 1 To tLevels.GetUpperBound(0) - 1
             Dim y0 As Double = tLevels(b)
             Dim y1 As Double = tLevels(b + 1)
             Dim yMid As Double = (y0 + y1) / 2
             ' The X of every line crossing the band, at the bottom, middle and top.
-            Dim tCross As New List(Of Double())
+            ' Slots 1..tNC, sorted by the middle X (tMids).
+            Dim tCross(tAll.Count)() As Double
+            Dim tMids(tAll.Count) As Double
+            Dim tNC As Integer = 0
             For i As Integer = 1 To tAll.Count
                 Dim tLin As sLine2D = tAll(i)
                 If Math.Abs(tLin.Pt2.Y - tLin.Pt1.Y) <= tTol Then Continue For
                 If tLin.LowerY > y0 + tTol Or tLin.HigherY < y1 - tTol Then Continue For
-                tCross.Add(New Double() {tLin.GetXForY(y0), tLin.GetXForY(yMid), tLin.GetXForY(y1)})
+                tNC += 1
+                tCross(tNC) = New Double() {tLin.GetXForY(y0), tLin.GetXForY(yMid), tLin.GetXForY(y1)}
+                tMids(tNC) = tCross(tNC)(1)
             Next
-            tCross.Sort(Function(a As Double(), c As Double()) a(1).CompareTo(c(1)))
-            For k As Integer = 0 To tCross.Count - 2
+            Array.Sort(tMids, tCross, 1, tNC)
+            For k As Integer = 1 To tNC - 1
                 Dim tL() As Double = tCross(k)
                 Dim tR() As Double = tCross(k + 1)
                 If tR(1) - tL(1) <= tTol Then Continue For

@@ -221,23 +221,26 @@ Public Structure sTextTable
         For p As Integer = 1 To inParts
             Dim tEnd As Integer = Math.Min(tStart + tPer - 1, tNR)
             If tStart > tNR And p > 1 Then Exit For
-            Dim tRowsIn As New List(Of Integer)
+            Dim tRowsIn(tHead + Math.Max(tEnd - tStart + 1, 0)) As Integer
+            Dim tNIn As Integer = 0
             For r As Integer = 1 To tHead
-                tRowsIn.Add(r)
+                tNIn += 1
+                tRowsIn(tNIn) = r
             Next
             For r As Integer = tStart To tEnd
-                tRowsIn.Add(r)
+                tNIn += 1
+                tRowsIn(tNIn) = r
             Next
             Dim tPart As sTextTable = Me
-            ReDim tPart.Rows(tRowsIn.Count)
-            Dim tText(tRowsIn.Count, tNC) As sCellText
+            ReDim tPart.Rows(tNIn)
+            Dim tText(tNIn, tNC) As sCellText
             Dim tH As Double = 0
-            For i As Integer = 1 To tRowsIn.Count
-                tPart.Rows(i) = Rows(tRowsIn(i - 1))
+            For i As Integer = 1 To tNIn
+                tPart.Rows(i) = Rows(tRowsIn(i))
                 tPart.Rows(i).RowID = i
-                tH += Rows(tRowsIn(i - 1)).Height
+                tH += Rows(tRowsIn(i)).Height
                 For c As Integer = 1 To tNC
-                    tText(i, c) = Text(tRowsIn(i - 1), c)
+                    tText(i, c) = Text(tRowsIn(i), c)
                     tText(i, c).RowID = i
                 Next
             Next
@@ -410,8 +413,8 @@ Public Structure sTextTable
     ''' The lines of the table: grid lines first (skipping NoLine rows and columns and spanned
     ''' cells), then the border sides, each with its format.
     ''' </summary>
-    Private Function GetTableLines() As List(Of sLine2D)
-        Dim tLines As New List(Of sLine2D)
+    Private Function GetTableLines() As sLines2D
+        Dim tLines As New sLines2D(0)
         Dim tNR As Integer = NRows(), tNC As Integer = NCols()
         Dim tX1 As Double = ColXCords(1), tX2 As Double = ColXCords(tNC + 1)
         Dim tYTop As Double = RowYCords(1), tYBot As Double = RowYCords(tNR + 1)
@@ -451,27 +454,32 @@ Public Structure sTextTable
 
     ''' <summary>
     ''' The filled areas of the table: the border, then filled rows and columns, each with its fill
-    ''' colour and transparency.
+    ''' colour and transparency as the rectangle's draw properties.
     ''' </summary>
-    Private Function GetFills() As List(Of KeyValuePair(Of sRectangle2D, sDrawProperties))
-        Dim tFills As New List(Of KeyValuePair(Of sRectangle2D, sDrawProperties))
+    Private Function GetFills() As sRectangles2D
+        Dim tFills As New sRectangles2D(0)
+        Dim tRect As sRectangle2D
         Dim tNR As Integer = NRows(), tNC As Integer = NCols()
         If tNR = 0 Or tNC = 0 Then Return tFills
         If BorderFmt.Visible And BorderFmt.Filled Then
-            tFills.Add(New KeyValuePair(Of sRectangle2D, sDrawProperties)(GetCellRectangle(1, tNR, 1, tNC), BorderFmt))
+            tRect = GetCellRectangle(1, tNR, 1, tNC)
+            tRect.DrawProps = BorderFmt
+            tFills.Add(tRect)
         End If
         For r As Integer = 1 To tNR
             If Rows(r).Filled Then
-                Dim tDP As New sDrawProperties(Rows(r).FillColor, 1, Rows(r).FillColor, True, False)
-                tDP.Transparancy = Rows(r).Transparancy
-                tFills.Add(New KeyValuePair(Of sRectangle2D, sDrawProperties)(GetCellRectangle(r, r, 1, tNC), tDP))
+                tRect = GetCellRectangle(r, r, 1, tNC)
+                tRect.DrawProps = New sDrawProperties(Rows(r).FillColor, 1, Rows(r).FillColor, True, False)
+                tRect.DrawProps.Transparancy = Rows(r).Transparancy
+                tFills.Add(tRect)
             End If
         Next
         For c As Integer = 1 To tNC
             If Cols(c).Filled Then
-                Dim tDP As New sDrawProperties(Cols(c).FillColor, 1, Cols(c).FillColor, True, False)
-                tDP.Transparancy = Cols(c).Transparancy
-                tFills.Add(New KeyValuePair(Of sRectangle2D, sDrawProperties)(GetCellRectangle(1, tNR, c, c), tDP))
+                tRect = GetCellRectangle(1, tNR, c, c)
+                tRect.DrawProps = New sDrawProperties(Cols(c).FillColor, 1, Cols(c).FillColor, True, False)
+                tRect.DrawProps.Transparancy = Cols(c).Transparancy
+                tFills.Add(tRect)
             End If
         Next
         Return tFills
@@ -493,13 +501,15 @@ Public Structure sTextTable
         Dim tNR As Integer = NRows(), tNC As Integer = NCols()
         Call ComputeLayout()
         If tNR = 0 Or tNC = 0 Then Return False
-        For Each tF As KeyValuePair(Of sRectangle2D, sDrawProperties) In GetFills()
-            Dim tBrush As Brush = tF.Value.GetBrush
-            inPaper.FillRectangle(tBrush, inViewer.DeviceRectFromRect2D(tF.Key))
+        Dim tFills As sRectangles2D = GetFills()
+        For i As Integer = 1 To tFills.Count
+            Dim tBrush As Brush = tFills.Items(i).DrawProps.GetBrush
+            inPaper.FillRectangle(tBrush, inViewer.DeviceRectFromRect2D(tFills.Items(i)))
             tBrush.Dispose()
         Next
-        For Each tL As sLine2D In GetTableLines()
-            inViewer.DrawLine(inPaper, tL)
+        Dim tLines As sLines2D = GetTableLines()
+        For i As Integer = 1 To tLines.Count
+            inViewer.DrawLine(inPaper, tLines(i))
         Next
         For r As Integer = 1 To tNR
             For c As Integer = 1 To tNC
@@ -529,11 +539,15 @@ Public Structure sTextTable
         Dim tNR As Integer = NRows(), tNC As Integer = NCols()
         Call ComputeLayout()
         If tNR = 0 Or tNC = 0 Then Return FunctionResponse.OK
-        For Each tF As KeyValuePair(Of sRectangle2D, sDrawProperties) In GetFills()
-            inGRF.WriteRectangle(tF.Value, tF.Key.X1, tF.Key.Y1, tF.Key.X1 + tF.Key.Width, tF.Key.Y1 + tF.Key.Height)
+        Dim tFills As sRectangles2D = GetFills()
+        For i As Integer = 1 To tFills.Count
+            With tFills.Items(i)
+                inGRF.WriteRectangle(.DrawProps, .X1, .Y1, .X1 + .Width, .Y1 + .Height)
+            End With
         Next
-        For Each tL As sLine2D In GetTableLines()
-            inGRF.WriteLine2D(tL)
+        Dim tLines As sLines2D = GetTableLines()
+        For i As Integer = 1 To tLines.Count
+            inGRF.WriteLine2D(tLines(i))
         Next
         For r As Integer = 1 To tNR
             For c As Integer = 1 To tNC

@@ -1,7 +1,6 @@
 ' Stands in for AutoCAD's COM automation server ("AutoCAD.Application"), a CAD program that can't be had here.
 ' It has only the members cDWGWriter and fCDFileExportDrawings call. It keeps the layers, line types and
 ' entities it is given and, on SaveAs, writes them to a plain text file, one line each, in place of a DWG.
-Imports System.Collections.Generic
 Imports System.Globalization
 Imports System.Runtime.InteropServices
 
@@ -42,20 +41,26 @@ Namespace AutoCAD
     End Class
 
     Public Class AcadLayers
-        Public ReadOnly Items As New List(Of AcadLayer)
+        Public Items(-1) As AcadLayer
 
         Public Function Add(ByVal inName As String) As AcadLayer
-            Dim tLay As New AcadLayer With {.Name = inName, .Color = 7}
-            Items.Add(tLay)
+            Dim tLay As New AcadLayer
+            tLay.Name = inName
+            tLay.Color = 7
+            ReDim Preserve Items(Items.Length)
+            Items(Items.Length - 1) = tLay
             Return tLay
         End Function
     End Class
 
     Public Class AcadLineTypes
-        Public ReadOnly Names As New List(Of String)
+        Public Names(-1) As String
 
         Public Sub Load(ByVal inName As String, ByVal inFile As String)
-            If Not Names.Contains(inName) Then Names.Add(inName)
+            If Array.IndexOf(Names, inName) < 0 Then
+                ReDim Preserve Names(Names.Length)
+                Names(Names.Length - 1) = inName
+            End If
         End Sub
     End Class
 
@@ -78,9 +83,9 @@ Namespace AutoCAD
         Public ReadOnly TrueColor As New AcadColor
 
         Public Overrides Function ToString() As String
-            Dim tPts As New List(Of String)
-            For Each tVal As Double In Coordinates
-                tPts.Add(tVal.ToString("0.####", CultureInfo.InvariantCulture))
+            Dim tPts(Coordinates.Length - 1) As String
+            For i As Integer = 0 To Coordinates.Length - 1
+                tPts(i) = Coordinates(i).ToString("0.####", CultureInfo.InvariantCulture)
             Next
             Dim tLine As String = Kind & " " & Layer & " " & Linetype & " " & String.Join(",", tPts)
             If Size <> 0 Then tLine &= " size=" & Size.ToString("0.####", CultureInfo.InvariantCulture)
@@ -91,11 +96,16 @@ Namespace AutoCAD
     End Class
 
     Public Class AcadModelSpace
-        Public ReadOnly Items As New List(Of AcadEntity)
+        Public Items(-1) As AcadEntity
 
         Private Function AddEntity(ByVal inKind As String, ByVal inCoords As Double(), Optional ByVal inSize As Double = 0, Optional ByVal inText As String = "") As AcadEntity
-            Dim tEnt As New AcadEntity With {.Kind = inKind, .Coordinates = inCoords, .Size = inSize, .Text = inText}
-            Items.Add(tEnt)
+            Dim tEnt As New AcadEntity
+            tEnt.Kind = inKind
+            tEnt.Coordinates = inCoords
+            tEnt.Size = inSize
+            tEnt.Text = inText
+            ReDim Preserve Items(Items.Length)
+            Items(Items.Length - 1) = tEnt
             Return tEnt
         End Function
 
@@ -104,7 +114,10 @@ Namespace AutoCAD
         End Function
 
         Public Function AddLine(ByVal inPt1 As Double(), ByVal inPt2 As Double()) As AcadEntity
-            Return AddEntity("LINE", inPt1.Concat(inPt2).ToArray())
+            Dim tPts(inPt1.Length + inPt2.Length - 1) As Double
+            inPt1.CopyTo(tPts, 0)
+            inPt2.CopyTo(tPts, inPt1.Length)
+            Return AddEntity("LINE", tPts)
         End Function
 
         Public Function Add3DPoly(ByVal inPts As Double()) As AcadEntity
