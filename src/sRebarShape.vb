@@ -404,6 +404,9 @@ Public Structure sRebarShape
                         Dim L1 As Double = ParamVal(1)
                         dims(1) = L1
                         code = "00"
+                        ' The plain ends (None, Cut, Curtail, Joggle) pair with a hooked end as in
+                        ' GetCodeBasedShapeID: a 180 hook gives "13", a 90 bend "11" (the L-bar: A
+                        ' the leg, B the length). Ends of 45 or 135 get no dims beyond A = L1.
                         Select Case StartCode
                             Case RebarEndCodes.Bend180
                                 Select Case EndCode
