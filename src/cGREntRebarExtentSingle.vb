@@ -52,10 +52,34 @@ Friend Class cGREntRebarExtentSingle
         myLineTag = inLineTag
         myCOTag = inCOTag
         myRefPt = New sPoint2D(inX0, inY0)
-        myOldRefPt = myRefPt
+        ' The bar's own origin; GenerateRebarCall lifts it to the stacked call Y for the editor.
+        myOldRefPt = New sPoint2D(inExt.Origin.Point.X, inExt.Origin.Point.Y)
         myDetObj = inBeam
         GenerateRebarCall()
         InitializeSizingHandles()
+        LocateHandles()
+    End Sub
+
+    ''' <summary>
+    ''' Dragging an end handle moves that end of the bar along X.
+    ''' </summary>
+    Public Overrides Sub OnMouseMove(ByRef inArgs As sMouseMovement, ByVal inDrawMode As GrViewerModes)
+        If SizingHandles.IsAnySelected Then MoveHandleTo(SizingHandles.SelectedIndex, inArgs.SnapX(inArgs.X), 0)
+    End Sub
+
+    ''' <summary>
+    ''' Handle Bar1 sets X1 and Bar2 sets X2 (X in viewer units), and the bar goes back to the beam.
+    ''' </summary>
+    Public Overrides Sub MoveHandleTo(ByVal inIndex As Integer, ByVal X As Double, ByVal Y As Double)
+        If inIndex = SizingHandleIDs.Bar1 Then
+            myExt.SetDistancesX1X2(X * myScaleFact, myExt.X2)
+        Else
+            myExt.SetDistancesX1X2(myExt.X1, X * myScaleFact)
+        End If
+        GenerateRebarCall()
+        LocateHandles()
+        myExt.SetDistances(myExt.X1, myOldRefPt.Y)
+        myDetObj.UpdateTopBotRebarExtent(myExt, myExt.ParentTag)
     End Sub
 
     Public Function GetRebarExtent() As sRebarExtentSingle

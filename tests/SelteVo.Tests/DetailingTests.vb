@@ -432,6 +432,21 @@ Public Class DetailingTests
         End If
     End Sub
 
+    ' The beam rebar editor draws a bar lifted to its stacked call-out; dragging its end handle
+    ' moves that end of the beam's bar, which keeps its own height in the beam.
+    <Fact>
+    Public Sub BarEndDraggedInTheRebarEditorMovesThatEndAndKeepsTheBarInTheBeam()
+        Dim tBeam As cDetObjBeamRC = DetailExample("SAFE")(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Dim tY As Double = tBeam.GetTopAstProf.Peaks(1).BarExts(2).Origin.Point.Y
+        tBeam.GenerateRebarElevationForEditing()
+        Dim tBar As cGREntRebarExtentSingle = CType(tBeam.RebarExtents.Item(1), cGREntRebarExtentSingle)
+        Assert.Equal(tBar.GetRebarExtent.X2 / tBar.ScaleFactor, tBar.SizingHandles(1).GetPoint.X, 6)
+        tBar.MoveHandleTo(1, 120 / tBar.ScaleFactor, 0)
+        Dim tBack As sRebarExtentSingle = CType(tBeam.GetTopAstProf.Peaks(1).BarExts(2), sRebarExtentSingle)
+        Assert.Equal(120.0, tBack.X2, 6)
+        Assert.Equal(tY, tBack.Origin.Point.Y, 6)
+    End Sub
+
     <Fact>
     Public Sub BeamScheduleAndBillOfQuantitiesTotalTheBars()
         Dim tDet As cDetailedModel = DetailExample("SAFE")
