@@ -236,8 +236,9 @@ Public Class fCDObjSlabSectionEditor
             ' The plan bounds are read in model units before FinalizeView2D divides the view by
             ' ScaleX and moves its lower-left corner to the origin. AddSectionLines,
             ' UpdateSectionView and DrawXSLine map between model and plan with them.
-            myPlanBaseView.View2D.ComputeBounds()
-            myPlanBounds = myPlanBaseView.View2D.Bounds
+            Dim aView As sView2D = myPlanBaseView.View2D
+            aView.ComputeBounds()
+            myPlanBounds = aView.Bounds
             myPlanBaseView.FinalizeView2D()
             aPlan.IsCurrent = True
             aPlan.View2D = myPlanBaseView.View2D
