@@ -1113,13 +1113,13 @@ End Enum
 
 Public Enum ObjViewCategories
     None = 0
-    SlabPlan = 1
-    Beam = 2
-    General = 3
-    Wall = 4
-    Footing = 5
-    Column = 6
-    Table = 7
+    SlabPlan = 2
+    Beam = 4
+    General = 1
+    Wall = 6
+    Footing = 7
+    Column = 5
+    Table = 8
 End Enum
 
 Public Enum OutputDevices

@@ -41,6 +41,16 @@ Public Class PreferenceTests
         Assert.Equal("mm", cAppDet.PrefMain.Drg.Setup.DrgSizeUnits)
     End Sub
 
+    ' The view options tree names each category's node from GetCategoryList by its number.
+    <Fact>
+    Public Sub ViewOptionCategoriesAreNumberedAsTheirNames()
+        StartApp("SAFE")
+        Dim tNames() As String = cApp.ViewOptions.GetCategoryList()
+        Assert.Equal("Slab/Mat Plans", tNames(ObjViewCategories.SlabPlan))
+        Assert.Equal("Beams", tNames(ObjViewCategories.Beam))
+        Assert.Equal("Walls", tNames(ObjViewCategories.Wall))
+    End Sub
+
     ' Saved settings carry the values of both sets; a fresh start updated from that file has them.
     <Fact>
     Public Sub PreferenceSetsWrittenToASettingsFileReadBack()
