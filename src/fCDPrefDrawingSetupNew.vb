@@ -180,7 +180,7 @@ Public Class fCDPrefDrawingSetupNew
         currDrgSize = cboDrgSizes.SelectedIndex
         Dim fact As Double
         'get units and set unit factor
-        fact = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Items(currDrgSize).Width
+        fact = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Items(currDrgSize + 1).Width
         ComputeUnitFactor()
         fact *= myUnitFactor
 
@@ -532,9 +532,9 @@ Public Class fCDPrefDrawingSetupNew
         mydrg.DrgScaleID = currDrgScale + 1
         If cboDrgSizes.Text = "Custom" Then
             ' Custom width and height go into the shared size table on every call, preview
-            ' refreshes included. Item is one based and Items zero based.
-            cAppDet.DrgSizes.Item(mydrg.DrgSizesID).Items(mydrg.DrgSizeID - 1).Width = CDbl(txtW.Text)
-            cAppDet.DrgSizes.Item(mydrg.DrgSizesID).Items(mydrg.DrgSizeID - 1).Height = CDbl(txtH.Text)
+            ' refreshes included. Item and Items are both one based.
+            cAppDet.DrgSizes.Item(mydrg.DrgSizesID).Items(mydrg.DrgSizeID).Width = CDbl(txtW.Text)
+            cAppDet.DrgSizes.Item(mydrg.DrgSizesID).Items(mydrg.DrgSizeID).Height = CDbl(txtH.Text)
         End If
         mydrg.BasicSymbH = CDbl(txtSymbH.Text) * myUnitFactor
         mydrg.BasicTextH = CDbl(txtTxtH.Text) * myUnitFactor
