@@ -938,6 +938,13 @@ Public Class cApp
         ' is final.
         inForm.Visible = False
 
+        ' A form laid out with AutoScaleMode.Inherit is first scaled from its 6 x 13 design font
+        ' to the font it runs with, so a taller font (Mono's) still fits its captions.
+        If inForm.AutoScaleMode = Windows.Forms.AutoScaleMode.Inherit Then
+            inForm.AutoScaleMode = Windows.Forms.AutoScaleMode.Font
+            inForm.AutoScaleDimensions = New SizeF(6, 13)
+        End If
+
         ' Each call multiplies the current size by the DPI factors, so call this once per form.
         ' Integer properties take the Double product rounded to nearest, with ties to even: 75 *
         ' 1.25 = 93.75 becomes 94.

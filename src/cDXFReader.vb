@@ -386,6 +386,13 @@ Err:
             Dim aText As New sTextBox(Me.dxfMTexts(i).Text, Me.dxfMTexts(i).RefPt.ToPoint2D(), cApp.RadToDegDouble(Me.dxfMTexts(i).Angle))
             aText.Tag = Me.dxfMTexts(i).Layer
             aText.TextProps.Color = Me.GetDrawPeopsFromLayer(Me.dxfMTexts(i).Layer).LineColor
+            ' Group 40 is the height in drawing units; text size 10 is the view's basic text height.
+            aText.TextProps.Size = 10 * Me.dxfMTexts(i).Size / aView2D.BasicTextH
+            ' Group 71 is where the point is on the text, 1 to 9 from top left to bottom right, so a
+            ' top attachment puts the text below the point and a left one to its right.
+            Dim tAttach As Integer = Math.Max(CInt(Me.dxfMTexts(i).Align), 1) - 1
+            aText.TextProps.VAlign = New VerAlignTypes() {VerAlignTypes.Bot, VerAlignTypes.Mid, VerAlignTypes.Top}(tAttach \ 3)
+            aText.TextProps.HAlign = New HorAlignTypes() {HorAlignTypes.Left, HorAlignTypes.Mid, HorAlignTypes.Right}(tAttach Mod 3)
             aView2D.Annotations.Add(aText)
         Next i
         aView2D.FinalizeView()

@@ -11,7 +11,7 @@ Option Compare Text
 Public Class cGrPrinterDrawing
     Inherits cGraphicViewerGDI
 
-    Private WithEvents myPrintDoc As System.Drawing.Printing.PrintDocument
+    Private myPrintDoc As System.Drawing.Printing.PrintDocument
 
     Public Sub New(ByVal inDoc As System.Drawing.Printing.PrintDocument)
         MyBase.New()
@@ -32,26 +32,33 @@ Public Class cGrPrinterDrawing
     ''' </summary>
     Public Function Print() As FunctionResponse
         If myModel Is Nothing OrElse myPrintDoc Is Nothing Then Return FunctionResponse.NotOK
+        ' The document is shared by every printer object made on it, so only this one draws its pages.
+        AddHandler myPrintDoc.PrintPage, AddressOf myPrintDoc_PrintPage
         Try
             myPrintDoc.Print()
         Catch ex As Exception
             Return FunctionResponse.NotOK
+        Finally
+            RemoveHandler myPrintDoc.PrintPage, AddressOf myPrintDoc_PrintPage
         End Try
         Return FunctionResponse.OK
     End Function
 
-    Private Sub myPrintDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles myPrintDoc.PrintPage
+    Private Sub myPrintDoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
         ' The printer's origin is the corner of its printable area; it is moved back to the paper
         ' corner so that the page is centred on the paper.
         If Not myPrintDoc.OriginAtMargins Then
             e.Graphics.TranslateTransform(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY)
         End If
-        Using tBM As New Bitmap(e.PageBounds.Width * 2, e.PageBounds.Height * 2)
+        ' Mono gives the paper upright whatever the orientation; a landscape page lies on its side.
+        Dim tPaper As Rectangle = e.PageBounds
+        If e.PageSettings.Landscape And tPaper.Width < tPaper.Height Then tPaper = New Rectangle(0, 0, tPaper.Height, tPaper.Width)
+        Using tBM As New Bitmap(tPaper.Width * 2, tPaper.Height * 2)
             Using tG As Graphics = Graphics.FromImage(tBM)
                 tG.Clear(Color.White)
                 Call DrawPage(tG, New Rectangle(0, 0, tBM.Width, tBM.Height))
             End Using
-            e.Graphics.DrawImage(tBM, e.PageBounds)
+            e.Graphics.DrawImage(tBM, tPaper)
         End Using
         e.HasMorePages = False
     End Sub

@@ -119,8 +119,9 @@ Partial Public Class fCDFileImportDrawingTitle
         If myView IsNot Nothing Then
             myView.ComputeBounds()
             cApp.ViewOptions.Add(myVOpts)
+            ' The entities keep the properties read with them (layer colours, MTEXT heights and
+            ' alignments) rather than take the layers' view options, which hold no text settings.
             myView.View2D.AssignEntityTagToDisplayTag()
-            myView.AssignViewPropsFromViewOpts()
             myUserResp = UserResponseTypes.OK
             Me.Close()
 

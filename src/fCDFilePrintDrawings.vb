@@ -319,6 +319,8 @@ Public Class fCDFilePrintDrawings
         cApp.UserAction = UserResponseTypes.OK
 
         cApp.PrintDocDrg.PrinterSettings = myPs
+        ' The document prints with its own page settings, so it takes the paper and orientation chosen.
+        cApp.PrintDocDrg.DefaultPageSettings = myPs.DefaultPageSettings
         myDrgPrinter.PrinterDocument = cApp.PrintDocDrg
 
         If optCurrent.Checked Then

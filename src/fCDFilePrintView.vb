@@ -371,6 +371,8 @@ Public Class fCDFilePrintView
             availableMargins.Bottom = txtBot.Text * myUnitFactor
             availableMargins.Absolute = True
             cApp.PrintDocView.PrinterSettings = myPs
+            ' The document prints with its own page settings, so it takes the paper and orientation chosen.
+            cApp.PrintDocView.DefaultPageSettings = myPs.DefaultPageSettings
 
 
             'define the page
