@@ -130,15 +130,18 @@ Public Class CoreTests
         Assert.Equal(tNodes(0), tNodes(1))
     End Sub
 
-    ' Every dialog of the program goes through this before it shows.
+    ' Every dialog of the program goes through this before it shows: scaled to the screen and to
+    ' its font, so that a caption fits its button (Mono draws it only inside a 4-pixel border).
     <Fact>
-    Public Sub FormIsScaledToTheScreenAndShown()
+    Public Sub FormIsScaledToTheScreenAndItsFontAndShown()
         StartApp("Detailer")
         Dim tForm As New Form With {.Width = 400, .Height = 300}
-        tForm.Controls.Add(New Button With {.Width = 80, .Height = 22})
+        Dim tBtn As New Button With {.Width = 80, .Height = 22, .Text = "OK"}
+        tForm.Controls.Add(tBtn)
         cApp.ConfromFormToZENLELIXStandards(tForm)
         Assert.True(tForm.Visible)
-        Assert.Equal(CInt(400 * modGeneral.dpi_ScaleX), tForm.Width)
+        Assert.True(tForm.Width >= CInt(400 * modGeneral.dpi_ScaleX))
+        Assert.True(TextRenderer.MeasureText(tBtn.Text, tBtn.Font).Height <= tBtn.Height - 8, "button height " & tBtn.Height)
         tForm.Dispose()
     End Sub
 

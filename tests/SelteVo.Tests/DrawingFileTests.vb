@@ -115,6 +115,24 @@ Public Class DrawingFileTests
         Directory.Delete(tDir, True)
     End Sub
 
+    ' A title block's MTEXT keeps its height (group 40) and the place of its point on it (group
+    ' 71; 9 is bottom right, so the text ends at the point and stands on it).
+    <Fact>
+    Public Sub MTextReadsWithItsHeightAndAttachment()
+        StartWithViewOptions()
+        Dim tFile As String = Path.Combine(NewFolder(), "title.dxf")
+        File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
+            "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
+            "  0", "MTEXT", "  8", "0", " 10", "2", " 20", "3", " 40", "0.5", " 71", "9", "  1", "NOTE", "  0", "ENDSEC", "  0", "EOF"})
+        Dim tR As New cDXFReader
+        Assert.Equal(FunctionResponse.OK, tR.ReadNativeModel(tFile))
+        Dim tRect As sRectangle2D = CType(tR.GetView2D().View2D.Annotations.Item(1), sTextBox).GetTextRectangle
+        Assert.Equal(0.5, tRect.Height, 6)
+        Assert.Equal(2.0, tRect.GetX2, 6)
+        Assert.Equal(3.0, tRect.Y1, 6)
+        Directory.Delete(Path.GetDirectoryName(tFile), True)
+    End Sub
+
     <Fact>
     Public Sub PageExportedToDWGListsItsLayersAndEntities()
         StartWithViewOptions()

@@ -236,12 +236,18 @@ Public Class GraphicsTests
         Dim tDrg As cDrawing = DetailSafe()(0)
         Dim tOut As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim tBefore As String() = If(Directory.Exists(tOut), Directory.GetFiles(tOut, "*.pdf"), New String() {})
+        ' A print dialog closed without printing first; then 11x17 landscape is chosen.
         Dim tDlg As New fCDFilePrintDrawings
+        tDlg.Show()
+        tDlg.Close()
+        tDlg = New fCDFilePrintDrawings
         tDlg.CurrentDrawing = tDrg
         Dim tStatus As String = ""
         Dim tTimer As New Timer With {.Interval = 300}
         AddHandler tTimer.Tick, Sub()
                                     tTimer.Stop()
+                                    tDlg.cboPaperSize.SelectedItem = "11x17"
+                                    tDlg.optLandscape.PerformClick()
                                     tDlg.btnStartPrinting.PerformClick()
                                     tStatus = tDlg.lblStatus.Text
                                     tDlg.Close()
@@ -265,6 +271,7 @@ Public Class GraphicsTests
         Assert.Single(tNew)
         Dim tPdf As String = File.ReadAllText(tNew(0), System.Text.Encoding.ASCII)
         Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(tPdf, "/Type\s*/Page[^s]").Count)
+        Assert.Contains("/MediaBox [0 0 1224 792]", tPdf)
 
         ' The page, looked at with Ghostscript (which cups-pdf prints with) at 100 dots per inch:
         ' the title of the cover sheet is printed where the sheet, fitted to the paper, has it.
