@@ -938,11 +938,12 @@ Public Class cApp
         ' is final.
         inForm.Visible = False
 
-        ' A form laid out with AutoScaleMode.Inherit is first scaled from its 6 x 13 design font
-        ' to the font it runs with, so a taller font (Mono's) still fits its captions.
-        If inForm.AutoScaleMode = Windows.Forms.AutoScaleMode.Inherit Then
+        ' A fixed-size dialog laid out with AutoScaleMode.Inherit is first scaled from its 6 x 13
+        ' design font to the font it runs with, so a taller font (Mono's) still fits its captions;
+        ' the screen's dpi is left to the scaling below. Sizable forms size themselves to the screen.
+        If inForm.AutoScaleMode = Windows.Forms.AutoScaleMode.Inherit And inForm.FormBorderStyle <> FormBorderStyle.Sizable Then
             inForm.AutoScaleMode = Windows.Forms.AutoScaleMode.Font
-            inForm.AutoScaleDimensions = New SizeF(6, 13)
+            inForm.AutoScaleDimensions = New SizeF(6 * dpi_ScaleX, 13 * dpi_ScaleY)
         End If
 
         ' Each call multiplies the current size by the DPI factors, so call this once per form.

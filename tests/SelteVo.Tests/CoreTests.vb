@@ -135,7 +135,7 @@ Public Class CoreTests
     <Fact>
     Public Sub FormIsScaledToTheScreenAndItsFontAndShown()
         StartApp("Detailer")
-        Dim tForm As New Form With {.Width = 400, .Height = 300}
+        Dim tForm As New Form With {.Width = 400, .Height = 300, .FormBorderStyle = FormBorderStyle.FixedDialog}
         Dim tBtn As New Button With {.Width = 80, .Height = 22, .Text = "OK"}
         tForm.Controls.Add(tBtn)
         cApp.ConfromFormToZENLELIXStandards(tForm)
