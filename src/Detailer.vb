@@ -147,8 +147,8 @@ Public Class cDetailerSAFE
         End If
 
         ' Beams are handled after slabs, so slab synchronization is already done when beams are
-        ' matched. Beams are always paired by bounds, even when there is only one. The ID name,
-        ' views and rebar carry over, as for slabs.
+        ' matched. Beams are always paired by bounds, even when there is only one. Only views and
+        ' rebar carry over, not the ID name.
         If cAppDet.DetModel.IsSubModelActive(DetModelTypes.BeamsRC) And _
             inPrevMod.IsSubModelActive(DetModelTypes.BeamsRC) = True Then
 
@@ -187,9 +187,6 @@ Public Class cDetailerSAFE
                     ' The rules here match the slab loop: the rebar is generated if missing, then
                     ' synchronized with the matching previous beam.
                     If compbeamRes = ObjectCompareResults.ExactMatch Then
-
-                        ' copy transfer the ID name to the new model
-                        cBeam.IDName = pBeam.IDName
 
                         ' add back the baseviews
                         prevBeamBaseView = pBeam.BaseViews

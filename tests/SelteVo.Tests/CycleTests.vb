@@ -108,7 +108,7 @@ Public Class CycleTests
     End Sub
 
     <Fact>
-    Public Sub ReRunSynchronizedWithThePreviousDetailingKeepsIDsAndMarksARevision()
+    Public Sub ReRunSynchronizedWithThePreviousDetailingKeepsTheSlabIDAndMarksARevision()
         Dim tModel As String = Nothing
         Dim tMain As cDetailerMain = Detail(tModel)
         Dim tIDs As String() = ObjectIDs(cAppDet.DetModel)
@@ -116,12 +116,15 @@ Public Class CycleTests
         tMain.CloseApplication(Nothing)
 
         ' The re-run in the same session, as the main window's re-run does: the ID counters go on,
-        ' so only the synchronization can give the objects their first IDs back.
+        ' so only the synchronization can give the slab its first ID back; beams carry over only
+        ' views and rebar, so none keeps an ID a new beam may be given.
         cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
         cAppDet.DetActivation.DetAvailable = True
         Dim tRerun As cDetailedModel = tMain.RunDetailing(tModel, "")
 
-        Assert.Equal(tIDs, ObjectIDs(tRerun))
+        Dim tNew As String() = ObjectIDs(tRerun)
+        Assert.Equal(tIDs(0), tNew(0))
+        Assert.Empty(tNew.Skip(1).Intersect(tIDs))
         Assert.Equal(mySheets, Captions(cAppDet.Drawings))
         For i As Integer = 0 To cAppDet.Drawings.Count - 1
             Dim tRev As sRevisions = cAppDet.Drawings(i).Revisions
