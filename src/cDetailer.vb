@@ -883,7 +883,7 @@ Public Class cDetailer
         Return FunctionResponse.OK
     End Function
 
-    Protected Function UpdateViewsOnDrawings() As FunctionResponse
+    Public Function UpdateViewsOnDrawings() As FunctionResponse
 
         Dim i, j As Integer
         Dim Count As Integer

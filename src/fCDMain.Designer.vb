@@ -52,6 +52,8 @@ Partial Class fCDMain
         Me.miRebarShapes = New System.Windows.Forms.ToolStripMenuItem("Rebar Shapes...")
         Me.miSlabPrefs = New System.Windows.Forms.ToolStripMenuItem("Slab Preferences...")
         Me.miBeamPrefs = New System.Windows.Forms.ToolStripMenuItem("Beam Preferences...")
+        Me.miMatPrefs = New System.Windows.Forms.ToolStripMenuItem("Mat Preferences...")
+        Me.miFootingPrefs = New System.Windows.Forms.ToolStripMenuItem("Footing Preferences...")
         Me.miViewOptions = New System.Windows.Forms.ToolStripMenuItem("View Options...")
         Me.splMain = New System.Windows.Forms.SplitContainer()
         Me.tabTrees = New System.Windows.Forms.TabControl()
@@ -78,7 +80,7 @@ Partial Class fCDMain
         Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSelect, Me.miZoomWindow, Me.miZoomAll, Me.miZoomPrevious, Me.miZoomIn, Me.miZoomOut, Me.miPan, Me.miGraphicsTest})
         Me.mnuEdit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miEditText, Me.miViewProps, Me.miAddViews, Me.miRenumber})
         Me.mnuDetailing.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miBeamRebars, Me.miBeamSections, Me.miSlabRebars, Me.miSlabSections})
-        Me.mnuPrefs.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSheetSetup, Me.miPrefPages, Me.miRebarShapes, Me.miSlabPrefs, Me.miBeamPrefs, Me.miViewOptions})
+        Me.mnuPrefs.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSheetSetup, Me.miPrefPages, Me.miRebarShapes, Me.miSlabPrefs, Me.miBeamPrefs, Me.miMatPrefs, Me.miFootingPrefs, Me.miViewOptions})
         Me.mnuMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFile, Me.mnuView, Me.mnuEdit, Me.mnuDetailing, Me.mnuPrefs})
         Me.mnuMain.Name = "mnuMain"
         '
@@ -141,7 +143,7 @@ Partial Class fCDMain
         miGraphicsTest As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuEdit, miEditText, miViewProps, miAddViews, miRenumber As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDetailing, miBeamRebars, miBeamSections, miSlabRebars, miSlabSections As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuPrefs, miSheetSetup, miPrefPages, miRebarShapes, miSlabPrefs, miBeamPrefs, _
+    Friend WithEvents mnuPrefs, miSheetSetup, miPrefPages, miRebarShapes, miSlabPrefs, miBeamPrefs, miMatPrefs, miFootingPrefs, _
         miViewOptions As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents splMain As System.Windows.Forms.SplitContainer
     Friend WithEvents tabTrees As System.Windows.Forms.TabControl

@@ -19,12 +19,29 @@ Public Class fCDMain
         cApp.StatusPanelH = sbpH
         cApp.ActivityLog.LogForm = Me
         cApp.ActivityLog.MessageLabel = lblMessage
+        If cAppDet.DetActivation.GetFileNameModel <> "" Then cAppDet.SafeModelFileName = IO.Path.GetFullPath(cAppDet.DetActivation.GetFileNameModel)
         Me.WindowState = FormWindowState.Maximized
         splMain.SplitterDistance = 240
         myViewer = New cGrViewerDrawing(picMain)
         myViewer.AllowSelect = True
         myViewer.ShowHover = True
+        Me.KeyPreview = True
         UpdateDisplay()
+    End Sub
+
+    ''' <summary>
+    ''' KeyPreview is set on the form, so keys reach the viewer here whatever control has focus.
+    ''' </summary>
+    Private Sub fCDMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        myViewer.OnKeyDown(sender, e)
+    End Sub
+
+    Private Sub fCDMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
+        myViewer.OnKeyPress(sender, e)
+    End Sub
+
+    Private Sub fCDMain_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
+        myViewer.OnKeyUp(sender, e)
     End Sub
 
     ''' <summary>Rebuilds the trees and shows the current drawing again.</summary>
@@ -230,56 +247,108 @@ Public Class fCDMain
     End Sub
 
     ''' <summary>
-    ''' Lays the chosen kinds of view of the chosen sub models out on new drawings. The selection
-    ''' dialog's lists are 1-based, slot 0 unused, both ways.
+    ''' Lays the chosen kinds of view of the chosen sub models out on new drawings, or, with the
+    ''' dialog's new-drawing box cleared, on the current drawing. The selection dialog's lists are
+    ''' 1-based, slot 0 unused, both ways.
     ''' </summary>
     Private Sub miAddViews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAddViews.Click
+        Dim i, j, k As Integer
         Dim tSubs() As cDetailedSubModel = cAppDet.DetModel.GetSubModels()
         Dim tCaps(tSubs.GetUpperBound(0) + 1) As String
-        For i As Integer = 0 To tSubs.GetUpperBound(0)
+        For i = 0 To tSubs.GetUpperBound(0)
             tCaps(i + 1) = tSubs(i).Caption
         Next
+        Dim tNames() As String = [Enum].GetNames(GetType(MemberDetViewTypes))
+        Dim tTypes(tNames.GetUpperBound(0) + 1) As String
+        For i = 0 To tNames.GetUpperBound(0)
+            tTypes(i + 1) = tNames(i)
+        Next
         Dim tDlg As New fCDGenListSelectionDouble
-        tDlg.SetDataLists(tCaps, New String() {""}.Concat([Enum].GetNames(GetType(MemberDetViewTypes))).ToArray())
+        tDlg.SetDataLists(tCaps, tTypes)
+        tDlg.AddNewDrawingOption = True
         tDlg.ShowDialog(Me)
         If tDlg.UserResponse <> UserResponseTypes.OK Then Return
+        Dim tSel1() As String = tDlg.GetSelectedList1()
+        Dim tSel2() As String = tDlg.GetSelectedList2()
         Dim tViews As New cGrViews2D
-        For Each tCap As String In tDlg.GetSelectedList1().Skip(1)
-            For Each tType As String In tDlg.GetSelectedList2().Skip(1)
-                Dim tGVs As cGrViews2D = tSubs(Array.IndexOf(tCaps, tCap) - 1).GetViews(DetMaterialTypes.RC, _
-                    CType([Enum].Parse(GetType(MemberDetViewTypes), tType), MemberDetViewTypes))
-                For i As Integer = 0 To tGVs.Count - 1
-                    tViews.Add(tGVs(i), "")
+        For i = 1 To tSel1.GetUpperBound(0)
+            For j = 1 To tSel2.GetUpperBound(0)
+                Dim tGVs As cGrViews2D = tSubs(Array.IndexOf(tCaps, tSel1(i)) - 1).GetViews(DetMaterialTypes.RC, _
+                    CType([Enum].Parse(GetType(MemberDetViewTypes), tSel2(j)), MemberDetViewTypes))
+                For k = 0 To tGVs.Count - 1
+                    tViews.Add(tGVs(k), "")
                 Next
             Next
         Next
         If tViews.Count = 0 Then Return
         Dim tDraws As cDrawings = cDetailer.GetDrawingsForViews(tViews, DrawingTypes.Blank, _
             New cDrawing("Temp", cAppDet.PrefMain.Drg.Setup))
-        For i As Integer = 0 To tDraws.Count - 1
-            cAppDet.Drawings.Add(tDraws(i))
+        For i = 0 To tDraws.Count - 1
+            If tDlg.AddNewDrawingOption Or myDrawing Is Nothing Then
+                cAppDet.Drawings.Add(tDraws(i))
+            Else
+                For k = 0 To tDraws(i).GrViews.Count - 1
+                    myDrawing.GrViews.Add(tDraws(i).GrViews(k), "")
+                Next
+            End If
         Next
         UpdateDisplay()
     End Sub
 
+    ''' <summary>
+    ''' After OK every view of the sub model is regenerated with the new labels, on the drawings
+    ''' and when added later. A view on a sheet keeps its own caption through the update, so the
+    ''' objects' views then take their base view's new caption.
+    ''' </summary>
     Private Sub miRenumber_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miRenumber.Click
+        Dim i, j As Integer
+        Dim tSub As cDetailedSubModel = CurrentSubModel(DetModelTypes.BeamsRC)
+        If tSub Is Nothing Then Return
         Dim tDlg As New fCDGenRenumberObjects
-        tDlg.DetModel = CurrentSubModel(DetModelTypes.BeamsRC)
+        tDlg.DetModel = tSub
         tDlg.ShowDialog(Me)
+        If tDlg.UserResponse <> UserResponseTypes.OK Then Return
+        Dim tBVs As cDetBaseViews = tSub.GetBaseViews()
+        For i = 0 To tBVs.Count - 1
+            tBVs(i).IsModified = True
+        Next
+        cAppDet.Detailer.UpdateViewsOnDrawings()
+        For i = 0 To cAppDet.Drawings.Count - 1
+            For j = 0 To cAppDet.Drawings(i).GrViews.Count - 1
+                Dim tBV As cDetBaseView = tBVs.GetBaseView(cAppDet.Drawings(i).GrViews(j).BaseViewID)
+                If tBV IsNot Nothing AndAlso tBV.DetailedObject IsNot tSub Then cAppDet.Drawings(i).GrViews(j).UpdateCaption(tBV.Caption)
+            Next
+        Next
         UpdateDisplay()
     End Sub
 #End Region
 
 #Region "Detailing"
+    ''' <summary>
+    ''' After a rebar editor, OK updates the rebar schedule and the views on the drawings; any
+    ''' other answer puts the bars back as they were.
+    ''' </summary>
+    Private Sub AfterRebarEditing(ByVal inSub As cDetailedSubModel, ByVal inResp As UserResponseTypes)
+        If inResp = UserResponseTypes.OK Then
+            inSub.UpdateRebarsAfterEditing()
+            cAppDet.Detailer.UpdateViewsOnDrawings()
+        Else
+            inSub.UpdateRebarsAfterEditingCancelled()
+        End If
+        UpdateDisplay()
+    End Sub
+
     Private Sub miBeamRebars_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miBeamRebars.Click
+        If cAppDet.DetModel(DetModelTypes.BeamsRC) Is Nothing Then Return
         Dim tDlg As New fCDObjBeamRebarEditor
         tDlg.DetailedModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
         tDlg.InitializeDisplay()
         tDlg.ShowDialog(Me)
-        myViewer.RefreshDisplay()
+        AfterRebarEditing(tDlg.DetailedModel, tDlg.UserResponse)
     End Sub
 
     Private Sub miBeamSections_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miBeamSections.Click
+        If cAppDet.DetModel(DetModelTypes.BeamsRC) Is Nothing Then Return
         Dim tDlg As New fCDObjBeamSectionEditor
         tDlg.DetailedModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
         tDlg.InitializeDisplay()
@@ -288,14 +357,16 @@ Public Class fCDMain
     End Sub
 
     Private Sub miSlabRebars_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSlabRebars.Click
+        If cAppDet.DetModel(DetModelTypes.Slabs) Is Nothing Then Return
         Dim tDlg As New fCDObjSlabRebarEditor
         tDlg.DetailedObjects = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects
         tDlg.InitializeDisplayMultiObj()
         tDlg.ShowDialog(Me)
-        myViewer.RefreshDisplay()
+        AfterRebarEditing(cAppDet.DetModel(DetModelTypes.Slabs), tDlg.UserResponse)
     End Sub
 
     Private Sub miSlabSections_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSlabSections.Click
+        If cAppDet.DetModel(DetModelTypes.Slabs) Is Nothing Then Return
         Dim tDlg As New fCDObjSlabSectionEditor
         tDlg.DetailedObjects = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects
         tDlg.InitializeDisplayMultiObj()
@@ -315,19 +386,20 @@ Public Class fCDMain
     ''' no form of their own (their pages show in fCDPrefGenObject).
     ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
-        Dim tPrefs As New List(Of cDetPreferance)
-        For Each tSet As cDetailingPrefSet In New cDetailingPrefSet() {cAppDet.PrefSets.Gen}
-            For i As Integer = 0 To tSet.Preferences.Count - 1
-                tPrefs.Add(tSet.Preferences(i))
-            Next
+        Dim i As Integer
+        Dim tPrefs As cDetPreferences = cAppDet.PrefSets.Gen.Preferences
+        Dim tCaps(tPrefs.Count) As String
+        For i = 0 To tPrefs.Count - 1
+            tCaps(i + 1) = tPrefs(i).Caption
         Next
         Dim tList As New fCDGenListSelection
-        tList.SetDataList(New String() {""}.Concat(tPrefs.Select(Function(p) p.Caption)).ToArray())
+        tList.SetDataList(tCaps)
         tList.ShowDialog(Me)
         If tList.UserResponse <> UserResponseTypes.OK Then Return
-        For Each tCap As String In tList.GetSelectedList().Skip(1)
+        Dim tSel() As String = tList.GetSelectedList()
+        For i = 1 To tSel.GetUpperBound(0)
             Dim tDlg As New frmRCDGeneralXMLBasedForm
-            tDlg.DetPrefernce = tPrefs.First(Function(p) p.Caption = tCap)
+            tDlg.DetPrefernce = tPrefs(Array.IndexOf(tCaps, tSel(i)) - 1)
             tDlg.ShowDialog(Me)
         Next
     End Sub
@@ -337,25 +409,49 @@ Public Class fCDMain
         tDlg.SetData(cAppDet.PrefMain.Memb)
         tDlg.ShowDialog(Me)
         If tDlg.UserResponse = UserResponseTypes.OK Then cAppDet.PrefMain.Memb = tDlg.GetData()
+        If tDlg.UserResponse = UserResponseTypes.OK Then cAppDet.PrefMain.UpdatePrefsAfterEdit()
+    End Sub
+
+    ''' <summary>
+    ''' The form buffers only the slab and beam preferences ("TempPref" and its index), so the
+    ''' shown member's main preference is buffered here too, and read back unless the answer is OK.
+    ''' </summary>
+    Private Sub ShowObjectPrefs(ByVal inType As RCMemberTypes, ByVal inMain As DetPrefOptsMain)
+        Dim tPref As cDetPreferance = cAppDet.PrefSets.Memb.GetMainPreference(inMain)
+        tPref.SaveValsInBuffer("TempPrefMain")
+        Dim tDlg As New fCDPrefGenObject
+        tDlg.SetObjectType(inType)
+        tDlg.ShowDialog(Me)
+        If tDlg.UserResponse <> UserResponseTypes.OK Then tPref.ReadValsFromBuffer("TempPrefMain")
     End Sub
 
     Private Sub miSlabPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSlabPrefs.Click
-        Dim tDlg As New fCDPrefGenObject
-        tDlg.SetObjectType(RCMemberTypes.Slabs)
-        tDlg.ShowDialog(Me)
+        ShowObjectPrefs(RCMemberTypes.Slabs, DetPrefOptsMain.DetPrefOptsMainSlab)
     End Sub
 
     Private Sub miBeamPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miBeamPrefs.Click
-        Dim tDlg As New fCDPrefGenObject
-        tDlg.SetObjectType(RCMemberTypes.Beams)
-        tDlg.ShowDialog(Me)
+        ShowObjectPrefs(RCMemberTypes.Beams, DetPrefOptsMain.DetPrefOptsMainBeam)
     End Sub
 
+    Private Sub miMatPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miMatPrefs.Click
+        ShowObjectPrefs(RCMemberTypes.Mats, DetPrefOptsMain.DetPrefOptsMainMat)
+    End Sub
+
+    Private Sub miFootingPrefs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miFootingPrefs.Click
+        ShowObjectPrefs(RCMemberTypes.Footings, DetPrefOptsMain.DetPrefOptsMainFooting)
+    End Sub
+
+    ''' <summary>
+    ''' The options go to the model's views and to the views on every drawing.
+    ''' </summary>
     Private Sub miViewOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miViewOptions.Click
         Dim tDlg As New fCDPrefViewOpts
         tDlg.OutPutDevice = OutputDevices.GDIPlus
         tDlg.ShowDialog(Me)
         cAppDet.DetModel.AssignViewPropsFromViewOpts()
+        For i As Integer = 0 To cAppDet.Drawings.Count - 1
+            cAppDet.Drawings(i).AssignViewPropsFromViewOpts()
+        Next
         myViewer.RefreshDisplay()
     End Sub
 #End Region
