@@ -195,6 +195,7 @@ Public Structure sSDRCWall
                     aList = inFile.AttributesPairString(",")
                     CLine.Pt2.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
                     CLine.Pt2.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                    CLine.Alive = True
                 Case inEndTag
                     Exit Do
             End Select

@@ -523,7 +523,7 @@ Partial Public Structure sGridSystem2D
 #Region "Construction, line generation and reading"
     ''' <summary>
     ''' A system of the given grid lines, margins, type and drawing scale, at the origin, with no
-    ''' dimension or additional lines yet.
+    ''' dimension or additional lines yet, drawn as the view item Grid Lines.
     ''' </summary>
     Public Sub New(ByVal inGLs As sGridLines2D, ByVal inMargins As sMargins2D, ByVal inType As GridSystemTypes, ByVal inScaleFact As Double)
         myGLs = inGLs
@@ -533,6 +533,7 @@ Partial Public Structure sGridSystem2D
         myOrigin = New sOriginPoint(0)
         myDLs = New sDimLines2D(0)
         myLins = New sLines2D(0)
+        myDispTag = RCDetViewItems.GridLine.ToString
     End Sub
 
     ''' <summary>

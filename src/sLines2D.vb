@@ -1404,8 +1404,9 @@ ExitFunction:
     ''' <summary>
     ''' Chains the lines that meet end to end into polylines. Each chain starts from the first line
     ''' not yet used and grows at both ends (the lines are turned round in place as needed), and
-    ''' takes the draw properties and tags of that first line. The Check flags are handed on to the
-    ''' chain search.
+    ''' takes the draw properties and tags of that first line; each later point takes the Tag of the
+    ''' line ending on it (a wall's thickness for the outline offsets). The Check flags are handed on
+    ''' to the chain search.
     ''' </summary>
     Function GetPolylinePaths(Optional ByVal CheckTag As Boolean = True, Optional ByVal CheckHidden As Boolean = True, Optional ByVal CheckDispTag As Boolean = True) As sPolyLines2D
         Dim aTot As Integer = Me.Count
@@ -1423,6 +1424,7 @@ ExitFunction:
                 aPl.Points.Add(Me.Lines(aIds(1)).Pt1)
                 For J As Integer = 1 To aIds.GetUpperBound(0)
                     aPl.Points.Add(Me.Lines(aIds(J)).Pt2)
+                    aPl.Points.Points(aPl.Points.Count).Tag = Me.Lines(aIds(J)).Tag
                 Next
                 aPl.DrawProps = Me.Lines(I).DrawProps
                 aPl.DispTag = Me.Lines(I).DispTag
