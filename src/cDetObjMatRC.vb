@@ -35,7 +35,9 @@ Partial Public Class cDetObjMatRC
     ''' The plan with the bar callouts of both layers, and the plans of the top and of the bottom
     ''' bars, at the slab plan scale, then the slab's "Sections in each direction" (NoOfXS) cuts
     ''' along X and along Y, spread evenly over the slab and overhanging it by 10% each side, as
-    ''' the section editor's default cuts. Views defined before are dropped.
+    ''' the section editor's default cuts, at the section scale or, for a cut longer than the
+    ''' sheet's drawing area is wide, the next standard scale that fits it. Views defined before
+    ''' are dropped.
     ''' </summary>
     Private Sub DefineDefaultViews()
         Dim aScale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
@@ -51,6 +53,7 @@ Partial Public Class cDetObjMatRC
                        MemberDetViewTypes.PlanBot, aScale, aScale, aBounds, aLine, aPt)
         Dim aPB As sBounds2D = PlaneBounds()
         Dim aDef As sDODefObjScale = cAppDet.PrefMain.Memb.Slab.DefScales
+        Dim aNetW As Double = New cDrawing("Temp", cAppDet.PrefMain.Drg.Setup).GetNetArea.Width
         For i = 1 To 2 * aDef.NoOfXS
             Dim aF As Double = ((i - 1) Mod aDef.NoOfXS + 1) / (aDef.NoOfXS + 1)
             If i <= aDef.NoOfXS Then
@@ -58,8 +61,10 @@ Partial Public Class cDetObjMatRC
             Else
                 aLine = New sLine3D(aPB.MinX + aPB.Width * aF, aPB.MinY - aPB.Height * 0.1, 0, aPB.MinX + aPB.Width * aF, aPB.MaxY + aPB.Height * 0.1, 0)
             End If
+            Dim aSX As Double = aDef.ScaleXsX
+            If aLine.Length / aSX > aNetW Then aSX = cAppDet.DrgScales.FindClosestHigherScaleFact(aLine.Length / aNetW)
             AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aDef.GetSectionCaption(i), MemberDetViewTypes.Section, _
-                           aDef.ScaleXsX, aDef.ScaleXsX / 2, New sBounds3D(-1, aPB.Far - 24, -1, aLine.Length + 2, aPB.Near + 24, 100), aLine, aPt).IDTag = i.ToString
+                           aSX, aSX / 2, New sBounds3D(-1, aPB.Far - 24, -1, aLine.Length + 2, aPB.Near + 24, 100), aLine, aPt).IDTag = i.ToString
         Next
         myBaseViews.SetDetObject(Me)
     End Sub
