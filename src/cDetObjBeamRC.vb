@@ -2044,7 +2044,7 @@ Partial Public Class cDetObjBeamRC
                 ' = 7.375. Below 3 the bars are left unplaced.
                 Dim wAvail As Double = webW - 2.0! * myMatProps.CoverS - dia - 2 * myTol.AvgStirrupDia
                 If wAvail >= minClearSpace Then
-                    slots = New sSDXSBarSlots(wAvail, barCount, iSpace)
+                    slots = New sSDXSBarSlots(wAvail, 0, 0, barCount, iSpace)
                     ' Top slots are flipped about X so extra layers stack downward from the
                     ' top bar row.
                     slots.FlipAboutX()
@@ -2564,7 +2564,7 @@ Partial Public Class cDetObjBeamRC
                 iSpace = Math.Max(1.0F, dia) + dia
                 Dim wAvail As Double = webW - 2.0! * myMatProps.CoverS - dia - 2 * myTol.AvgStirrupDia
                 If wAvail >= minClearSpace Then
-                    slots = New sSDXSBarSlots(wAvail, barCount, iSpace)
+                    slots = New sSDXSBarSlots(wAvail, 0, 0, barCount, iSpace)
                     If mySDObj.XSRange(1).XS.SectionType = ADIBeamSectionTypes.Upturn Then
                         ' In an upturned section the bottom bars sit above the flange top
                         ' level, offset by bottom cover, stirrup and half a bar diameter.
