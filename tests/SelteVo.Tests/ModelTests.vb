@@ -53,15 +53,16 @@ Public Class ModelTests
         Dim tDet As New cDetModelETABS
         Assert.Equal(FunctionResponse.OK, tDet.GenerateMainModelFromFile(cAppDet.DetActivation.GetFileNameModel))
         Dim tModel As sEDModel = CType(tDet.GetSDModel(), sEDModel)
-        Assert.Equal(2, tModel.Storys.Count)
-        Assert.Equal({"Story2", "288", "144"}, {tModel.Storys(2).IDName, CStr(tModel.Storys(2).Elevation), CStr(tModel.Storys(2).Height)})
+        ' Stories are numbered from the top down, the base last.
+        Assert.Equal(3, tModel.Storys.Count)
+        Assert.Equal({"Story2", "288", "144"}, {tModel.Storys(1).IDName, CStr(tModel.Storys(1).Elevation), CStr(tModel.Storys(1).Height)})
         Assert.Equal({8, 10, 2}, {tModel.BeamsRC.Count, tModel.ColumnsRC.Count, tModel.WallObjs.Count})
         With tModel.BeamsRC(6)
-            Assert.Equal({"B106", "2"}, {.IDName, CStr(.StoryID)})
+            Assert.Equal({"B106", "1"}, {.IDName, CStr(.StoryID)})
             Assert.Equal({300.0, 0.0, 288.0, 600.0}, {.CLine.Pt1.X, .CLine.Pt1.Y, .CLine.Pt1.Z, .CLine.Pt2.X})
             Assert.Equal(24.0, .XSection.Depth)
         End With
-        Assert.Equal({"CA1", "2"}, {tModel.ColumnsRC(6).IDName, CStr(tModel.ColumnsRC(6).StoryID)})
+        Assert.Equal({"CA1", "1"}, {tModel.ColumnsRC(6).IDName, CStr(tModel.ColumnsRC(6).StoryID)})
         Assert.Equal("W2", tModel.WallObjs(2).IDName)
         ' The beams of each story join end to end, and the columns of a plan point stack.
         Assert.Equal({4, 5}, {tModel.ContBeamsRC.Count, tModel.ColStacksRC.Count})
