@@ -175,6 +175,35 @@ Public Structure sCellView2D
         inFile.WriteValueLine("ImageFile", ImageFile, inTabs + 1)
         inFile.WriteNodeEnd("CellView", inTabs)
     End Function
+    ''' <summary>
+    ''' Reads back what WriteToXML writes, after the opening tag has been read.
+    ''' </summary>
+    Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
+        Dim tA() As String
+        Do While Not inFile.EOF
+            inFile.ReadNextLine()
+            Select Case inFile.TagText
+                Case "Location"
+                    tA = inFile.AttributesPairString(",")
+                    Row1 = cXMLFile.FindIntAttrFromPairList(tA, "Row1", 0)
+                    Row2 = cXMLFile.FindIntAttrFromPairList(tA, "Row2", 0)
+                    Col1 = cXMLFile.FindIntAttrFromPairList(tA, "Col1", 0)
+                    Col2 = cXMLFile.FindIntAttrFromPairList(tA, "Col2", 0)
+                Case "Margins"
+                    tA = inFile.AttributesPairString(",")
+                    Margins = New sMargins2D(cXMLFile.FindDblAttrFromPairList(tA, "L", 0), cXMLFile.FindDblAttrFromPairList(tA, "T", 0), _
+                                             cXMLFile.FindDblAttrFromPairList(tA, "R", 0), cXMLFile.FindDblAttrFromPairList(tA, "B", 0), _
+                                             cXMLFile.FindBoolAttrFromPairList(tA, "Abs", False))
+                Case "ViewInCell"
+                    View2D = New sView2D("ViewInCell")
+                    View2D.XMLTag = "ViewInCell"
+                    View2D.ReadFromXML(inFile, "/ViewInCell")
+                Case "ImageFile" : ImageFile = inFile.ValString
+                Case inEndTag : Exit Do
+            End Select
+        Loop
+        Return True
+    End Function
 End Structure
 Public Structure sCellViews2D
     Dim Items() As sCellView2D

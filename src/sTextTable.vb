@@ -827,7 +827,8 @@ Public Structure sTextTable
 
     ''' <summary>
     ''' Writes the table: its settings, border and formats, then its rows and columns (as
-    ''' sTableRow and sTableCol read them back), then its cells (as sCellText reads them back).
+    ''' sTableRow and sTableCol read them back), then its cells (as sCellText reads them back),
+    ''' then its cell views (the pictures).
     ''' </summary>
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean Implements iGraphicEntity2D.WriteToXML
         Dim tTag As String = XMLTag
@@ -875,6 +876,9 @@ Public Structure sTextTable
                     tCell.ColID = c
                     WriteCell(inFile, "CellText", tCell, inTabs + 1)
                 Next
+            Next
+            For i As Integer = 1 To CellViews.Count
+                CellViews.Items(i).WriteToXML(inFile, inTabs + 1)
             Next
             .WriteNodeEnd(tTag, inTabs)
         End With
@@ -943,6 +947,10 @@ Public Structure sTextTable
                         Call Resize(tCell.RowID, tCell.ColID)
                         Text(tCell.RowID, tCell.ColID) = tCell
                     End If
+                Case "CellView"
+                    Dim tCV As New sCellView2D
+                    tCV.ReadFromXML(inFile, "/CellView")
+                    CellViews.Add(tCV)
                 Case inEndTag, "/" & XMLTag
                     Exit Do
             End Select

@@ -36,6 +36,10 @@ Public Class CycleTests
         Return String.Join("|", Enumerable.Range(0, inDrg.GrViews.Count).Select(Function(k) inDrg.GrViews(k).BaseViewID))
     End Function
 
+    Private Shared Function CellViewCount(ByVal inDrg As cDrawing) As Integer
+        Return Enumerable.Range(0, inDrg.GrViews.Count).Sum(Function(k) inDrg.GrViews(k).View2D.Tables.Tables.Sum(Function(t) t.CellViews.Count))
+    End Function
+
     <Fact>
     Public Sub RunDetailingGivesTheDefaultSheetsEachWithViews()
         Dim tModel As String = Nothing
@@ -88,6 +92,9 @@ Public Class CycleTests
         For i As Integer = 0 To tOpened.Count - 1
             Assert.Equal(ViewIDs(cAppDet.Drawings(i)), ViewIDs(tOpened(i)))
         Next
+        ' The rebar shapes table on General Notes - 1 keeps its pictures.
+        Assert.True(CellViewCount(tOpened(1)) > 0)
+        Assert.Equal(CellViewCount(cAppDet.Drawings(1)), CellViewCount(tOpened(1)))
     End Sub
 
     <Fact>
