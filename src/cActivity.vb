@@ -261,6 +261,8 @@ Public Class cActivity
         Dim nNode As Windows.Forms.TreeNode
         For i = 0 To myActs.Count - 1
             nNode = inNode.Nodes.Add(myActs(i).Caption & " =" & myActs(i).Status.ToString)
+            ' An activity logged with a description and no status (an object count) shows the description.
+            If myActs(i).Status = FunctionResponse.None And Trim(myActs(i).Description) <> "" Then nNode.Text = myActs(i).Caption & " =" & myActs(i).Description
             nNode.Tag = myActs(i)
             nNode.Expand()
             myActs(i).PopulateTreeViewNode(nNode)
