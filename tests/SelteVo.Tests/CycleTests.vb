@@ -52,6 +52,12 @@ Public Class CycleTests
         ' each of the three beams on the beam framing plan.
         Assert.Equal(2, cAppDet.Drawings(7).GrViews.Count)
         Assert.Equal(3, cAppDet.Drawings(4).GrViews(0).View2D.Lines.Count)
+        ' The plan's grid lines are drawn, the slab sections keep to the drawing area, and a beam
+        ' section calls its top and bottom bars and its stirrup.
+        Assert.True(cAppDet.Drawings(3).GrViews(0).View2D.GridSystems.GridSys(1).DrawProperties.Visible)
+        Dim tNet As sRectangle2D = cAppDet.Drawings(7).GetNetArea
+        Assert.All(Enumerable.Range(0, 2), Sub(k) Assert.True(cAppDet.Drawings(7).GrViews(k).ProjectedBounds.MaxX <= tNet.X1 + tNet.Width))
+        Assert.Equal(3, cAppDet.Drawings(8).GrViews(1).View2D.RebarCalls.Count)
     End Sub
 
     <Fact>

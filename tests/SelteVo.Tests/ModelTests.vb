@@ -45,6 +45,10 @@ Public Class ModelTests
         Assert.Equal({300.0, 240.0, 18.0}, {tBack.Columns(5).Center.X, tBack.Columns(5).Center.Y, tBack.Columns(5).XSection.BotB})
         Assert.Equal(WallColLocationTypes.Below, tBack.Columns(5).Location)
         Assert.Equal({12.0, 144.0, 600.0, 480.0}, {tBack.Walls(1).Thickness, tBack.Walls(1).Height, tBack.Walls(1).CLine.Pt2.X, tBack.Walls(1).CLine.Pt2.Y})
+        ' The wall's outline as the slab plans draw it: 12 in across its centre line.
+        Dim tB As New sBounds2D(0)
+        tFirst.Walls.GetCombinedOutlinesInPlan(WallColLocationTypes.Below).UpdateBounds(tB)
+        Assert.Equal({594.0, 606.0, 240.0, 480.0}, {tB.MinX, tB.MaxX, tB.MinY, tB.MaxY})
     End Sub
 
     <Fact>
