@@ -36,6 +36,10 @@ Public Class CycleTests
         Return String.Join("|", Enumerable.Range(0, inDrg.GrViews.Count).Select(Function(k) inDrg.GrViews(k).BaseViewID))
     End Function
 
+    Private Shared Function CellViewCount(ByVal inDrg As cDrawing) As Integer
+        Return Enumerable.Range(0, inDrg.GrViews.Count).Sum(Function(k) inDrg.GrViews(k).View2D.Tables.Tables.Sum(Function(t) t.CellViews.Count))
+    End Function
+
     <Fact>
     Public Sub RunDetailingGivesTheDefaultSheetsEachWithViews()
         Dim tModel As String = Nothing
@@ -48,6 +52,12 @@ Public Class CycleTests
         ' each of the three beams on the beam framing plan.
         Assert.Equal(2, cAppDet.Drawings(7).GrViews.Count)
         Assert.Equal(3, cAppDet.Drawings(4).GrViews(0).View2D.Lines.Count)
+        ' The plan's grid lines are drawn, the slab sections keep to the drawing area, and a beam
+        ' section calls its top and bottom bars and its stirrup.
+        Assert.True(cAppDet.Drawings(3).GrViews(0).View2D.GridSystems.GridSys(1).DrawProperties.Visible)
+        Dim tNet As sRectangle2D = cAppDet.Drawings(7).GetNetArea
+        Assert.All(Enumerable.Range(0, 2), Sub(k) Assert.True(cAppDet.Drawings(7).GrViews(k).ProjectedBounds.MaxX <= tNet.X1 + tNet.Width))
+        Assert.Equal(3, cAppDet.Drawings(8).GrViews(1).View2D.RebarCalls.Count)
     End Sub
 
     <Fact>
@@ -88,6 +98,9 @@ Public Class CycleTests
         For i As Integer = 0 To tOpened.Count - 1
             Assert.Equal(ViewIDs(cAppDet.Drawings(i)), ViewIDs(tOpened(i)))
         Next
+        ' The rebar shapes table on General Notes - 1 keeps its pictures.
+        Assert.True(CellViewCount(tOpened(1)) > 0)
+        Assert.Equal(CellViewCount(cAppDet.Drawings(1)), CellViewCount(tOpened(1)))
     End Sub
 
     <Fact>
