@@ -230,11 +230,25 @@ Public Class fCDMain
 #End Region
 
 #Region "Edit"
+    ''' <summary>
+    ''' The editor takes the notes out of the view it is given and puts them back only on OK, so,
+    ''' as the title import does, it edits a prepared copy, which takes the view's place after OK.
+    ''' </summary>
     Private Sub miEditText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miEditText.Click
-        If CurrentView() Is Nothing Then Return
+        Dim i As Integer
+        Dim tView As cGrView2D = CurrentView()
+        If tView Is Nothing Then Return
         Dim tDlg As New fCDEditorText
-        tDlg.GRView2D = CurrentView()
+        Dim tCopy As cGrView2D = CType(tView.Clone, cGrView2D)
+        tCopy.PrepareForEditing()
+        tDlg.GRView2D = tCopy
         tDlg.ShowDialog(Me)
+        If tDlg.UserResponse = UserResponseTypes.OK Then
+            For i = 0 To myDrawing.GrViews.Count - 1
+                If myDrawing.GrViews(i) Is tView Then myDrawing.GrViews.SetItem(i, tCopy)
+            Next
+            myDrawing.ClearSelection()
+        End If
         myViewer.RefreshDisplay()
     End Sub
 
