@@ -151,6 +151,8 @@ Public Class fCDMain
     Private Sub miReRun_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miReRun.Click
         Dim tDlg As New OpenFileDialog
         tDlg.FileName = cAppDet.DetActivation.GetFileNameDrawings()
+        ' A relative name is taken from the dialog's last folder, so the model's folder is named in full.
+        If cAppDet.SafeModelFileName <> "" Then tDlg.FileName = IO.Path.ChangeExtension(cAppDet.SafeModelFileName, IO.Path.GetExtension(tDlg.FileName))
         Dim tFile As String = AskFile(tDlg, "Drawings (*.csdb;*.cedb)|*.csdb;*.cedb")
         If tFile = "" Then Return
         cAppDet.DetActivation.PreviousDetFile = tFile
