@@ -185,8 +185,9 @@ Public Class cDetailerSAFE
                     bndbP = pBeam.Bounds
                     compbeamRes = bndbC.CompareTo(bndbP)
                     ' The rules here match the slab loop: the rebar is generated if missing, then
-                    ' synchronized with the matching previous beam.
-                    If compbeamRes = ObjectCompareResults.ExactMatch Then
+                    ' synchronized with the matching previous beam. A previous beam that was not to be
+                    ' detailed (a similar beam) hands nothing to a beam that is.
+                    If compbeamRes = ObjectCompareResults.ExactMatch And (pBeam.ToBeDetailed Or Not cBeam.ToBeDetailed) Then
 
                         ' add back the baseviews
                         prevBeamBaseView = pBeam.BaseViews

@@ -97,6 +97,7 @@ Partial Public Class cDetailedSubModel
 
         Dim tObjI As cDetailedObject = Nothing
         Dim tObjO As cDetailedObject
+        Dim tObjH As cDetailedObject
         Dim tBndsList As sBounds3DList
         Dim tBndsI As sBounds3D
         Dim tBounds As sBounds3D
@@ -170,7 +171,9 @@ Partial Public Class cDetailedSubModel
                     Next
             End Select
 
-            If tCmpRes = ObjectCompareResults.ExactMatch AndAlso Not tObjO Is Nothing Then
+            ' A previous member that was not to be detailed (a similar member, without views) hands
+            ' nothing to a current object that is: that object keeps its own mark and views.
+            If tCmpRes = ObjectCompareResults.ExactMatch AndAlso Not tObjO Is Nothing AndAlso (tObjI.ToBeDetailed Or Not tObjO.ToBeDetailed) Then
                 ' The matched object's own views are dropped, so it ends up with exactly the
                 ' previous object's views, each repointed to it.
                 tObjO.BaseViews.Clear()
@@ -180,6 +183,15 @@ Partial Public Class cDetailedSubModel
                 Next
                 ' An empty previous caption never overwrites the current one.
                 If tObjI.Caption <> "" Then
+                    ' A master holding that caption as its new mark takes this object's new mark
+                    ' (with its similar members), so no two masters share a mark.
+                    For KK = 0 To tOcount
+                        tObjH = Me.DetObjects(KK)
+                        If tObjO.IsMaster AndAlso tObjH.IsMaster AndAlso tObjH IsNot tObjO AndAlso tObjH.Caption = tObjI.Caption Then
+                            tObjH.Caption = tObjO.Caption
+                            tObjH.AssignCaptionToSimilarObjects(tObjO.Caption, Me.DetObjects)
+                        End If
+                    Next
                     tObjO.Caption = tObjI.Caption
                 End If
             Else
@@ -240,14 +252,16 @@ Partial Public Class cDetailedSubModel
                     ' list are 1-based.
                     tBndsList.Add(tObjI.PreviousBounds())
 
-                    If tBndsList.Count() > 0 Then
+                    ' A previous member that was not to be detailed (a similar member) is no group of
+                    ' its own: its master's list holds its bounds.
+                    If tBndsList.Count() > 0 And tObjI.ToBeDetailed Then
                         For netColCount = 1 To tBndsList.Count()
                             tBndsI = tBndsList.Items(netColCount)
 
                             found = False
                             For k = 0 To tOcount
                                 tObjO = Me.DetObjects(k)
-                                tList = tObjO.GetSimilarDetObjIDs(False, True)
+                                tList = tObjO.GetSimilarDetObjIDs(True, True)
                                 ' Only current objects whose similar-ID array has an upper bound
                                 ' above zero (more than one entry) are treated as groups. Single
                                 ' objects are left to ConnectToPreviousModel.

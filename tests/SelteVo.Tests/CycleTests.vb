@@ -144,6 +144,32 @@ Public Class CycleTests
             Assert.Equal(tRevs(i) + 1, tRev.Count)
             Assert.Equal("Drawing Updated and Synchronized", tRev.Items(tRev.Count).Desc)
         Next
+        ' The beams keep their grouping: B1 on y = 0 and y = 480, B2 on x = 0.
+        Assert.Equal({"B1", "B2"}, Masters(tRerun).Select(Function(o) o.Caption).ToArray())
+    End Sub
+
+    Private Shared Function Masters(ByVal inModel As cDetailedModel) As cDetailedObject()
+        Dim tBeams As cDetailedObjects = inModel(DetModelTypes.BeamsRC).DetObjects
+        Return Enumerable.Range(0, tBeams.Count).Select(Function(i) tBeams(i)).Where(Function(o) o.IsMaster).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub ReRunAfterABeamLeftItsGroupGivesEveryBeamItsOwnMarkAndViews()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        tMain.CloseApplication(Nothing)
+
+        ' The beams from B3 on made deeper: the y = 480 line is no longer similar to B1 (y = 0)
+        ' and becomes a master; the previous mark of x = 0, B2, is its new mark.
+        Dim tText As String = File.ReadAllText(tModel)
+        Dim tAt As Integer = tText.IndexOf("<Caption>B3</Caption>")
+        File.WriteAllText(tModel, tText.Substring(0, tAt) & tText.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>"))
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
+        cAppDet.DetActivation.DetAvailable = True
+        Dim tMasters As cDetailedObject() = Masters(tMain.RunDetailing(tModel, ""))
+
+        Assert.Equal(3, tMasters.Select(Function(o) o.Caption).Distinct().Count())
+        Assert.All(tMasters, Sub(o) Assert.True(o.BaseViews.Count > 0, o.Caption))
     End Sub
 
 End Class
