@@ -198,6 +198,10 @@ Public Class cDetailerSAFE
                         Next
 
                         ' synch the Rebar Regions
+                        ' The previous beam, read back without its bars, gets them generated too, and its
+                        ' edited bars are put back on them, so that they carry over.
+                        If pBeam.IsRebarGenerated = False Then pBeam.GenerateRebars()
+                        pBeam.ApplyEditedRebarsToCurrent()
                         ' Rebar may need to be generated
                         If (cBeam.IsRebarGenerated = False) Then
                             cBeam.GenerateRebars()

@@ -1398,6 +1398,9 @@ Partial Public Class cDetObjBeamRC
         If mySpans.Count > 0 And mySupports.Count > 0 And (rDim) Then
             '
             myTol = cAppDet.PrefMain.Tol.Beams
+            ' The preferences are taken before their bar sizes are used: a beam read back holds
+            ' those of the time it was read.
+            myDetPref = cAppDet.PrefMain.Memb.BeamRC
             With cApp.RebarSet
                 .MaxBarSize = .Item(myDetPref.BarSelect.MaxSizeM)
                 .MinBarSize = .Item(myDetPref.BarSelect.MinSizeM)
@@ -1419,7 +1422,6 @@ Partial Public Class cDetObjBeamRC
 
 
             cAppDet.CurrentDetObj = Me
-            myDetPref = cAppDet.PrefMain.Memb.BeamRC
             Dim ss As String = Caption()
             ' Flexural bars and stirrups must exist before the schedule assigns marks to them.
             ' The 3D cage is marked stale for rebuilding.
