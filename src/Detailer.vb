@@ -185,8 +185,9 @@ Public Class cDetailerSAFE
                     bndbP = pBeam.Bounds
                     compbeamRes = bndbC.CompareTo(bndbP)
                     ' The rules here match the slab loop: the rebar is generated if missing, then
-                    ' synchronized with the matching previous beam.
-                    If compbeamRes = ObjectCompareResults.ExactMatch Then
+                    ' synchronized with the matching previous beam. A previous beam that was not to be
+                    ' detailed (a similar beam) hands nothing to a beam that is.
+                    If compbeamRes = ObjectCompareResults.ExactMatch And (pBeam.ToBeDetailed Or Not cBeam.ToBeDetailed) Then
 
                         ' add back the baseviews
                         prevBeamBaseView = pBeam.BaseViews
@@ -197,6 +198,10 @@ Public Class cDetailerSAFE
                         Next
 
                         ' synch the Rebar Regions
+                        ' The previous beam, read back without its bars, gets them generated too, and its
+                        ' edited bars are put back on them, so that they carry over.
+                        If pBeam.IsRebarGenerated = False Then pBeam.GenerateRebars()
+                        pBeam.ApplyEditedRebarsToCurrent()
                         ' Rebar may need to be generated
                         If (cBeam.IsRebarGenerated = False) Then
                             cBeam.GenerateRebars()
