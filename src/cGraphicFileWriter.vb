@@ -88,8 +88,36 @@ Public Class cGraphicFileWriter
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' A dimension line goes out as plain entities: its extension lines when Pt3 is off the line,
+    ''' the line from Pt1 to Pt2, and its caption as text at the middle of the line.
+    ''' </summary>
     Public Overridable Function WriteDimLine2D(ByVal inObj As sDimLine2D) As FunctionResponse
-        Return Nothing
+        Dim tLine As sLine2D = inObj.GetLine()
+        Dim tLen As Double = tLine.Length()
+        Dim tOff As Double = inObj.GetOffset()
+        If tOff <> 0 And tLen > 0 Then
+            ' The object-side ends lie tOff along the left normal of Pt1 to Pt2.
+            Dim tNx As Double = -(tLine.Pt2.Y - tLine.Pt1.Y) / tLen * tOff
+            Dim tNy As Double = (tLine.Pt2.X - tLine.Pt1.X) / tLen * tOff
+            Dim tExt As New sLine2D(tLine.Pt1.X + tNx, tLine.Pt1.Y + tNy, tLine.Pt1.X, tLine.Pt1.Y)
+            tExt.DrawProps = inObj.DrawProps
+            WriteLine2D(tExt)
+            tExt = New sLine2D(tLine.Pt2.X + tNx, tLine.Pt2.Y + tNy, tLine.Pt2.X, tLine.Pt2.Y)
+            tExt.DrawProps = inObj.DrawProps
+            WriteLine2D(tExt)
+        End If
+        WriteLine2D(tLine)
+        If inObj.Caption <> "" Then
+            ' The text turns with the line but is never upside down.
+            Dim tAng As Double = tLine.AngleDeg()
+            If tAng > 90 And tAng <= 270 Then tAng -= 180
+            Dim tText As New sTextBox(inObj.Caption, New sPoint2D((tLine.Pt1.X + tLine.Pt2.X) / 2, (tLine.Pt1.Y + tLine.Pt2.Y) / 2), tAng)
+            tText.TextProps = inObj.TextProps
+            tText.DrawProps = inObj.DrawProps
+            WriteTextBox2D(tText)
+        End If
+        Return FunctionResponse.OK
     End Function
     Public Overridable Function WriteRectangle(ByVal inFmt As sDrawProperties, ByVal inX1 As Double, ByVal inY1 As Double, ByVal inX2 As Double, ByVal inY2 As Double) As FunctionResponse
         Return Nothing
