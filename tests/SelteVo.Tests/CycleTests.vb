@@ -172,4 +172,24 @@ Public Class CycleTests
         Assert.All(tMasters, Sub(o) Assert.True(o.BaseViews.Count > 0, o.Caption))
     End Sub
 
+    <Fact>
+    Public Sub ReRunFromThePreviousFileInANewStartRepeatsNoViewID()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        tMain.CloseApplication(Nothing)
+
+        ' A new start (the ID counters from zero), as an activation naming the previous file
+        ' gives, after the beams from B3 on were made deeper: their views are new.
+        StartApp("SAFE")
+        Dim tText As String = File.ReadAllText(tModel)
+        Dim tAt As Integer = tText.IndexOf("<Caption>B3</Caption>")
+        File.WriteAllText(tModel, tText.Substring(0, tAt) & tText.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>"))
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
+        cAppDet.DetActivation.DetAvailable = True
+        Dim tRerun As cDetailedModel = tMain.RunDetailing(tModel, "")
+
+        Dim tIDs As String() = {tRerun.BaseViews, tRerun.GetBaseViews()}.SelectMany(Function(v) Enumerable.Range(0, v.Count).Select(Function(i) v(i).IDName)).ToArray()
+        Assert.Equal(tIDs.Length, tIDs.Distinct().Count())
+    End Sub
+
 End Class
