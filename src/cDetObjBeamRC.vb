@@ -939,11 +939,11 @@ Partial Public Class cDetObjBeamRC
         Dim vLine3D As sLine3D = inView.ViewLine
         Dim vLine2D As sLine2D = vLine3D.ToLine2D()
         Dim pX0 As Double = vLine2D.Pt1.X
-        ' For a view laid out by SetSectionViewProps, Pt2.Y is web width + 12. So pY1 equals
-        ' the web width and pY2 the half-length of the cut line: a 12 web gives pY1 12 and pY2
-        ' 24.
-        Dim pY1 As Double = vLine2D.Pt2.Y - 12.0!
-        Dim pY2 As Double = pY1 + 12.0!
+        ' pY1 is the web width of the beam as it is now, and pY2 the half-length of the cut line
+        ' (web width + 12 as SetSectionViewProps lays it out): a view carried over from a previous
+        ' detailing keeps its cut line after the beam was made wider.
+        Dim pY1 As Double = mySDObj.XSWebWidthForDist(pX0)
+        Dim pY2 As Double = vLine2D.Pt2.Y
         Dim yBase As Double = bnd.MinY
         Dim zTop As Double = bnd.MaxY
         Dim minZ As Double = bnd.MinZ
