@@ -454,7 +454,7 @@ Public Structure sDODrawingSizesList
     Public Function GetDrawingWidth(ByVal inSizesID As Integer, ByVal inSizeID As Integer) As Double
         Dim myUnits As String = Items(inSizesID).Units
         Select Case myUnits
-            Case "mm" : Return Items(inSizesID).Items(inSizeID).Width / 25.45
+            Case "mm" : Return Items(inSizesID).Items(inSizeID).Width / 25.4
             Case Else
                 Return Items(inSizesID).Items(inSizeID).Width
         End Select
@@ -462,7 +462,7 @@ Public Structure sDODrawingSizesList
     Public Function GetDrawingHeight(ByVal inSizesID As Integer, ByVal inSizeID As Integer) As Double
         Dim myUnits As String = Items(inSizesID).Units
         Select Case myUnits
-            Case "mm" : Return Items(inSizesID).Items(inSizeID).Height / 25.45
+            Case "mm" : Return Items(inSizesID).Items(inSizeID).Height / 25.4
             Case Else
                 Return Items(inSizesID).Items(inSizeID).Height
         End Select

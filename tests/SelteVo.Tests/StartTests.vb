@@ -31,6 +31,8 @@ Public Class StartTests
         Assert.Equal("30.00", cApp.WorkUnits.ConvertUnitAndFormatNumber(tBeam.GetMatProps().ConcFc, DataTypes.Stress))
         Assert.StartsWith("T", CType(tBeam.GetWebRebarExtents()(1), sRebarExtentStirrup).BarDesig)
         Assert.Equal("mm", cAppDet.PrefMain.Drg.Setup.DrgSizeUnits)
+        ' The A1 sheet is 594 mm wide, 25.4 mm to the inch.
+        Assert.Equal(594 / 25.4, cAppDet.DrgSizes.GetDrawingWidth(cAppDet.PrefMain.Drg.Setup.DrgSizesID, cAppDet.PrefMain.Drg.Setup.DrgSizeID), 9)
     End Sub
 
     ' A model file that is not there stops the run with its name, before any detailing.
