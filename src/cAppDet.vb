@@ -1180,7 +1180,7 @@ Partial Public Class cAppDet
                         cApp.WorkUnits.LengthName = "in"
                 End Select
 
-                theSet = "User"
+                theSet = cApp.RebarSet.GetCurrentSetTypeWithSample()
 
                 ' Unit preferences are written before the standard is activated and before member
                 ' preferences are reloaded from the system files.
@@ -1232,7 +1232,7 @@ Partial Public Class cAppDet
                         cApp.WorkUnits.LengthName = "in"
                 End Select
 
-                theSet = "User"
+                theSet = cApp.RebarSet.GetCurrentSetTypeWithSample()
 
                 SetDetUnitsDefaults(inCodeUnits)
                 thePref = PrefSets(DetPrefOptsMain.DetDimensionUnitMain)

@@ -47,15 +47,15 @@ Public Class cDetailingPrefSets
 #Region " Methods - Initialization from Detailing Resource Definition Files "
     ''' <summary>
     ''' Order matters here. SetPrefValUnitMain writes into the DimensionUnitMain preference, which
-    ''' exists only after the general set is loaded. The two unit values come from
-    ''' cAppDet.DetActivation, not from inAct.
+    ''' exists only after the general set is loaded. The standard comes from cAppDet.DetActivation,
+    ''' not from inAct; the rebar set is the set in use, as the Units page lists it.
     ''' </summary>
     Public Function InitializeFromSystemFiles(ByVal inAct As sDetAppActivation) As FunctionResponse
         InitializeMembPrefFromSystemFiles(inAct.DetStandards)
         InitializeGenPrefFromSystemFiles()
 
         Call SetPrefValUnitMain(DetDimensionUnitMain.DetStandard, cAppDet.DetActivation.DetStandards)
-        Call SetPrefValUnitMain(DetDimensionUnitMain.RebarSet, cAppDet.DetActivation.RebarSet)
+        Call SetPrefValUnitMain(DetDimensionUnitMain.RebarSet, cApp.RebarSet.GetCurrentSetTypeWithSample())
     End Function
 
 #Region " Detailing Member dependent preferences "
@@ -156,7 +156,7 @@ Public Class cDetailingPrefSets
         InitializeGenPrefFromSystemFilesInBinary()
 
         Call SetPrefValUnitMain(DetDimensionUnitMain.DetStandard, cAppDet.DetActivation.DetStandards)
-        Call SetPrefValUnitMain(DetDimensionUnitMain.RebarSet, cAppDet.DetActivation.RebarSet)
+        Call SetPrefValUnitMain(DetDimensionUnitMain.RebarSet, cApp.RebarSet.GetCurrentSetTypeWithSample())
     End Function
 
 #Region " Detailing Member dependent preferences "

@@ -190,6 +190,12 @@ L0:
 
     End Function
     ''' <summary>
+    ''' The current set as GetRebarSetTypesWithSample lists it, e.g. "ASTM (#3, #4, #5...)".
+    ''' </summary>
+    Public Function GetCurrentSetTypeWithSample() As String
+        Return GetRebarSetTypesWithSample(False)(myPrefType)
+    End Function
+    ''' <summary>
     ''' As the default property, Me(desig) gives a 1-based index in the current set. Text containing
     ''' "." or "," is read as an area; otherwise an exact name is tried, then the closest-area name,
     ''' then 1.

@@ -34,6 +34,8 @@ Public Class CoreTests
         Assert.Equal(inStandard, cAppDet.DetActivation.DetStandards)
         Assert.Equal(inSet, cAppDet.DetActivation.RebarSet)
         Assert.Equal(inSmallestBar, cApp.RebarSet.Desig(1))
+        ' The Units page's rebar set reads as its list item, e.g. "ASTM (#3, #4, #5...)".
+        Assert.StartsWith(inSet & " (", cAppDet.PrefSets.GetPrefValUnitMain(DetDimensionUnitMain.RebarSet))
     End Sub
 
     ' Model values are kip-in; the drawings show them in the standard's units, and preference
