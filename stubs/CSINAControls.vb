@@ -54,6 +54,9 @@ Namespace CSINAControls
         Public Sub New()
             MyBase.New()
             Me.DrawMode = System.Windows.Forms.DrawMode.OwnerDrawFixed
+            ' A list to pick from, its box drawn by OnDrawItem: Mono shows an editable box's text in
+            ' a text box only the font's height tall, which cuts the bottom off the letters.
+            Me.DropDownStyle = ComboBoxStyle.DropDownList
         End Sub
         Public Sub New(ByVal inContainer As IContainer)
             Me.New()
