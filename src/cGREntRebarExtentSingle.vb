@@ -185,11 +185,10 @@ Friend Class cGREntRebarExtentSingle
             myCBO.Items.AddRange(strDesig)
 
             For i As Integer = 0 To strDesig.GetUpperBound(0)
-                ' An entry is preselected only when it equals the whole callout text, compared
-                ' case-insensitively under Option Compare Text; after the Clear above, no
-                ' match means nothing is selected. Only the bar size is edited here, as there
-                ' is no count box.
-                If strDesig(i) = myCO.CallOut.TextPt.Text Then
+                ' The entry of the bar's own size is preselected, compared case-insensitively
+                ' under Option Compare Text; after the Clear above, no match means nothing is
+                ' selected. Only the bar size is edited here, as there is no count box.
+                If strDesig(i) = myExt.BarDesig Then
                     myCBO.SelectedIndex = i
                     Exit For
                 End If
