@@ -140,11 +140,32 @@ Public Class fCDMain
         tProj.SaveToXML(tFile, "")
     End Sub
 
+    ''' <summary>
+    ''' Reads the file's state and drawings and makes the detailed model it holds the one the tree
+    ''' and the editors work on. A file without drawings leaves the current ones; a file that
+    ''' holds neither drawings nor settings (preference values) is refused.
+    ''' </summary>
     Private Sub miOpenDrawings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miOpenDrawings.Click
         Dim tFile As String = AskFile(New OpenFileDialog, "Drawings (*.csdb;*.cedb;*.xml)|*.csdb;*.cedb;*.xml")
         If tFile = "" Then Return
+        Dim tDraws As cDrawings = cAppDet.Detailer.OpenDrawingsFromFile(tFile)
+        Dim tXML As New cXMLFile(tFile, OpenMode.Input)
+        Do Until tXML.EOF OrElse tXML.TagText = cAppDet.PrefSets.XMLTag
+            tXML.ReadNextLine()
+        Loop
+        tXML.CloseFile()
+        If tDraws.Count = 0 And tXML.TagText <> cAppDet.PrefSets.XMLTag Then
+            cApp.ShowMsgBox("The file " & tFile & " holds no drawings and no settings.")
+            Return
+        End If
         cAppDet.InitializeStateFromXML(tFile)
-        cAppDet.Drawings = cAppDet.Detailer.OpenDrawingsFromFile(tFile)
+        If tDraws.Count > 0 Then cAppDet.Drawings = tDraws
+        ' A .csdb has no root node, so the file is read whole as a project for its model.
+        Dim tProj As New cDetailedProject
+        tXML = New cXMLFile(tFile, OpenMode.Input)
+        tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
+        tXML.CloseFile()
+        If tProj.DetModel IsNot Nothing Then cAppDet.DetModel = tProj.DetModel
         UpdateDisplay()
     End Sub
 
