@@ -420,7 +420,8 @@ Public Class fCDMain
 
     ''' <summary>
     ''' Opens the chosen general preference as a form built from its XML. Member preferences build
-    ''' no form of their own (their pages show in fCDPrefGenObject).
+    ''' no form of their own (their pages show in fCDPrefGenObject). As in ShowObjectPrefs, each
+    ''' page's values are buffered and read back unless the answer is OK.
     ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
         Dim i As Integer
@@ -431,13 +432,18 @@ Public Class fCDMain
         Next
         Dim tList As New fCDGenListSelection
         tList.SetDataList(tCaps)
+        tList.Text = "Select Preference Pages"
+        tList.ShowDrawingOption = False
         tList.ShowDialog(Me)
         If tList.UserResponse <> UserResponseTypes.OK Then Return
         Dim tSel() As String = tList.GetSelectedList()
         For i = 1 To tSel.GetUpperBound(0)
+            Dim tPref As cDetPreferance = tPrefs(Array.IndexOf(tCaps, tSel(i)) - 1)
+            tPref.SaveValsInBuffer("TempPrefMain")
             Dim tDlg As New frmRCDGeneralXMLBasedForm
-            tDlg.DetPrefernce = tPrefs(Array.IndexOf(tCaps, tSel(i)) - 1)
+            tDlg.DetPrefernce = tPref
             tDlg.ShowDialog(Me)
+            If tDlg.UserResponse <> UserResponseTypes.OK Then tPref.ReadValsFromBuffer("TempPrefMain")
         Next
     End Sub
 
