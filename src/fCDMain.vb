@@ -140,11 +140,32 @@ Public Class fCDMain
         tProj.SaveToXML(tFile, "")
     End Sub
 
+    ''' <summary>
+    ''' Reads the file's state and drawings and makes the detailed model it holds the one the tree
+    ''' and the editors work on. A file without drawings leaves the current ones; a file that
+    ''' holds neither drawings nor settings (preference values) is refused.
+    ''' </summary>
     Private Sub miOpenDrawings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miOpenDrawings.Click
         Dim tFile As String = AskFile(New OpenFileDialog, "Drawings (*.csdb;*.cedb;*.xml)|*.csdb;*.cedb;*.xml")
         If tFile = "" Then Return
+        Dim tDraws As cDrawings = cAppDet.Detailer.OpenDrawingsFromFile(tFile)
+        Dim tXML As New cXMLFile(tFile, OpenMode.Input)
+        Do Until tXML.EOF OrElse tXML.TagText = cAppDet.PrefSets.XMLTag
+            tXML.ReadNextLine()
+        Loop
+        tXML.CloseFile()
+        If tDraws.Count = 0 And tXML.TagText <> cAppDet.PrefSets.XMLTag Then
+            cApp.ShowMsgBox("The file " & tFile & " holds no drawings and no settings.")
+            Return
+        End If
         cAppDet.InitializeStateFromXML(tFile)
-        cAppDet.Drawings = cAppDet.Detailer.OpenDrawingsFromFile(tFile)
+        If tDraws.Count > 0 Then cAppDet.Drawings = tDraws
+        ' A .csdb has no root node, so the file is read whole as a project for its model.
+        Dim tProj As New cDetailedProject
+        tXML = New cXMLFile(tFile, OpenMode.Input)
+        tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
+        tXML.CloseFile()
+        If tProj.DetModel IsNot Nothing Then cAppDet.DetModel = tProj.DetModel
         UpdateDisplay()
     End Sub
 
@@ -399,7 +420,8 @@ Public Class fCDMain
 
     ''' <summary>
     ''' Opens the chosen general preference as a form built from its XML. Member preferences build
-    ''' no form of their own (their pages show in fCDPrefGenObject).
+    ''' no form of their own (their pages show in fCDPrefGenObject). As in ShowObjectPrefs, each
+    ''' page's values are buffered and read back unless the answer is OK.
     ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
         Dim i As Integer
@@ -410,13 +432,18 @@ Public Class fCDMain
         Next
         Dim tList As New fCDGenListSelection
         tList.SetDataList(tCaps)
+        tList.Text = "Select Preference Pages"
+        tList.ShowDrawingOption = False
         tList.ShowDialog(Me)
         If tList.UserResponse <> UserResponseTypes.OK Then Return
         Dim tSel() As String = tList.GetSelectedList()
         For i = 1 To tSel.GetUpperBound(0)
+            Dim tPref As cDetPreferance = tPrefs(Array.IndexOf(tCaps, tSel(i)) - 1)
+            tPref.SaveValsInBuffer("TempPrefMain")
             Dim tDlg As New frmRCDGeneralXMLBasedForm
-            tDlg.DetPrefernce = tPrefs(Array.IndexOf(tCaps, tSel(i)) - 1)
+            tDlg.DetPrefernce = tPref
             tDlg.ShowDialog(Me)
+            If tDlg.UserResponse <> UserResponseTypes.OK Then tPref.ReadValsFromBuffer("TempPrefMain")
         Next
     End Sub
 
