@@ -781,7 +781,8 @@ Public Structure sSDXSBarSlots
 
     ''' <summary>
     ''' Bar slots in inNCol rows along X, over a length inL centred on the origin and no farther
-    ''' apart than inMaxSpc. The rows are as far apart as the slots in a row.
+    ''' apart than inMaxSpc. The rows are as far apart as the slots in a row; a slot's W is its
+    ''' row (1, 2, ...), its layer, as in the constructor below.
     ''' </summary>
     Public Sub New(ByVal inL As Double, ByVal inNCol As Integer, ByVal inMaxSpc As Double)
         Dim aSp As Double
@@ -794,6 +795,7 @@ Public Structure sSDXSBarSlots
             For i As Integer = 1 To myNRow
                 k += 1
                 Slots.Points(k) = New sPoint2D(-inL / 2 + (i - 1) * aSp, (j - (myNCol + 1) / 2) * aSp)
+                Slots.Points(k).W = j
             Next i
         Next j
     End Sub
