@@ -146,6 +146,8 @@ Partial Public Structure sSDModel
         Dim tL As Double = inFact.Length
         GridSystems.Scale(tL, tL)
         For i = 1 To GridSystems.Count
+            Dim tOrg As sOriginPoint = GridSystems.GridSys(i).Origin
+            tOrg.Point.X *= tL : tOrg.Point.Y *= tL : tOrg.Point.Z *= tL : GridSystems.GridSys(i).Origin = tOrg
             For j = 1 To GridSystems.GridSys(i).GridLines.Count
                 With GridSystems.GridSys(i).GridLines.GridLines(j)
                     .Cord *= tL : .BubbleSize *= tL : .StartPt.Scale(tL, tL) : .EndPt.Scale(tL, tL)
