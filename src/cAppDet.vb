@@ -70,6 +70,20 @@ Partial Public Class cAppDet
     Public Shared Function GetObjectIdCounts() As Integer()
         Return myObjIdCounts
     End Function
+    ''' <summary>
+    ''' Raises each counter to at least the highest ID of its type the file holds ("ID 04-000030"
+    ''' raises the base view count to 30), so that no new ID repeats one read from it.
+    ''' </summary>
+    Public Shared Sub RaiseObjectIdCounts(ByVal inFileName As String)
+        Dim tFile As New cXMLFile(inFileName, OpenMode.Input)
+        Dim tID As String
+        Do Until tFile.EOF
+            tFile.ReadNextLine()
+            tID = tFile.ValString
+            If tID Like "ID ##-######" Then myObjIdCounts(CInt(Mid(tID, 4, 2))) = Math.Max(myObjIdCounts(CInt(Mid(tID, 4, 2))), CInt(Mid(tID, 7)))
+        Loop
+        tFile.CloseFile()
+    End Sub
 
 
     ''' <summary>

@@ -128,23 +128,14 @@ Public Class cDetailer
     ''' <summary>
     ''' The detailed model saved in the previous detailing file (its model node), read into a new
     ''' model of the same kind as the current one. It stays empty when the file holds no model.
-    ''' The object ID counters are first raised past every ID the file holds ("ID 04-000030"
-    ''' raises the base view count to 30), so that no new ID repeats one of them.
+    ''' The object ID counters are first raised past every ID the file holds.
     ''' </summary>
     Public Function ReadPreviousModel() As cDetailedModel
         Dim tPrevM As cDetailedModel = CType(Activator.CreateInstance(cAppDet.DetModel.GetType), cDetailedModel)
         Dim tMXML As String = cAppDet.DetActivation.GetModelXMLTag()
+        cAppDet.RaiseObjectIdCounts(cAppDet.DetActivation.PreviousDetFile)
         Dim tPrevFile As New cXMLFile(cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
-        Dim tCounts() As Integer = cAppDet.GetObjectIdCounts()
-        Dim tID As String
 
-        Do Until tPrevFile.EOF
-            tPrevFile.ReadNextLine()
-            tID = tPrevFile.ValString
-            If tID Like "ID ##-######" Then tCounts(CInt(Mid(tID, 4, 2))) = Math.Max(tCounts(CInt(Mid(tID, 4, 2))), CInt(Mid(tID, 7)))
-        Loop
-        tPrevFile.CloseFile()
-        tPrevFile = New cXMLFile(cAppDet.DetActivation.PreviousDetFile, OpenMode.Input)
         Do Until tPrevFile.EOF
             tPrevFile.ReadNextLine()
             If tPrevFile.TagText = tMXML Then

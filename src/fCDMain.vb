@@ -159,6 +159,7 @@ Public Class fCDMain
             Return
         End If
         cAppDet.InitializeStateFromXML(tFile)
+        cAppDet.RaiseObjectIdCounts(tFile)
         If tDraws.Count > 0 Then cAppDet.Drawings = tDraws
         ' A .csdb has no root node, so the file is read whole as a project for its model.
         Dim tProj As New cDetailedProject
