@@ -160,6 +160,16 @@ Public Structure sDODefObjScale
         ScaleFraming = cAppDet.DrgScales.FindClosestScaleFact(ScaleFraming * inFact)
     End Sub
 
+    ''' <summary>
+    ''' The section scale for a cut inLength long: ScaleXsX or, for a cut longer than the sheet's
+    ''' drawing area is wide at that scale, the next standard scale that fits it.
+    ''' </summary>
+    Public Function GetSectionScale(ByVal inLength As Double) As Double
+        Dim aNetW As Double = New cDrawing("Temp", cAppDet.PrefMain.Drg.Setup).GetNetArea.Width
+        GetSectionScale = ScaleXsX
+        If inLength / ScaleXsX > aNetW Then GetSectionScale = cAppDet.DrgScales.FindClosestHigherScaleFact(inLength / aNetW)
+    End Function
+
     Public Function UpdateFromPrefs(ByVal inPref As cDetPreferance) As FunctionResponse
         'Preferences are used to update data required for views
         'use base prefrences first these might be used by individal objects to update their values

@@ -53,7 +53,6 @@ Partial Public Class cDetObjMatRC
                        MemberDetViewTypes.PlanBot, aScale, aScale, aBounds, aLine, aPt)
         Dim aPB As sBounds2D = PlaneBounds()
         Dim aDef As sDODefObjScale = cAppDet.PrefMain.Memb.Slab.DefScales
-        Dim aNetW As Double = New cDrawing("Temp", cAppDet.PrefMain.Drg.Setup).GetNetArea.Width
         For i = 1 To 2 * aDef.NoOfXS
             Dim aF As Double = ((i - 1) Mod aDef.NoOfXS + 1) / (aDef.NoOfXS + 1)
             If i <= aDef.NoOfXS Then
@@ -61,8 +60,7 @@ Partial Public Class cDetObjMatRC
             Else
                 aLine = New sLine3D(aPB.MinX + aPB.Width * aF, aPB.MinY - aPB.Height * 0.1, 0, aPB.MinX + aPB.Width * aF, aPB.MaxY + aPB.Height * 0.1, 0)
             End If
-            Dim aSX As Double = aDef.ScaleXsX
-            If aLine.Length / aSX > aNetW Then aSX = cAppDet.DrgScales.FindClosestHigherScaleFact(aLine.Length / aNetW)
+            Dim aSX As Double = aDef.GetSectionScale(aLine.Length)
             AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aDef.GetSectionCaption(i), MemberDetViewTypes.Section, _
                            aSX, aSX / 2, New sBounds3D(-1, aPB.Far - 24, -1, aLine.Length + 2, aPB.Near + 24, 100), aLine, aPt).IDTag = i.ToString
         Next

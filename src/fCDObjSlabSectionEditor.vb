@@ -701,10 +701,6 @@ Public Class fCDObjSlabSectionEditor
 
         modelBounds = myDetObj.PlaneBounds
 
-        Dim defWithX As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleXsX
-        ' Default cuts use half the preferred width as height. DrawXSLine uses the full width.
-        Dim defHeightY As Double = defWithX / 2.0#
-
         Dim aLinc As sLine3D
         Dim cline As cGRSymSectionLine
         Dim aStr() As String
@@ -752,6 +748,9 @@ Public Class fCDObjSlabSectionEditor
         'was aLine but might have to wor through this
         aLinc = New sLine3D(minX, minY, 0, maxX, maxY, 0)
         aName = cAppDet.PrefMain.Memb.Slab.DefScales.GetSectionCaption(cnt, aStr)
+        Dim defWithX As Double = cAppDet.PrefMain.Memb.Slab.DefScales.GetSectionScale(aLinc.Length)
+        ' Default cuts use half the width scale as height. DrawXSLine uses the full width.
+        Dim defHeightY As Double = defWithX / 2.0#
 
         myBV = New cDetBaseView( _
             cAppDet.GenerateDetItemID(DetItemTypes.BaseView), _
@@ -806,9 +805,6 @@ Public Class fCDObjSlabSectionEditor
 
         modelBounds = myDetObj.PlaneBounds
 
-        Dim defWithX As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleXsX
-        Dim defHeightY As Double = defWithX
-
         Dim aLinc As sLine3D
         Dim cline As cGRSymSectionLine
         Dim aStr() As String
@@ -844,6 +840,8 @@ Public Class fCDObjSlabSectionEditor
         'was aLine but might have to wor through this
         aLinc = New sLine3D(minX, minY, 0, maxX, maxY, 0)
         aName = cAppDet.PrefMain.Memb.Slab.DefScales.GetSectionCaption(cnt, aStr)
+        Dim defWithX As Double = cAppDet.PrefMain.Memb.Slab.DefScales.GetSectionScale(aLinc.Length)
+        Dim defHeightY As Double = defWithX
 
         myBV = New cDetBaseView( _
             cAppDet.GenerateDetItemID(DetItemTypes.BaseView), _
