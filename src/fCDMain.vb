@@ -264,8 +264,8 @@ Public Class fCDMain
 
     ''' <summary>
     ''' Lays the chosen kinds of view of the chosen sub models out on new drawings, or, with the
-    ''' dialog's new-drawing box cleared, on the current drawing. The selection dialog's lists are
-    ''' 1-based, slot 0 unused, both ways.
+    ''' dialog's new-drawing box cleared, on the current drawing below its views, what does not fit
+    ''' there on new drawings. The selection dialog's lists are 1-based, slot 0 unused, both ways.
     ''' </summary>
     Private Sub miAddViews_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAddViews.Click
         Dim i, j, k As Integer
@@ -299,14 +299,36 @@ Public Class fCDMain
         If tViews.Count = 0 Then Return
         Dim tDraws As cDrawings = cDetailer.GetDrawingsForViews(tViews, DrawingTypes.Blank, _
             New cDrawing("Temp", cAppDet.PrefMain.Drg.Setup))
+        If Not tDlg.AddNewDrawingOption And myDrawing IsNot Nothing Then
+            ' The part of the current drawing that holds no view is its net area below its lowest
+            ' view. The rows of the first new drawing that fit there move down onto it; the rows
+            ' left move up to the top of that drawing.
+            Dim tOld As New sBounds2D(1)
+            Dim tNew As New sBounds2D(1)
+            Dim tTop As Double = Single.MinValue
+            Dim tDy As Double = 0
+            For k = 0 To myDrawing.GrViews.Count - 1
+                If myDrawing.GrViews(k).Alive Then tOld.Update(myDrawing.GrViews(k).ProjectedBounds)
+            Next
+            For k = 0 To tDraws(0).GrViews.Count - 1
+                tNew.Update(tDraws(0).GrViews(k).ProjectedBounds)
+            Next
+            If tOld.IsValid Then tDy = Math.Min(0, tOld.MinY - cAppDet.PrefMain.Drg.ViewPlaceOpts.ViewGapY - tNew.MaxY)
+            For k = tDraws(0).GrViews.Count - 1 To 0 Step -1
+                If tDraws(0).GrViews(k).ProjectedBounds.MinY + tDy >= myDrawing.GetNetArea.Y1 Then
+                    tDraws(0).GrViews(k).Move(0, tDy, 0)
+                    myDrawing.GrViews.Add(tDraws(0).GrViews(k), "")
+                    tDraws(0).GrViews.Remove(k)
+                Else
+                    tTop = Math.Max(tTop, tDraws(0).GrViews(k).ProjectedBounds.MaxY)
+                End If
+            Next
+            For k = 0 To tDraws(0).GrViews.Count - 1
+                tDraws(0).GrViews(k).Move(0, tNew.MaxY - tTop, 0)
+            Next
+        End If
         For i = 0 To tDraws.Count - 1
-            If tDlg.AddNewDrawingOption Or myDrawing Is Nothing Then
-                cAppDet.Drawings.Add(tDraws(i))
-            Else
-                For k = 0 To tDraws(i).GrViews.Count - 1
-                    myDrawing.GrViews.Add(tDraws(i).GrViews(k), "")
-                Next
-            End If
+            If tDraws(i).GrViews.Count > 0 Then cAppDet.Drawings.Add(tDraws(i))
         Next
         UpdateDisplay()
     End Sub
