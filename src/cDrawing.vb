@@ -615,7 +615,7 @@ Public Partial Class cDrawing
 
     ' draw title block
     If mySetUp.ShowTitleBlock Then
-      myTitle.WriteToGraphicFile(newDXF)
+      myTitleView.WriteToGraphicFile(newDXF)
     End If
 
     ' draw views
@@ -649,7 +649,7 @@ Public Partial Class cDrawing
 
     ' draw title block
     If mySetUp.ShowTitleBlock Then
-      myTitle.WriteToGraphicFile(newDWG)
+      myTitleView.WriteToGraphicFile(newDWG)
     End If
 
     ' draw views

@@ -155,6 +155,23 @@ Public Class DrawingFileTests
         Directory.Delete(tDir, True)
     End Sub
 
+    ' A sheet made after a title block was imported writes the imported block, as it shows it.
+    <Fact>
+    Public Sub SheetWithImportedTitleBlockWritesItToDXFAndDWG()
+        StartWithViewOptions()
+        Dim tTitle As New sView2D("T")
+        Dim tL As New sLine2D(1, 4, 21, 4) : tL.DispTag = "SlabOL" : tTitle.Lines.Add(tL)
+        tTitle.FinalizeView()
+        cAppDet.PrefMain.Drg.Setup.ImportedTitleView = tTitle
+        cAppDet.PrefMain.Drg.Setup.ImportedTitle = True
+        Dim tDir As String = NewFolder()
+        MakePage("T").SavetoDXF(Path.Combine(tDir, "T.dxf"), 1)
+        MakePage("T").SavetoDWG(Path.Combine(tDir, "T.dwg"), 1)
+        Assert.Contains("LINE ConcreteEdges 1,4 21,4", ReadBack(Path.Combine(tDir, "T.dxf")))
+        Assert.Contains("LINE ConcreteEdges CONTINUOUS 1,4,0,21,4,0", File.ReadAllLines(Path.Combine(tDir, "T.dwg")))
+        Directory.Delete(tDir, True)
+    End Sub
+
     <Fact>
     Public Sub PageSavedToXMLReadsBackWithTheSameViewsAndEntities()
         StartWithViewOptions()
