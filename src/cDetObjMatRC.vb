@@ -1844,6 +1844,33 @@ Partial Public Class cDetObjMatRC
             Return myCurrDetRegion
         End Get
     End Property
+    ''' <summary>
+    ''' The regions of layer inLayer by name (the strip's, with "(Seg-n)" for a strip of several
+    ''' segments), each tagged with its index in myDetRegions; the list is 1-based whatever
+    ''' inZeroBased.
+    ''' </summary>
+    Public Overrides Function GetDetRegionList(ByVal inZeroBased As Boolean, ByVal inLayer As RebarStripLayerTypes) As sSelectableList
+        Dim aList As New sSelectableList(0)
+        For i = 1 To myDetRegions.Count
+            If myDetRegions(i).LayerID = inLayer Then aList.Add(myDetRegions(i).IDName, False, i.ToString)
+        Next
+        Return aList
+    End Function
+    ''' <summary>
+    ''' Region inIndex of myDetRegions becomes the current one; it shares the region's quads and
+    ''' bars, so its edits are the region's. Its outline in the editing plan (DR###) is drawn red.
+    ''' </summary>
+    Public Overrides Sub SetDetRegion(ByVal inIndex As Integer)
+        myCurrDetRegion = New cDetRegionMat(myDetRegions(inIndex), Me)
+        myCurrDetRegion.Caption = myDetRegions(inIndex).IDName
+        With myEditingView.View2D.Areas
+            For i = 1 To .Count
+                If .Polygon(i).IDName = "DR" & Format(inIndex, "00#") Then myCurrDetRegOL = .Polygon(i)
+            Next
+        End With
+        myCurrDetRegOL.DrawProps = New sDrawProperties(Color.Red, 2)
+        myCurrDetRegOL.DispTag = "OK"
+    End Sub
     Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As Viewer.cGraphicViewerGDI) As Boolean
         '-------------------------- Draw the Rebar Stuff from Slab Detailer -------------
         myEditingView.AssignViewPropsFromViewOpts()

@@ -397,7 +397,6 @@ Public Class fCDMain
         If cAppDet.DetModel(DetModelTypes.Slabs) Is Nothing Then Return
         Dim tDlg As New fCDObjSlabRebarEditor
         tDlg.DetailedObjects = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects
-        tDlg.InitializeDisplayMultiObj()
         tDlg.ShowDialog(Me)
         AfterRebarEditing(cAppDet.DetModel(DetModelTypes.Slabs), tDlg.UserResponse)
     End Sub

@@ -608,6 +608,7 @@ Public Class fCDObjSlabRebarEditor
                     .ShowGrid = False
                     .SnapGrid = True
                     .TextBox = txtXS
+                    .ComboBox1 = cboPicBox
                     .ResetView(True)
                 End With
 

@@ -735,13 +735,14 @@ Partial Public Structure sDetailRegionMat
 		'used to save information to the save file.
 		Dim IsOk As Boolean
 
-		' Default tag when none is set. Only the ID name, original centre line, outline and both
-		' quad sets are saved, bottom quads before top.
+		' Default tag when none is set. Only the ID name, layer, original centre line, outline and
+		' both quad sets are saved, bottom quads before top.
 		If Me.XMLTag = "" Then Me.XMLTag = "DetailRegionMat"
 
 		With inFile
 			.WriteNodeStart(Me.XMLTag, inTabs)
 			.WriteValueLine("IDName", Me.IDName, inTabs)
+			.WriteValueLine("LayerID", CInt(Me.LayerID), inTabs + 1)
 			Me.CLOrginal.XMLTag = "CLOriginal"
 			Me.CLOrginal.WriteToXML(inFile, inTabs + 1)
 			Me.OLine.XMLTag = "Outline"
@@ -760,8 +761,8 @@ Partial Public Structure sDetailRegionMat
 	End Function
 
     ''' <summary>
-    ''' Reads back what WriteToXML writes: the ID name, original centre line, outline and both quad
-    ''' sets, up to inEndTag or this region's closing tag.
+    ''' Reads back what WriteToXML writes: the ID name, layer, original centre line, outline and both
+    ''' quad sets, up to inEndTag or this region's closing tag.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         With inFile
@@ -769,6 +770,7 @@ Partial Public Structure sDetailRegionMat
                 .ReadNextLine()
                 Select Case .TagText
                     Case "IDName" : Me.IDName = .ValString
+                    Case "LayerID" : Me.LayerID = .ValInteger
                     Case "CLOriginal" : Me.CLOrginal.ReadFromXML(inFile, .TagTextEnd)
                     Case "Outline" : Me.OLine.ReadFromXML(inFile, .TagTextEnd)
                     Case "BotQuads" : Me.BotQuads.ReadFromXML(inFile, .TagTextEnd)

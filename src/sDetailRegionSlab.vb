@@ -1470,11 +1470,12 @@ Public Structure sDetailRegionSlab
         If Me.XMLTag = "" Then
             Me.XMLTag = "DetailRegionSlab"
         End If
-        ' Only the ID, original centre line, outline and quads are written. Profiles, supports,
-        ' spans and columns are not saved and must be rebuilt after loading.
+        ' Only the ID, layer, original centre line, outline and quads are written. Profiles,
+        ' supports, spans and columns are not saved and must be rebuilt after loading.
         With inFile
             .WriteNodeStart(Me.XMLTag, inTabs)
             .WriteValueLine("IDName", Me.IDName, inTabs)
+            .WriteValueLine("LayerID", CInt(Me.LayerID), inTabs + 1)
 
             ' Child tag names are fixed, and ReadFromXML matches on exactly these names.
             Me.CLOrginal.XMLTag = "CLOriginal"
@@ -1516,6 +1517,8 @@ Public Structure sDetailRegionSlab
                     ' Option Compare Text makes these tag matches case-insensitive.
                     Case "IDName"
                         Me.IDName = .ValString
+                    Case "LayerID"
+                        Me.LayerID = CType(.ValInteger, RebarStripLayerTypes)
                     Case "CLOriginal"
                         Me.CLOrginal.ReadFromXML(inFile, .TagTextEnd)
                     Case "Outline"

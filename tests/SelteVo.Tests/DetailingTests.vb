@@ -149,6 +149,34 @@ Public Class DetailingTests
         Assert.Equal(0.0, T1(1) + T2(1) + B1(1) + B2(1))
     End Sub
 
+    ' The Slab Rebar Editor on a saved detailing read back: each layer lists its own strips, and
+    ' the strip picked becomes the current region, whose bar edits are the slab's own bars.
+    <Fact>
+    Public Sub SlabRebarEditorListsEachLayersStripsOfASavedDetailingAndEditsThePickedOne()
+        Detail(ReadModel(ExampleXml() & "<RebarStrips>" & vbLf & Strip("CSA", "StripA", 0, 240, 600, 240, 120, myStripA) &
+            Strip("CSB", "StripB", 300, 0, 300, 480, 120, myStripB) & "</RebarStrips>" & vbLf))
+        Dim tName As String = Path.GetTempFileName()
+        Call New cDetailerMain().SaveDetailing(tName, True, True, True)
+        Dim tProj As New cDetailedProject
+        Dim tFile As New cXMLFile(tName, OpenMode.Input)
+        tProj.ReadFromXML(tFile, "/" & tProj.XMLTag)
+        tFile.CloseFile()
+        Dim tSlab As cDetObjSlabRC = tProj.DetModel(DetModelTypes.Slabs).DetObjects.Item(0)
+        tSlab.GenerateRebarPlanForEditing()
+        Assert.Equal({"CSA"}, tSlab.GetDetRegionList(False, RebarStripLayerTypes.StripA).Values(True))
+        Dim tList As sSelectableList = tSlab.GetDetRegionList(False, RebarStripLayerTypes.StripB)
+        Assert.Equal({"CSB"}, tList.Values(True))
+        tSlab.SetDetRegion(CInt(tList(1).Tag))
+        Dim tDR As cDetRegionMat = CType(tSlab.CurrentDetRegion, cDetRegionMat)
+        Assert.Equal("CSB", tDR.Caption)
+        Dim tExt As sRebarExtentStrip = CType(tDR.DetailedRegion.TopQuads(1).AstProf.Peaks(1).BarExts(1), sRebarExtentStrip)
+        tExt.BarDesig = "#6"
+        tDR.UpdateRebarExtent(tExt, "Top001|Asp001|Ext001|001")
+        tSlab.SetDetRegion(CInt(tList(1).Tag))
+        tDR = CType(tSlab.CurrentDetRegion, cDetRegionMat)
+        Assert.Equal("#6", CType(tDR.DetailedRegion.TopQuads(1).AstProf.Peaks(1).BarExts(1), sRebarExtentStrip).BarDesig)
+    End Sub
+
     <Fact>
     Public Sub MatAndFootingGetTheirBars()
         Const tMatSt As String = "0,2,1;60,3,0.5;120,1,1.5;180,0,2.5;240,1,1.5;300,3,0.5;360,2,1"
