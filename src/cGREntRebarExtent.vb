@@ -370,19 +370,17 @@ Friend Class cGREntRebarExtent
             myTB.Left = CInt(tX - 60)
             myTB.Top = CInt(tY)
             myTB.Height = myCBO.Height
-            Dim tCallMark As String
             Dim CallDesig As String
             Dim strDesig() As String
             Dim CallNumber, i As Integer
-            'extract call marking from call text
-            tCallMark = myCall.CallOut.TextPt.Text
-            CallDesig = cApp.RebarSet.GetBarDesignation(tCallMark)
-            CallNumber = cApp.RebarSet.GetBarNumbers(tCallMark)
+            'the bar's own size and count (a slab editing call-out may show no count)
+            CallDesig = myRE.BarDesig
+            CallNumber = myRE.NumbBarsTot
             'load all possible designations
             strDesig = (cApp.RebarSet.Designations(True))
             ' Option Compare Text makes this match case-insensitive; with no match,
-            ' SelectedIndex is left as is. Both controls are refilled from the callout text on
-            ' every call.
+            ' SelectedIndex is left as is. Both controls are refilled from the bar on every
+            ' call.
             For i = 0 To strDesig.GetUpperBound(0)
                 If strDesig(i) = CallDesig Then
                     myCBO.SelectedIndex = i

@@ -1596,7 +1596,7 @@ L0:
             Case GrViewerModes.SlectInRect2D
                Exit Sub
             Case GrViewerModes.SelectGen
-               myModel.OnDoubleClick(myMouseMovement, myDrawMode)
+               If myModel IsNot Nothing Then myModel.OnDoubleClick(myMouseMovement, myDrawMode)
                Exit Sub
             Case GrViewerModes.RotateCamera, GrViewerModes.ZoomInOut
                Exit Sub

@@ -175,6 +175,16 @@ Public Class DetailingTests
         tSlab.SetDetRegion(CInt(tList(1).Tag))
         tDR = CType(tSlab.CurrentDetRegion, cDetRegionMat)
         Assert.Equal("#6", CType(tDR.DetailedRegion.TopQuads(1).AstProf.Peaks(1).BarExts(1), sRebarExtentStrip).BarDesig)
+        ' The bar's edit boxes show its own count and size, though its editing call-out shows no count.
+        cAppDet.PrefMain.Memb.Slab.SetRebarCallOptsForEditing()
+        tDR.GenerateView()
+        Dim tViewer As New cGraphicViewerGDI(New Windows.Forms.PictureBox)
+        tViewer.TextBox = New Windows.Forms.TextBox
+        tViewer.ComboBox1 = New Windows.Forms.ComboBox
+        tViewer.ComboBox1.Items.AddRange(cApp.RebarSet.Designations(True))
+        tDR.RebarExtents(0).Selected = True
+        tDR.RebarExtents(0).Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
+        Assert.Equal(tExt.NumbBarsTot & "-#6", tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
     End Sub
 
     <Fact>
