@@ -214,6 +214,10 @@ Public Class cDetailerSAFE
                 Next
             Next
 
+            ' The sub-model's generation runs as in a first run (the other beams get their bars), and
+            ' the schedule the tables show is then marked afresh from the synchronized bars.
+            curBMSubMod.GenerateRebars()
+            curBMSubMod.UpdateRebarsAfterEditing()
         End If
 
         ' update the representation of views

@@ -137,6 +137,10 @@ Partial Public Class cDetailerETABS
             Loop
 
             lFileXML.CloseFile()
+            ' As in a first run the sub-model's generation gives the other beams their bars, and the
+            ' schedule the tables show is marked afresh from the synchronized bars.
+            lDetSubModel.GenerateRebars()
+            lDetSubModel.UpdateRebarsAfterEditing()
         End If
 
     End Function

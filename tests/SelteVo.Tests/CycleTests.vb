@@ -148,6 +148,23 @@ Public Class CycleTests
         Assert.Equal({"B1", "B2"}, Masters(tRerun).Select(Function(o) o.Caption).ToArray())
     End Sub
 
+    Private Shared Function BeamSchedule(ByVal inModel As cDetailedModel) As String
+        Return String.Join(" ", inModel(DetModelTypes.BeamsRC).GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Mark & "x" & r.Numbers))
+    End Function
+
+    <Fact>
+    Public Sub ReRunKeepsTheBeamScheduleTheTablesShow()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        Dim tFirst As String = BeamSchedule(cAppDet.DetModel)
+        tMain.CloseApplication(Nothing)
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
+        cAppDet.DetActivation.DetAvailable = True
+        ' The same bars, marks and numbers as the first run gave, with the model unchanged.
+        Assert.NotEmpty(tFirst)
+        Assert.Equal(tFirst, BeamSchedule(tMain.RunDetailing(tModel, "")))
+    End Sub
+
     Private Shared Function Masters(ByVal inModel As cDetailedModel) As cDetailedObject()
         Dim tBeams As cDetailedObjects = inModel(DetModelTypes.BeamsRC).DetObjects
         Return Enumerable.Range(0, tBeams.Count).Select(Function(i) tBeams(i)).Where(Function(o) o.IsMaster).ToArray()
