@@ -97,17 +97,22 @@ Partial Public Structure sEDWallDetQuad
         Dim aSp As Double, aX As Double
         Dim aPls As New sPolyLines2D(0)
         Dim aCalls As New sLineDotCalls(0)
+        Dim outCall As New sEDRebarExtCall
         Quad.UpdateBounds(aBounds)
+        Dim aBS As New sRebarShape(BarDesig, cApp.RebarSet.Dia(BarDesig))
+        aBS.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Cut, aBounds.Height)
         aCount = Math.Max(2, CInt(Math.Ceiling((AstTot * aBounds.Width * Thickness / 2) / BarArea)))
         aSp = (aBounds.Width - 2 * aEndOffset) / (aCount - 1)
         For i As Integer = 1 To aCount
             aX = aBounds.MinX + aEndOffset + (i - 1) * aSp
             aPls.Add(New sPolyLine2D(New sLine2D(aX, aBounds.MinY, aX, aBounds.MaxY)))
             aPls.PLines(aPls.Count).Tag = "NF"
+            ' The bar and its twin at the far face are the extents the rebar schedule takes.
+            outCall.Exts.Add(New sRebarExtentSingle(aBS, aX, aBounds.MinY, 0))
+            outCall.Exts.Add(New sRebarExtentSingle(aBS, aX, aBounds.MinY, 0))
         Next i
         Dim aCo As New sCallOut2D(aCount.ToString & "-" & BarDesig, aBounds.MinX + inYBar * aBounds.Width, aBounds.MidY, 6, 6)
         aCalls.Add(New sLineDotCall(aCo, aPls))
-        Dim outCall As New sEDRebarExtCall
         outCall.Calls = aCalls
         Return outCall
     End Function
@@ -146,6 +151,8 @@ Partial Public Structure sEDWallDetQuad
         End If
         Dim outCall As New sEDRebarExtCall
         outCall.Calls = aCalls
+        ' The bars of the plan layout, each repeated at the bar spacing up the quad.
+        outCall.Exts = GenerateHorizontalRebarCallsInPlan().Exts
         Return outCall
     End Function
 
@@ -272,6 +279,7 @@ Partial Public Structure sEDWallDetQuad
         Dim aCo As New sCallOut2D
         Dim aCall As New sLineDotCall
         Dim aBarShape As New sRebarShape
+        Dim aEDExtCalls As New sEDRebarExtCall()
 
         For iBarCall = 1 To aBarCallCount
             aPls = New sPolyLines2D(1)
@@ -283,6 +291,7 @@ Partial Public Structure sEDWallDetQuad
                     aBarShape = New sRebarShape(aBarCallsEnds(iBarCall).Desig, aBarCallsEnds(iBarCall).Dia)
                     aBarShape.MakeStraight(aBarCallsEnds(iBarCall).ShapeEnd1, aBarCallsEnds(iBarCall).ShapeEnd2, aBarCallsEnds(iBarCall).L)
                 Case RebarShapeCodes.UEqual
+                    aBarShape = New sRebarShape(aBarCallsEnds(iBarCall).Desig, aBarCallsEnds(iBarCall).Dia)
                     aBarShape.MakeURoundLippedXY(aBarCallsEnds(iBarCall).L, aTickL, aBendR, aBendOffset)
             End Select
 
@@ -302,6 +311,7 @@ Partial Public Structure sEDWallDetQuad
             aCall = New sLineDotCall(aCo, aPls)
 
             aBarCalls(iBarCall) = aCall
+            aEDExtCalls.Exts.Add(New sRebarExtentStirrup(aBarShape, GetBarSpacing(), New sLine3D(0, aBounds.MinY, 0, 0, aBounds.MaxY, 0)))
 
             ' Bar X values are relative to the quad's left edge. This shifts them into drawing
             ' coordinates.
@@ -309,7 +319,6 @@ Partial Public Structure sEDWallDetQuad
 
         Next iBarCall
 
-        Dim aEDExtCalls As New sEDRebarExtCall()
         aEDExtCalls.Calls = aBarCalls
 
         Return aEDExtCalls

@@ -181,6 +181,7 @@ Public Class cDetSubModelWallGroups
 
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
         '
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
     End Function
     '
     '

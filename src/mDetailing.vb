@@ -50,6 +50,8 @@ Module mDetailing
         cApp.UserInterfaceLevel = UserInterfaceLevels.Advance
         cApp.UserInterfaceStyle = UserInterfaceStyle.XP
         cApp.TextSizes = New Double() {0, 6, 8, 9, 10, 12, 14, 15, 18, 20, 24}
+        ' Bent bars are flattened at GDI+'s default flatness; at 0 Mono gives no usable points.
+        cApp.GrPathFlatNess = 0.25F
         cApp.ActivityLog = New cActivityLog
         cApp.UndoList = New cOperations
         cApp.PrintDocDrg = New Printing.PrintDocument

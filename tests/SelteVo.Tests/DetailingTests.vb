@@ -424,6 +424,26 @@ Public Class DetailingTests
         Assert.Equal(cApp.RebarSet.Area("#4") / (0.003 * 12 / 2), Val(tHor.CallOut.TextPt.Text.Substring(5)), 0)
     End Sub
 
+    <Fact>
+    Public Sub WallStackScheduleHoldsTheBarsOfItsElevations()
+        Dim tDet As cDetailedModel = DetailExample("ETABS")
+        Dim tStack As cDetObjWallStackRC = tDet(DetModelTypes.WallStack).DetObjects.Item(0)
+        Dim tSched As sRebarSchedule = tDet(DetModelTypes.WallStack).GetRebarSchedule
+        ' Each panel's vertical #5 bars as drawn, and as many again at the far face, each the panel
+        ' high; and its horizontal #4 bars drawn at one level, at every level up the panel at the
+        ' spacing that carries the least steel ratio (0.003) on each face.
+        Dim tVer As Integer = 0, tHor As Integer = 0
+        For i As Integer = 1 To tStack.SDWallObject.Panels.Count
+            Dim tP As sEDWallPanel = tStack.SDWallObject.Panels(i)
+            tVer += 2 * tP.DetQuadsVer.GenerateRebarCallsInElevation(0.3).Calls.Items.Skip(1).Sum(Function(c) c.Lines.Count)
+            tHor += tP.DetQuadsHor.GenerateRebarCallsInElevation(0.2).Calls.Items.Skip(1).Sum(Function(c) c.Lines.Count) * CInt(tP.Height / (cApp.RebarSet.Area("#4") / (0.003 * 12 / 2)))
+        Next
+        Dim tItems = tSched.Items.Skip(1).ToList()
+        Assert.True(tVer > 0 And tHor > 0)
+        Assert.Equal(tVer, tItems.Where(Function(s) s.BarShape.Desig = "#5" And Math.Abs(s.BarShape.CutLength - 144) < 0.001).Sum(Function(s) s.Numbers))
+        Assert.Equal(tHor, tItems.Where(Function(s) s.BarShape.Desig = "#4" And s.BarShape.CutLength > 0).Sum(Function(s) s.Numbers))
+    End Sub
+
     ''' <summary>
     ''' Bars as the detailing makes them (straight, L and U with 90 degree hooks, a 135 degree
     ''' stirrup), scheduled under each standard: the shape code of the standard, its dimensions,
