@@ -157,6 +157,7 @@ Partial Public Class cDetSubModelColumnsRC
     End Function
 
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
         '
     End Function
 

@@ -150,6 +150,7 @@ Public Class cDetSubModelMats
         inView.View2D = myRebarSched.RebarScheduleView(inView.Caption)
     End Function
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
 
     End Function
 End Class
