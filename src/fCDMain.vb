@@ -166,7 +166,23 @@ Public Class fCDMain
         tXML = New cXMLFile(tFile, OpenMode.Input)
         tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
         tXML.CloseFile()
-        If tProj.DetModel IsNot Nothing Then cAppDet.DetModel = tProj.DetModel
+        If tProj.DetModel IsNot Nothing Then
+            cAppDet.DetModel = tProj.DetModel
+            ' The file keeps the bars but not the schedules: each sub-model is marked generated (its
+            ' objects keep their bars) and its schedule is marked afresh from them, as after editing.
+            Dim tSubs() As cDetailedSubModel = tProj.DetModel.GetSubModels()
+            For i As Integer = 0 To tSubs.GetUpperBound(0)
+                If tSubs(i) IsNot Nothing Then
+                    tSubs(i).GenerateRebars()
+                    tSubs(i).UpdateRebarsAfterEditing()
+                    If TypeOf tSubs(i) Is cDetSubModelMats Or TypeOf tSubs(i) Is cDetSubModelFootings Then
+                        For j As Integer = 0 To tSubs(i).DetObjects.Count - 1
+                            DirectCast(tSubs(i).DetObjects(j), cDetObjectSlab).UpdateRebarsAfterEditing()
+                        Next
+                    End If
+                End If
+            Next
+        End If
         UpdateDisplay()
     End Sub
 

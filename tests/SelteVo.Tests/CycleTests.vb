@@ -148,7 +148,7 @@ Public Class CycleTests
         Assert.Equal({"B1", "B2"}, Masters(tRerun).Select(Function(o) o.Caption).ToArray())
     End Sub
 
-    Private Shared Function BeamSchedule(ByVal inModel As cDetailedModel) As String
+    Friend Shared Function BeamSchedule(ByVal inModel As cDetailedModel) As String
         Return String.Join(" ", inModel(DetModelTypes.BeamsRC).GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Mark & "x" & r.Numbers))
     End Function
 
