@@ -595,6 +595,12 @@ Public Structure sRebarExtentStrip
           Rebar1.Desig = inFile.ValString
         Case Is = "Desig2"
           Rebar2.Desig = inFile.ValString
+        Case Is = "Rebar1"
+          Rebar1.ReadFromXML(inFile, "/Rebar1")
+          Rebar1.MakeStraight(Rebar1.StartCode, Rebar1.EndCode, Bar1X2 - Bar1X1)
+        Case Is = "Rebar2"
+          Rebar2.ReadFromXML(inFile, "/Rebar2")
+          Rebar2.MakeStraight(Rebar2.StartCode, Rebar2.EndCode, Bar2X2 - Bar2X1)
         Case Is = "NumbBars"
           NumbBarsTot = inFile.ValInteger
         Case Is = "Bar1Perc"
@@ -648,6 +654,9 @@ Public Structure sRebarExtentStrip
       .WriteValueLine("LevelID", cApp.DblToStr(LevelID), inTabs + 1)
       .WriteValueLine("Desig1", Rebar1.Desig, inTabs + 1)
       .WriteValueLine("Desig2", Rebar2.Desig, inTabs + 1)
+      ' The bar shapes (lengths, end codes) are kept too: the schedule is marked from them.
+      Rebar1.XMLTag = "Rebar1" : Rebar1.WriteToXML(inFile, inTabs + 1)
+      Rebar2.XMLTag = "Rebar2" : Rebar2.WriteToXML(inFile, inTabs + 1)
       .WriteValueLine("NumbBars", cApp.DblToStr(NumbBarsTot), inTabs + 1)
       .WriteValueLine("Bar1Perc", cApp.DblToStr(Bar1Perc), inTabs + 1)
       .WriteValueLine("YLeft", cApp.DblToStr(YLeft), inTabs + 1)

@@ -153,14 +153,19 @@ Public Class DetailingTests
     ' the strip picked becomes the current region, whose bar edits are the slab's own bars.
     <Fact>
     Public Sub SlabRebarEditorListsEachLayersStripsOfASavedDetailingAndEditsThePickedOne()
-        Detail(ReadModel(ExampleXml() & "<RebarStrips>" & vbLf & Strip("CSA", "StripA", 0, 240, 600, 240, 120, myStripA) &
+        Dim tDet As cDetailedModel = Detail(ReadModel(ExampleXml() & "<RebarStrips>" & vbLf & Strip("CSA", "StripA", 0, 240, 600, 240, 120, myStripA) &
             Strip("CSB", "StripB", 300, 0, 300, 480, 120, myStripB) & "</RebarStrips>" & vbLf))
+        Dim tSched As Func(Of cDetailedModel, String) = Function(m) String.Join(" ", m(DetModelTypes.Slabs).GetRebarSchedule().Items.Skip(1).Select(
+            Function(r) r.BarShape.Mark & "x" & r.Numbers & "=" & r.BarShape.CutLength.ToString("F2")))
         Dim tName As String = Path.GetTempFileName()
         Call New cDetailerMain().SaveDetailing(tName, True, True, True)
         Dim tProj As New cDetailedProject
         Dim tFile As New cXMLFile(tName, OpenMode.Input)
         tProj.ReadFromXML(tFile, "/" & tProj.XMLTag)
         tFile.CloseFile()
+        ' The bars read back keep their shapes: the schedule marked from them is the one saved.
+        tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditing()
+        Assert.Equal(tSched(tDet), tSched(tProj.DetModel))
         Dim tSlab As cDetObjSlabRC = tProj.DetModel(DetModelTypes.Slabs).DetObjects.Item(0)
         tSlab.GenerateRebarPlanForEditing()
         Assert.Equal({"CSA"}, tSlab.GetDetRegionList(False, RebarStripLayerTypes.StripA).Values(True))
