@@ -426,7 +426,7 @@ Partial Public Class cDetSubModelTendons
         Dim sldObj As cDetObjTendon
         Dim sSlD As sSDTendon
 
-        For I As Integer = 1 To Me.DetObjects.Count - 1
+        For I As Integer = 0 To Me.DetObjects.Count - 1
             sldObj = Me.DetObjects.Item(I)
             sSlD = sldObj.SDTendonObject
 
