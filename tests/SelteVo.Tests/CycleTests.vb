@@ -131,8 +131,7 @@ Public Class CycleTests
         ' The re-run in the same session, as the main window's re-run does: the ID counters go on,
         ' so only the synchronization can give the slab its first ID back; beams carry over only
         ' views and rebar, so none keeps an ID a new beam may be given.
-        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
-        cAppDet.DetActivation.DetAvailable = True
+        UsePreviousDetailing(tModel)
         Dim tRerun As cDetailedModel = tMain.RunDetailing(tModel, "")
 
         Dim tNew As String() = ObjectIDs(tRerun)
@@ -148,6 +147,19 @@ Public Class CycleTests
         Assert.Equal({"B1", "B2"}, Masters(tRerun).Select(Function(o) o.Caption).ToArray())
     End Sub
 
+    ''' <summary>The next run is a re-run synchronized with the detailing the model's run wrote.</summary>
+    Private Shared Sub UsePreviousDetailing(ByVal inModel As String)
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(inModel, ".csdb")
+        cAppDet.DetActivation.DetAvailable = True
+    End Sub
+
+    ''' <summary>The beams from B3 on made 30 deep in place of 24.</summary>
+    Private Shared Sub DeepenBeamsFromB3(ByVal inModel As String)
+        Dim tText As String = File.ReadAllText(inModel)
+        Dim tAt As Integer = tText.IndexOf("<Caption>B3</Caption>")
+        File.WriteAllText(inModel, tText.Substring(0, tAt) & tText.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>"))
+    End Sub
+
     Friend Shared Function BeamSchedule(ByVal inModel As cDetailedModel) As String
         Return String.Join(" ", inModel(DetModelTypes.BeamsRC).GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Mark & "x" & r.Numbers))
     End Function
@@ -158,8 +170,7 @@ Public Class CycleTests
         Dim tMain As cDetailerMain = Detail(tModel)
         Dim tFirst As String = BeamSchedule(cAppDet.DetModel)
         tMain.CloseApplication(Nothing)
-        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
-        cAppDet.DetActivation.DetAvailable = True
+        UsePreviousDetailing(tModel)
         ' The same bars, marks and numbers as the first run gave, with the model unchanged.
         Assert.NotEmpty(tFirst)
         Assert.Equal(tFirst, BeamSchedule(tMain.RunDetailing(tModel, "")))
@@ -178,11 +189,8 @@ Public Class CycleTests
 
         ' The beams from B3 on made deeper: the y = 480 line is no longer similar to B1 (y = 0)
         ' and becomes a master; the previous mark of x = 0, B2, is its new mark.
-        Dim tText As String = File.ReadAllText(tModel)
-        Dim tAt As Integer = tText.IndexOf("<Caption>B3</Caption>")
-        File.WriteAllText(tModel, tText.Substring(0, tAt) & tText.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>"))
-        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
-        cAppDet.DetActivation.DetAvailable = True
+        DeepenBeamsFromB3(tModel)
+        UsePreviousDetailing(tModel)
         Dim tMasters As cDetailedObject() = Masters(tMain.RunDetailing(tModel, ""))
 
         Assert.Equal(3, tMasters.Select(Function(o) o.Caption).Distinct().Count())
@@ -198,11 +206,8 @@ Public Class CycleTests
         ' A new start (the ID counters from zero), as an activation naming the previous file
         ' gives, after the beams from B3 on were made deeper: their views are new.
         StartApp("SAFE")
-        Dim tText As String = File.ReadAllText(tModel)
-        Dim tAt As Integer = tText.IndexOf("<Caption>B3</Caption>")
-        File.WriteAllText(tModel, tText.Substring(0, tAt) & tText.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>"))
-        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
-        cAppDet.DetActivation.DetAvailable = True
+        DeepenBeamsFromB3(tModel)
+        UsePreviousDetailing(tModel)
         Dim tRerun As cDetailedModel = tMain.RunDetailing(tModel, "")
 
         Dim tIDs As String() = {tRerun.BaseViews, tRerun.GetBaseViews()}.SelectMany(Function(v) Enumerable.Range(0, v.Count).Select(Function(i) v(i).IDName)).ToArray()
