@@ -968,6 +968,8 @@ Public Structure sRebarShape
             Pline.Points.Points(i + 1).Model.Y = pathPts(i).Y
         Next
         myCutLength = Pline.ComputeLength()
+        ShapeCode = RebarShapeCodes.UEqual
+        MakeParamList("L", inL, "H", inH)
     End Sub
     Public Sub MakeLRoundLippedXY(ByVal inL As Double, ByVal inH As Double, ByVal inLip As Double, ByVal inR As Double)
         Dim myGrPath As New System.Drawing.Drawing2D.GraphicsPath

@@ -447,6 +447,8 @@ Public Class DetailingTests
         Assert.True(tVer > 0 And tHor > 0)
         Assert.Equal(tVer, tItems.Where(Function(s) s.BarShape.Desig = "#5" And Math.Abs(s.BarShape.CutLength - 144) < 0.001).Sum(Function(s) s.Numbers))
         Assert.Equal(tHor, tItems.Where(Function(s) s.BarShape.Desig = "#4" And s.BarShape.CutLength > 0).Sum(Function(s) s.Numbers))
+        ' The U bars closing the wall ends are scheduled as U bars.
+        Assert.Contains(tItems, Function(s) s.BarShape.ShapeCode = RebarShapeCodes.UEqual)
     End Sub
 
     ''' <summary>
