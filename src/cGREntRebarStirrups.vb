@@ -225,7 +225,7 @@ Friend Class cGREntRebarStirrups
             myTB.Height = myCBO.Height
             'set  the current values
             Dim myTxt2 As String = myCall.CallOut.TextPt.Text
-            Dim myDesig As String = cApp.RebarSet.GetBarDesignation(myTxt2)
+            Dim myDesig As String = myRE.BarDesig
             Dim myNumbars As Integer = cApp.RebarSet.GetBarNumbers(myTxt2)
             'set the combo box index
             Dim myDesigs As String()
@@ -280,8 +280,8 @@ Friend Class cGREntRebarStirrups
                 Dim myLW As Double = myRE.CLine.Length
                 myRE.BarDesig = myDesig
                 ' Spacing is the extent length divided by the count, e.g. 3000 over 12 bars gives
-                ' 250.
-                myRE.Spacing = myLW / myNumbars
+                ' 250. A count left as the call-out shows it keeps the spacing.
+                If myNumbars <> cApp.RebarSet.GetBarNumbers(myCall.CallOut.TextPt.Text) Then myRE.Spacing = myLW / myNumbars
                 ' The callout is rebuilt from the changed extent, restyled with the stored tag,
                 ' and scaled to drawing units before the beam is updated.
                 myCall = myRE.GetCalloutInElevation(0, 0, 0, SurfaceLocations.None)

@@ -510,6 +510,31 @@ Public Class DetailingTests
         Assert.Equal(tY, tBack.Origin.Point.Y, 6)
     End Sub
 
+    ' A run of stirrups picked in the beam rebar editor fills the edit boxes with its own count and
+    ' size, not the size the shared box kept from the bar picked before; leaving them unchanged
+    ' changes nothing.
+    <Fact>
+    Public Sub StirrupsPickedInTheRebarEditorShowTheirOwnSizeAndStayAsTheyWereWhenLeftUnchanged()
+        Dim tBeam As cDetObjBeamRC = DetailExample("SAFE")(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Dim tExt As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
+        tBeam.GenerateRebarElevationForEditing()
+        Dim tViewer As New cGraphicViewerGDI(New Windows.Forms.PictureBox)
+        tViewer.TextBox = New Windows.Forms.TextBox
+        tViewer.ComboBox1 = New Windows.Forms.ComboBox
+        tViewer.ComboBox1.Items.AddRange(cApp.RebarSet.Designations(True))
+        tViewer.ComboBox1.SelectedItem = "#6"
+        Dim tRun As cGREntRebarStirrups = tBeam.RebarExtents.Cast(Of Object).OfType(Of cGREntRebarStirrups).First()
+        tRun.Selected = True
+        tRun.Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
+        Assert.Equal(CInt(tExt.CLine.Length / tExt.Spacing) & "-" & tExt.BarDesig, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        Dim tMouse As New sMouseMovement
+        tRun.OnDoubleClick(tMouse, GrViewerModes.SelectGen)
+        tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
+        tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
+        Dim tBack As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
+        Assert.Equal(tExt.BarDesig & "@" & tExt.Spacing, tBack.BarDesig & "@" & tBack.Spacing)
+    End Sub
+
     <Fact>
     Public Sub BeamScheduleAndBillOfQuantitiesTotalTheBars()
         Dim tDet As cDetailedModel = DetailExample("SAFE")
