@@ -705,7 +705,8 @@ Public Structure sRebarExtentStrip
       ' The marks are written into this structure's own fields, so calling this on a copy of the
       ' strip leaves the original without marks.
       Rebar1.Mark = inDetObj.UpdateRebarSchedule(Rebar1, lBars1)
-      Rebar2.Mark = inDetObj.UpdateRebarSchedule(Rebar2, lBars2)
+      ' BarDesig sizes Rebar2 even on a strip with no second bar (Bar1Perc 100): no row of 0 bars.
+      If lBars2 > 0 Then Rebar2.Mark = inDetObj.UpdateRebarSchedule(Rebar2, lBars2)
     Else
       lBarsTot = inNos * CInt((YLeft + YRight) / Spacing())
       Rebar1.Mark = inDetObj.UpdateRebarSchedule(Rebar1, lBarsTot)

@@ -180,6 +180,9 @@ Public Class DetailingTests
         tSlab.SetDetRegion(CInt(tList(1).Tag))
         tDR = CType(tSlab.CurrentDetRegion, cDetRegionMat)
         Assert.Equal("#6", CType(tDR.DetailedRegion.TopQuads(1).AstProf.Peaks(1).BarExts(1), sRebarExtentStrip).BarDesig)
+        ' OK marks the schedule anew: a strip with no second bar adds no row of 0 bars.
+        tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditing()
+        Assert.DoesNotContain(tProj.DetModel(DetModelTypes.Slabs).GetRebarSchedule().Items.Skip(1), Function(r) r.Numbers = 0)
         ' The bar's edit boxes show its own count and size, though its editing call-out shows no count.
         cAppDet.PrefMain.Memb.Slab.SetRebarCallOptsForEditing()
         tDR.GenerateView()
