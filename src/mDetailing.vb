@@ -43,7 +43,7 @@ Module mDetailing
     ''' </summary>
     Friend Sub InitializeApplication()
         cApp.CurrentApp = New cAppDet
-        cApp.TempPath = IO.Path.Combine(IO.Path.GetTempPath(), "SelteVo") & IO.Path.DirectorySeparatorChar
+        cApp.TempPath = IO.Path.Combine(IO.Path.GetTempPath(), "SelteVo", CStr(Process.GetCurrentProcess.Id)) & IO.Path.DirectorySeparatorChar
         IO.Directory.CreateDirectory(cApp.TempPath)
         cApp.ResurcePath = IO.Path.Combine(cApp.AppPath, "Resources") & IO.Path.DirectorySeparatorChar
         cApp.LocalLanguage = LocalLanguages.English
