@@ -429,7 +429,12 @@ Public Class fCDMain
         tDlg.DetailedModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
         tDlg.InitializeDisplay()
         tDlg.ShowDialog(Me)
-        myViewer.RefreshDisplay()
+        If tDlg.UserResponse = UserResponseTypes.OK Then
+            cAppDet.Detailer.UpdateViewsOnDrawings()
+            UpdateDisplay()
+        Else
+            myViewer.RefreshDisplay()
+        End If
     End Sub
 
     Private Sub miSlabRebars_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSlabRebars.Click
@@ -446,7 +451,12 @@ Public Class fCDMain
         tDlg.DetailedObjects = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects
         tDlg.InitializeDisplayMultiObj()
         tDlg.ShowDialog(Me)
-        myViewer.RefreshDisplay()
+        If tDlg.UserResponse = UserResponseTypes.OK Then
+            cAppDet.Detailer.UpdateViewsOnDrawings()
+            UpdateDisplay()
+        Else
+            myViewer.RefreshDisplay()
+        End If
     End Sub
 #End Region
 
