@@ -112,9 +112,12 @@ Public Class cDetailer
     Public Function RunDetailingFromFile() As FunctionResponse
         Dim tResp As FunctionResponse
         Dim tFile As String = cAppDet.DetActivation.GetFileNameModel
+        Dim tPrevFile As String = cAppDet.DetActivation.PreviousDetFile
 
-        ' A model file that is not there ends the run with its name (the start reports it).
+        ' A model file, or a previous detailing file the activation names, that is not there ends
+        ' the run with its name (the start reports it).
         If Not IO.File.Exists(tFile) Then Throw New IO.FileNotFoundException("The model file " & tFile & " was not found.", tFile)
+        If cAppDet.DetActivation.DetAvailable And Not IO.File.Exists(tPrevFile) Then Throw New IO.FileNotFoundException("The previous detailing file " & tPrevFile & " was not found.", tPrevFile)
         tResp = GenerateDetailingModel()
         If tResp <> FunctionResponse.OK Then Return tResp
 

@@ -45,4 +45,15 @@ Public Class StartTests
         Assert.Equal(cAppDet.DetActivation.GetFileNameModel, tEx.FileName)
     End Sub
 
+    ' So does a previous detailing file the activation names that is not there.
+    <Fact>
+    Public Sub MissingPreviousDetailingFileStopsTheRunWithItsName()
+        StartApp("SAFE")
+        cAppDet.DetActivation.PreviousDetFile = RepoPath("examples/safe/none.csdb")
+        cAppDet.DetActivation.DetAvailable = True
+        cAppDet.Detailer = New cDetailerSAFE
+        Dim tEx As FileNotFoundException = Assert.Throws(Of FileNotFoundException)(Function() cAppDet.Detailer.RunDetailingFromFile())
+        Assert.Equal(cAppDet.DetActivation.PreviousDetFile, tEx.FileName)
+    End Sub
+
 End Class
