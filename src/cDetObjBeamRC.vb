@@ -3185,6 +3185,7 @@ Partial Public Class cDetObjBeamRC
         For j = 1 To myBotProf.Peaks.Count
             myExtsForCancel.Add(myBotProf.Peaks(j).BarExts)
         Next
+        myExtsForCancel.Add(myWebBarExts)
         Return FunctionResponse.OK
 
     End Function
@@ -3287,7 +3288,11 @@ Partial Public Class cDetObjBeamRC
             Dim i As Integer
             For i = 1 To myExtsForCancel.Count
                 ' Each stored extent goes back to the slot named by its ParentTag.
-                UpdateTopBotRebarExtent(myExtsForCancel(i), myExtsForCancel(i).ParentTag)
+                If TypeOf myExtsForCancel(i) Is sRebarExtentStirrup Then
+                    UpdateWebRebarExtent(myExtsForCancel(i), myExtsForCancel(i).ParentTag)
+                Else
+                    UpdateTopBotRebarExtent(myExtsForCancel(i), myExtsForCancel(i).ParentTag)
+                End If
             Next
             myExtsForCancel.Clear()
         End If

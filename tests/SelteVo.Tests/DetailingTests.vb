@@ -516,7 +516,7 @@ Public Class DetailingTests
     ' size, not the size the shared box kept from the bar picked before; leaving them unchanged
     ' changes nothing.
     <Fact>
-    Public Sub StirrupsPickedInTheRebarEditorShowTheirOwnSizeAndStayAsTheyWereWhenLeftUnchanged()
+    Public Sub StirrupsPickedInTheRebarEditorShowTheirOwnSizeAndStayAsTheyWereWhenLeftUnchangedOrCancelled()
         Dim tBeam As cDetObjBeamRC = DetailExample("SAFE")(DetModelTypes.BeamsRC).DetObjects.Item(0)
         Dim tExt As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
         tBeam.GenerateRebarElevationForEditing()
@@ -535,6 +535,11 @@ Public Class DetailingTests
         tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
         Dim tBack As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
         Assert.Equal(tExt.BarDesig & "@" & tExt.Spacing, tBack.BarDesig & "@" & tBack.Spacing)
+        ' A size changed in the editor goes back on Cancel.
+        tBack.BarDesig = "#4"
+        tBeam.UpdateWebRebarExtent(tBack, tBack.ParentTag)
+        tBeam.UpdateRebarsAfterEditingCancelled()
+        Assert.Equal(tExt.BarDesig, CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup).BarDesig)
     End Sub
 
     <Fact>
