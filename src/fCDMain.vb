@@ -429,12 +429,9 @@ Public Class fCDMain
         tDlg.DetailedModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
         tDlg.InitializeDisplay()
         tDlg.ShowDialog(Me)
-        If tDlg.UserResponse = UserResponseTypes.OK Then
-            cAppDet.Detailer.UpdateViewsOnDrawings()
-            UpdateDisplay()
-        Else
-            myViewer.RefreshDisplay()
-        End If
+        ' OK updates the views on the drawings, as after a rebar editor; Cancel only refreshes.
+        If tDlg.UserResponse = UserResponseTypes.OK Then cAppDet.Detailer.UpdateViewsOnDrawings() : UpdateDisplay()
+        myViewer.RefreshDisplay()
     End Sub
 
     Private Sub miSlabRebars_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miSlabRebars.Click
@@ -451,12 +448,9 @@ Public Class fCDMain
         tDlg.DetailedObjects = cAppDet.DetModel(DetModelTypes.Slabs).DetObjects
         tDlg.InitializeDisplayMultiObj()
         tDlg.ShowDialog(Me)
-        If tDlg.UserResponse = UserResponseTypes.OK Then
-            cAppDet.Detailer.UpdateViewsOnDrawings()
-            UpdateDisplay()
-        Else
-            myViewer.RefreshDisplay()
-        End If
+        ' OK updates the views on the drawings, as after a rebar editor; Cancel only refreshes.
+        If tDlg.UserResponse = UserResponseTypes.OK Then cAppDet.Detailer.UpdateViewsOnDrawings() : UpdateDisplay()
+        myViewer.RefreshDisplay()
     End Sub
 #End Region
 
