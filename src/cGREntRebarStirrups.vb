@@ -224,9 +224,8 @@ Friend Class cGREntRebarStirrups
             myTB.Top = myPY
             myTB.Height = myCBO.Height
             'set  the current values
-            Dim myTxt2 As String = myCall.CallOut.TextPt.Text
             Dim myDesig As String = myRE.BarDesig
-            Dim myNumbars As Integer = cApp.RebarSet.GetBarNumbers(myTxt2)
+            Dim myNumbars As Integer = CInt(myRE.CLine.Length / myRE.Spacing)
             'set the combo box index
             Dim myDesigs As String()
             myDesigs = cApp.RebarSet.Designations(True)
@@ -280,8 +279,8 @@ Friend Class cGREntRebarStirrups
                 Dim myLW As Double = myRE.CLine.Length
                 myRE.BarDesig = myDesig
                 ' Spacing is the extent length divided by the count, e.g. 3000 over 12 bars gives
-                ' 250. A count left as the call-out shows it keeps the spacing.
-                If myNumbars <> cApp.RebarSet.GetBarNumbers(myCall.CallOut.TextPt.Text) Then myRE.Spacing = myLW / myNumbars
+                ' 250. A count left as the run has it (as its call-out counts it) keeps the spacing.
+                If myNumbars <> CInt(myLW / myRE.Spacing) Then myRE.Spacing = myLW / myNumbars
                 ' The callout is rebuilt from the changed extent, restyled with the stored tag,
                 ' and scaled to drawing units before the beam is updated.
                 myCall = myRE.GetCalloutInElevation(0, 0, 0, SurfaceLocations.None)

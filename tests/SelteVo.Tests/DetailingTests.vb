@@ -517,10 +517,15 @@ Public Class DetailingTests
 
     ' A run of stirrups picked in the beam rebar editor fills the edit boxes with its own count and
     ' size, not the size the shared box kept from the bar picked before; leaving them unchanged
-    ' changes nothing.
-    <Fact>
-    Public Sub StirrupsPickedInTheRebarEditorShowTheirOwnSizeAndStayAsTheyWereWhenLeftUnchangedOrCancelled()
-        Dim tBeam As cDetObjBeamRC = DetailExample("SAFE")(DetModelTypes.BeamsRC).DetObjects.Item(0)
+    ' changes nothing; also where the call-out holds more "-" than the count's (metric "12-T10-09-300").
+    <Theory>
+    <InlineData("SAFE")>
+    <InlineData("safe-metric")>
+    Public Sub StirrupsPickedInTheRebarEditorShowTheirOwnSizeAndStayAsTheyWereWhenLeftUnchangedOrCancelled(ByVal inExample As String)
+        StartApp(inExample)
+        cAppDet.Detailer = New cDetailerSAFE
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Dim tBeam As cDetObjBeamRC = cAppDet.DetModel(DetModelTypes.BeamsRC).DetObjects.Item(0)
         Dim tExt As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
         tBeam.GenerateRebarElevationForEditing()
         Dim tViewer As New cGraphicViewerGDI(New Windows.Forms.PictureBox)
