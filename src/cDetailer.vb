@@ -115,9 +115,10 @@ Public Class cDetailer
         Dim tPrevFile As String = cAppDet.DetActivation.PreviousDetFile
 
         ' A model file, or a previous detailing file the activation names, that is not there ends
-        ' the run with its name (the start reports it).
+        ' the run with its name (the start reports it). The run hands its drawings file back as
+        ' "folder\name", which Mono's File.Exists misses for a folder named from the working folder.
         If Not IO.File.Exists(tFile) Then Throw New IO.FileNotFoundException("The model file " & tFile & " was not found.", tFile)
-        If cAppDet.DetActivation.DetAvailable And Not IO.File.Exists(tPrevFile) Then Throw New IO.FileNotFoundException("The previous detailing file " & tPrevFile & " was not found.", tPrevFile)
+        If cAppDet.DetActivation.DetAvailable And Not IO.File.Exists(Replace(tPrevFile, "\", IO.Path.DirectorySeparatorChar)) Then Throw New IO.FileNotFoundException("The previous detailing file " & tPrevFile & " was not found.", tPrevFile)
         tResp = GenerateDetailingModel()
         If tResp <> FunctionResponse.OK Then Return tResp
 

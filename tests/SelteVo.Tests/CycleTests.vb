@@ -147,6 +147,25 @@ Public Class CycleTests
         Assert.Equal({"B1", "B2"}, Masters(tRerun).Select(Function(o) o.Caption).ToArray())
     End Sub
 
+    ' A run on a model named from the working folder, as the README's start names it, hands its
+    ' drawings file back as "folder\model.csdb"; a re-run whose activation names that file finds it.
+    <Fact>
+    Public Sub ReRunFindsThePreviousDetailingUnderTheNameHandedBack()
+        Dim tModel As String = Nothing
+        Dim tMain As cDetailerMain = Detail(tModel)
+        tMain.CloseApplication(Nothing)
+        Dim tWorking As String = Directory.GetCurrentDirectory()
+        Directory.SetCurrentDirectory(Path.GetDirectoryName(Path.GetDirectoryName(tModel)))
+        Try
+            cAppDet.DetActivation.GetFileNameModel = Path.GetFileName(Path.GetDirectoryName(tModel)) & "/model.xml"
+            cAppDet.DetActivation.PreviousDetFile = cAppDet.DetActivation.GetFileNameDrawings()
+            cAppDet.DetActivation.DetAvailable = True
+            Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Finally
+            Directory.SetCurrentDirectory(tWorking)
+        End Try
+    End Sub
+
     ''' <summary>The next run is a re-run synchronized with the detailing the model's run wrote.</summary>
     Private Shared Sub UsePreviousDetailing(ByVal inModel As String)
         cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(inModel, ".csdb")
