@@ -244,6 +244,7 @@ Public Class cDetModelETABS
             With mySlab
                 .SDSlabObject = mySDModel.FloorSystems(myCnt)
                 .StoryID = myCnt
+                .Caption = StoryName(myCnt)
             End With
             Me.DetailingSubModel(DetModelTypes.Slabs).DetObjects.Add(mySlab, "")
         Next
