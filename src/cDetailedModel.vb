@@ -456,14 +456,16 @@ Public Class cDetailedModel
     End Function
 
     ''' <summary>
-    ''' Resets the array to 11 slots (0 to 10) before reading. Each sub model tag creates its
-    ''' subclass and stores it in the slot of its ModelType, so a later tag of the same type
-    ''' replaces an earlier one. Reading stops at inEndTag or at end of file.
+    ''' A model without slots gets 11 (0 to 10) before reading; one whose constructor made its sub
+    ''' models keeps them, so a type the file lacks keeps its empty sub model, as every slot must
+    ''' hold one. Each sub model tag creates its subclass and stores it in the slot of its
+    ''' ModelType, so a later tag of the same type replaces an earlier one. Reading stops at
+    ''' inEndTag or at end of file.
     ''' </summary>
     Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
 
         Dim nSubMmbs As Integer = 10
-        ReDim mySubModels(nSubMmbs)
+        If mySubModels Is Nothing Then ReDim mySubModels(nSubMmbs)
 
         While Not inFile.EOF
 
@@ -492,7 +494,7 @@ Public Class cDetailedModel
                 Case "DetailedSubModel"
                     Dim tSubModel As New cDetailedSubModel()
                     tSubModel.ReadFromXML(inFile, inFile.TagTextEnd)
-                    ' A ModelType above 10 is dropped silently by the SubModel setter.
+                    ' A ModelType past the last slot is dropped silently by the SubModel setter.
                     SubModel(tSubModel.ModelType) = tSubModel
 
                 Case "DetSubModelMain"
