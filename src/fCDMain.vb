@@ -418,7 +418,6 @@ Public Class fCDMain
         If cAppDet.DetModel(DetModelTypes.BeamsRC) Is Nothing Then Return
         Dim tDlg As New fCDObjBeamRebarEditor
         tDlg.DetailedModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
-        tDlg.InitializeDisplay()
         tDlg.ShowDialog(Me)
         AfterRebarEditing(tDlg.DetailedModel, tDlg.UserResponse)
     End Sub
