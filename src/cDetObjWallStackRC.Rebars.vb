@@ -3,8 +3,8 @@ Option Compare Text
 Partial Public Class cDetObjWallStackRC
 
 	''' <summary>
-	''' Builds the bars of every panel of the stack in panel-local elevation coordinates (the
-	''' elevation views move them up by the panel's ZOffset): the horizontal bars of its horizontal
+	''' Builds the bars of every panel of the stack in elevation, moved up here by the panel's
+	''' ZOffset (the elevation views draw them as they are): the horizontal bars of its horizontal
 	''' detail quads, called out at 0.2 of their height, and the vertical bars of its vertical quads,
 	''' called out at 0.25 of their width on even panels and 0.3 on odd ones. The lists keep the
 	''' panel numbering of mySDObj.Panels. The bars are then entered in the rebar schedule.
@@ -23,6 +23,8 @@ Partial Public Class cDetObjWallStackRC
 			End If
 			myPanelHorRebarEC.Items(i) = mySDObj.Panels(i).DetQuadsHor.GenerateRebarCallsInElevation(0.2)
 			myPanelVerRebarEC.Items(i) = mySDObj.Panels(i).DetQuadsVer.GenerateRebarCallsInElevation(aDimFact)
+			myPanelHorRebarEC.Items(i).Calls.Move(0, mySDObj.Panels(i).ZOffset)
+			myPanelVerRebarEC.Items(i).Calls.Move(0, mySDObj.Panels(i).ZOffset)
 		Next
 		GenerateRebarSchedule()
 		IsRebarGenerated = True

@@ -289,10 +289,8 @@ Partial Public Class cDetObjWallStackRC
 			For aPanelIndex As Integer = 0 To aArrLength
 				If CInt(aArrString(aPanelIndex)) = i Then
 					Dim aCall As sLineDotCalls = myPanelHorRebarEC.Item(i).Calls
-					' ZOffset moves panel-local callouts up to the panel's position in the stack.
 					' The rebar-call collections are assumed to use the same 1-based index as
 					' Panels.
-					aCall.Move(0, mySDObj.Panels.Item(i).ZOffset)
 					AssignDispTAgToBars(aCall)
 					aCall.AssignDispTag(RCDetViewItems.RebarWallEleFF.ToString())
 					aViewTemp.RebarCalls.Add(aCall)
@@ -304,7 +302,6 @@ Partial Public Class cDetObjWallStackRC
 			For aPanelIndex As Integer = 0 To aArrLength
 				If CInt(aArrString(aPanelIndex)) = i Then
 					Dim aCall As sLineDotCalls = myPanelVerRebarEC.Item(i).Calls
-					aCall.Move(0, mySDObj.Panels.Item(i).ZOffset)
 					AssignDispTAgToBars(aCall)
 					aCall.AssignDispTag(RCDetViewItems.RebarWallEleNF.ToString())
 					aViewTemp.RebarCalls.Add(aCall)

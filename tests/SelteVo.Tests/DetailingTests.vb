@@ -452,6 +452,14 @@ Public Class DetailingTests
         Assert.Equal(tHor, tItems.Where(Function(s) s.BarShape.Desig = "#4" And s.BarShape.CutLength > 0).Sum(Function(s) s.Numbers))
         ' The U bars closing the wall ends are scheduled as U bars.
         Assert.Contains(tItems, Function(s) s.BarShape.ShapeCode = RebarShapeCodes.UEqual)
+        ' The elevation regenerated (as each OK that updates the drawings does) draws the bars
+        ' where it drew them before.
+        Dim tBV As cDetBaseView = Enumerable.Range(0, tStack.BaseViews.Count).Select(Function(i) tStack.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Elevation)
+        Dim tYs As Func(Of Double()) = Function() tBV.View2D.RebarCalls.Items.Skip(1).SelectMany(Function(c) c.Lines.PLines.Skip(1)).Select(Function(p) p.Points(1).Y).ToArray()
+        tStack.GenerateNewView(tBV)
+        Dim tFirst As Double() = tYs()
+        tStack.GenerateNewView(tBV)
+        Assert.Equal(tFirst, tYs())
     End Sub
 
     ''' <summary>
