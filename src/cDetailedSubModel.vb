@@ -160,11 +160,12 @@ Partial Public Class cDetailedSubModel
                     Next
 
                 Case Else
-                    ' Types that cannot form groups have no bounds comparison. The first current
-                    ' object of the same member type takes the previous object's views.
+                    ' Types that cannot form groups have no bounds comparison. The current object
+                    ' of the same member type on the same story (an ETABS slab is one per story, the
+                    ' SAFE slab has none) takes the previous object's views.
                     For k = 0 To tOcount
                         tObjO = Me.DetObjects(k)
-                        If tObjO.MemberType = tObjI.MemberType Then
+                        If tObjO.MemberType = tObjI.MemberType AndAlso tObjO.StoryID = tObjI.StoryID Then
                             tCmpRes = ObjectCompareResults.ExactMatch
                             Exit For
                         End If

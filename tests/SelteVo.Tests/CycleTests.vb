@@ -166,6 +166,28 @@ Public Class CycleTests
         End Try
     End Sub
 
+    ' An ETABS re-run from the drawings file its exit wrote: each story's slab keeps its own name and views.
+    <Fact>
+    Public Sub ETABSReRunGivesEachStorysSlabItsOwnNameAndViews()
+        StartApp("ETABS")
+        Dim tModel As String = Path.Combine(Path.GetTempPath(), "SelteVoCycle" & Guid.NewGuid.ToString("N"), "model.xml")
+        Directory.CreateDirectory(Path.GetDirectoryName(tModel))
+        File.Copy(RepoPath("examples/etabs/model.xml"), tModel)
+        cAppDet.DetActivation.GetFileNameModel = tModel
+        cAppDet.Detailer = New cDetailerETABS
+        cAppDet.Detailer.InitializeViewProperties()
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Dim tSlabs As Func(Of String()) = Function() Enumerable.Range(0, cAppDet.DetModel(DetModelTypes.Slabs).DetObjects.Count).Select( _
+            Function(i) cAppDet.DetModel(DetModelTypes.Slabs).DetObjects(i)).Select(Function(o) o.Caption & ":" & _
+                String.Join("|", Enumerable.Range(0, o.BaseViews.Count).Select(Function(k) o.BaseViews(k).IDName))).ToArray()
+        Dim tFirst As String() = tSlabs()
+        Call New cDetailerMain().CloseApplication(Nothing)
+        cAppDet.DetActivation.PreviousDetFile = cAppDet.DetActivation.GetFileNameDrawings()
+        cAppDet.DetActivation.DetAvailable = True
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Assert.Equal(tFirst, tSlabs())
+    End Sub
+
     ''' <summary>The next run is a re-run synchronized with the detailing the model's run wrote.</summary>
     Private Shared Sub UsePreviousDetailing(ByVal inModel As String)
         cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(inModel, ".csdb")
