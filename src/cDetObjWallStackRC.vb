@@ -439,9 +439,10 @@ Partial Public Class cDetObjWallStackRC
 	Public Overrides Function Bounds() As sBounds3D
 		Dim aBounds As New sBounds2D(0.0) 
 		Dim ZOff As Double 
-		' Starting at Single.MaxValue lets the first panel's ZOffset replace it. With no panels,
-		' both Z limits stay at that value.
+		' Starting at Single.MaxValue lets the first panel's ZOffset replace it. A stack read from a
+		' detailing file has no panels (the file keeps only its ObjectBounds): it gives the bounds read.
 		ZOff = System.Single.MaxValue
+		If mySDObj.Panels.Count = 0 Then Return PreviousBounds
 		mySDObj.BaseCLine.UpdateBounds(aBounds) 
 		Dim aPanelCount As Integer 
 		aPanelCount = mySDObj.Panels.Count
