@@ -1341,14 +1341,13 @@ Partial Public Class cDetObjMatRC
             If aTDnum = myDetRegions.Count Then
                 For i = 1 To aTDnum
                     For j = 1 To myBackUpExts(i).Count
-                        Dim aTID As String = myBackUpExts(i).Items(j).ParentTag
+                        Dim aTID As String = myBackUpExts(i).Items(j).IDName
                         If aTID <> "" Then
-                            ' ParentTag layout is read by fixed positions: characters 0-2 give the
-                            ' layer ("Top" or anything else for bottom), 3-5 the quad number,
-                            ' 10-12 the peak number and 17-19 the bar number. A tag must be longer
-                            ' than 21 characters to be parsed; shorter or empty tags are skipped
-                            ' and that extent is not restored.
-                            If aTID.Length > 21 Then
+                            ' The extent's own name, e.g. "Top001|Asp001|Ext001", is read by fixed
+                            ' positions: characters 0-2 give the layer ("Top" or anything else for
+                            ' bottom), 3-5 the quad number, 10-12 the peak number and 17-19 the
+                            ' bar number. Shorter names are skipped and that extent is not restored.
+                            If aTID.Length > 19 Then
                                 Dim aType As String = aTID.Substring(0, 3)
                                 Dim aSegNo As Integer = CInt(aTID.Substring(3, 3))
                                 Dim aPeakID As Integer = CInt(aTID.Substring(10, 3))

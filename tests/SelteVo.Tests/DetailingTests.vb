@@ -193,6 +193,18 @@ Public Class DetailingTests
         tDR.RebarExtents(0).Selected = True
         tDR.RebarExtents(0).Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
         Assert.Equal(tExt.NumbBarsTot & "-#6", tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        ' Cancel puts back the bars the editor opened on: they show again, and OK marks the same schedule.
+        Dim tSchedOK As String = tSched(tProj.DetModel)
+        tSlab.GenerateRebarPlanForEditing()
+        tSlab.SetDetRegion(CInt(tList(1).Tag))
+        tExt.BarDesig = "#5"
+        CType(tSlab.CurrentDetRegion, cDetRegionMat).UpdateRebarExtent(tExt, "Top001|Asp001|Ext001|001")
+        tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditingCancelled()
+        tSlab.SetDetRegion(CInt(tList(1).Tag))
+        tDR = CType(tSlab.CurrentDetRegion, cDetRegionMat)
+        Assert.Equal("#6", CType(tDR.DetailedRegion.TopQuads(1).AstProf.Peaks(1).BarExts(1), sRebarExtentStrip).BarDesig)
+        tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditing()
+        Assert.Equal(tSchedOK, tSched(tProj.DetModel))
     End Sub
 
     <Fact>
