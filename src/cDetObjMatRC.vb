@@ -36,8 +36,8 @@ Partial Public Class cDetObjMatRC
     ''' bars, at the slab plan scale, then the slab's "Sections in each direction" (NoOfXS) cuts
     ''' along X and along Y, spread evenly over the slab and overhanging it by 10% each side, as
     ''' the section editor's default cuts, at the section scale or, for a cut longer than the
-    ''' sheet's drawing area is wide, the next standard scale that fits it. Views defined before
-    ''' are dropped.
+    ''' sheet's drawing area is wide, the next standard scale that fits it. A slab with no floor
+    ''' (empty bounds, as the ETABS base story) gets no cuts. Views defined before are dropped.
     ''' </summary>
     Private Sub DefineDefaultViews()
         Dim aScale As Double = cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
@@ -53,7 +53,7 @@ Partial Public Class cDetObjMatRC
                        MemberDetViewTypes.PlanBot, aScale, aScale, aBounds, aLine, aPt)
         Dim aPB As sBounds2D = PlaneBounds()
         Dim aDef As sDODefObjScale = cAppDet.PrefMain.Memb.Slab.DefScales
-        For i = 1 To 2 * aDef.NoOfXS
+        For i = 1 To If(aPB.IsValid, 2 * aDef.NoOfXS, 0)
             Dim aF As Double = ((i - 1) Mod aDef.NoOfXS + 1) / (aDef.NoOfXS + 1)
             If i <= aDef.NoOfXS Then
                 aLine = New sLine3D(aPB.MinX - aPB.Width * 0.1, aPB.MinY + aPB.Height * aF, 0, aPB.MaxX + aPB.Width * 0.1, aPB.MinY + aPB.Height * aF, 0)
