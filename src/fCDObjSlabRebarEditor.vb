@@ -43,9 +43,10 @@ Public Class fCDObjSlabRebarEditor
 #Region " Form Events "
     ''' <summary>
     ''' This undoes SetRebarCallOptsForEditing for slabs and mats. Other member types are left as
-    ''' they are.
+    ''' they are. The beam section marks hidden in InitializeDisplayMultiObj show again.
     ''' </summary>
     Private Sub frmRCDSlabPlanEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString(), True)
         Select Case myDetObj.MemberType
             Case MemberTypes.Slab
                 cAppDet.PrefMain.Memb.Slab.ReSetRebarCallOpts()

@@ -112,9 +112,9 @@ Public Class fCDObjSlabSectionEditor
     End Property
 
     Public Function InitializeDisplayMultiObj() As Boolean
-        ' Beam section marks are hidden while the editor is open. Both closing handlers show the
-        ' slab section marks again.
-        cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString, False)
+        ' The plan's own slab section marks are hidden while the editor is open, as its section lines
+        ' stand for them. Both closing handlers show them again.
+        cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkSlab.ToString, False)
         cApp.SizingHandleRegen = True
         myVPlan = New cGraphicViewerGDI(picTop)
         myVXS = New cGraphicViewerGDI(picXS)
