@@ -176,19 +176,8 @@ Public Class cDetailer
     Public Overridable Function StartDetailingProcess(ByVal inPrevModel As cDetailedModel,
                                                       ByVal inDetOpts As DetailingRunOpts) As FunctionResponse
 
-        ' SAFE is running the detailing through DLL
-        Select Case cAppDet.DetActivation.DetStandards
-            ' The detailing standard picks the design code object. Any standard not listed falls
-            ' back to the ACI code.
-            Case DetStandards.ACI_315_05
-                cApp.DesignCodeRC = New cDsnCodeConcRC_ACI_05(4, 60, 40)
-            Case DetStandards.BS_8666_05
-                cApp.DesignCodeRC = New cDsnCodeConcRC_BS_97(40, 60, 40)
-            Case DetStandards.Indian
-                cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000(40, 60, 40)
-            Case Else
-                cApp.DesignCodeRC = New cDsnCodeConcRC_ACI_05(40, 60, 40)
-        End Select
+        ' SAFE is running the detailing through DLL. The design code is set at the start
+        ' (mDetailing.InitializeApplication), before a re-run reads its previous model.
 
         'Load default values from XML files
         cAppDet.PrefMain.UpdateFromDetPrefSets()

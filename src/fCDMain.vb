@@ -195,7 +195,14 @@ Public Class fCDMain
         If tFile = "" Then Return
         cAppDet.DetActivation.PreviousDetFile = tFile
         cAppDet.DetActivation.DetAvailable = True
-        cAppDet.Detailer.RunDetailingFromFile()
+        ' A run that fails (a model or previous detailing file not there) is reported, as the
+        ' start reports it, and the window stays open.
+        Try
+            cAppDet.Detailer.RunDetailingFromFile()
+        Catch ex As Exception
+            cApp.HandleException(ex, "MainDetailing.ReRun", "The detailing could not be re-run. " & ex.Message, ExceptionActions.ShowMessageAndLog, ExceptionLevels.Warning)
+            Return
+        End Try
         UpdateDisplay()
     End Sub
 

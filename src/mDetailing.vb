@@ -39,7 +39,7 @@ Module mDetailing
     ''' <summary>
     ''' Creates the application objects and sets the shared state every job reads, for the
     ''' activation in cAppDet.DetActivation: folders, activity log, units, rebar set, error
-    ''' messages, preference sets, sheet sizes and scales, print documents.
+    ''' messages, preference sets, sheet sizes and scales, design code, print documents.
     ''' </summary>
     Friend Sub InitializeApplication()
         cApp.CurrentApp = New cAppDet
@@ -85,6 +85,18 @@ Module mDetailing
         cAppDet.SetDetUnitsDefaults(tUnits)
         cAppDet.PrefMain.InitializeForStandards(cAppDet.DetActivation.DetStandards)
         cAppDet.SetDetStandardDefaults(cAppDet.DetActivation.DetStandards, tUnits, True)
+        Select Case cAppDet.DetActivation.DetStandards
+            ' The detailing standard picks the design code object. Any standard not listed falls
+            ' back to the ACI code.
+            Case DetStandards.ACI_315_05
+                cApp.DesignCodeRC = New cDsnCodeConcRC_ACI_05(4, 60, 40)
+            Case DetStandards.BS_8666_05
+                cApp.DesignCodeRC = New cDsnCodeConcRC_BS_97(40, 60, 40)
+            Case DetStandards.Indian
+                cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000(40, 60, 40)
+            Case Else
+                cApp.DesignCodeRC = New cDsnCodeConcRC_ACI_05(40, 60, 40)
+        End Select
         cApp.CurrentTextSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicTextH
         cApp.CurrentArrowSizeInInch = cAppDet.PrefMain.Drg.Setup.BasicSymbH
         cApp.CurrentLineThicknessInInch = cAppDet.PrefMain.Drg.Setup.BasicLineTh

@@ -195,22 +195,27 @@ Public Class DetailingTests
         Assert.Equal(tExt.NumbBarsTot & "-#6", tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
     End Sub
 
-    <Fact>
-    Public Sub MatAndFootingGetTheirBars()
-        Const tMatSt As String = "0,2,1;60,3,0.5;120,1,1.5;180,0,2.5;240,1,1.5;300,3,0.5;360,2,1"
-        Const tFtgSt As String = "0,0,1.2;20,0,2;40,0,2.4;60,0,2;80,0,1.2"
-        Dim tXml As String = "<SAFEDetailingModel>" & vbLf & "<SDSlabOutlines>" & vbLf & Outline("M1", "Mat", 24, 0, 0, 360, 360) &
+    Private Const myMatSt As String = "0,2,1;60,3,0.5;120,1,1.5;180,0,2.5;240,1,1.5;300,3,0.5;360,2,1"
+    Private Const myFtgSt As String = "0,0,1.2;20,0,2;40,0,2.4;60,0,2;80,0,1.2"
+
+    ''' <summary>A mat on two columns and a footing on a third, with their design strips.</summary>
+    Private Shared Function MatAndFootingXml() As String
+        Return "<SAFEDetailingModel>" & vbLf & "<SDSlabOutlines>" & vbLf & Outline("M1", "Mat", 24, 0, 0, 360, 360) &
             Outline("F1", "Footing", 24, 560, -40, 640, 40) & "</SDSlabOutlines>" & vbLf & "<SDRCColumns>" & vbLf &
             Column("C1", 60, 180) & Column("C2", 300, 180) & Column("C3", 600, 0) & "</SDRCColumns>" & vbLf & "</SAFEDetailingModel>" & vbLf &
-            "<RebarStrips>" & vbLf & Strip("MA", "StripA", 0, 180, 360, 180, 120, tMatSt) &
-            Strip("FA", "StripA", 560, 0, 640, 0, 80, tFtgSt) & Strip("FB", "StripB", 600, -40, 600, 40, 80, tFtgSt) & "</RebarStrips>" & vbLf
-        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+            "<RebarStrips>" & vbLf & Strip("MA", "StripA", 0, 180, 360, 180, 120, myMatSt) &
+            Strip("FA", "StripA", 560, 0, 640, 0, 80, myFtgSt) & Strip("FB", "StripB", 600, -40, 600, 40, 80, myFtgSt) & "</RebarStrips>" & vbLf
+    End Function
+
+    <Fact>
+    Public Sub MatAndFootingGetTheirBars()
+        Dim tDet As cDetailedModel = Detail(ReadModel(MatAndFootingXml()))
 
         ' The mat is detailed in the slab sub-model, over its strip.
         Dim tMat As cDetailedObject = tDet(DetModelTypes.Slabs).DetObjects.Item(0)
         Assert.IsType(Of cDetObjMatRC)(tMat)
         Assert.True(tMat.IsRebarGenerated)
-        AssertCovers(SteelAtStations(tDet, tMatSt, 120, 180, 0, False))
+        AssertCovers(SteelAtStations(tDet, myMatSt, 120, 180, 0, False))
 
         ' The footing gets bottom bars both ways that carry the 2.4 asked over its 80 width.
         Assert.Equal(1, tDet(DetModelTypes.Footings).DetObjects.Count)
@@ -224,6 +229,24 @@ Public Class DetailingTests
             Dim tProv As sSlabProvidedReinf = tFtg.GetProvidedReinforcement(600, 0)
             Assert.True(If(tLayer = 1, tProv.B1, tProv.B2) >= 2.4 / 80)
         Next
+    End Sub
+
+    ' A re-run started anew (the start makes the design code) on the model file, synchronized with
+    ' the mat's and footing's detailing: their bars are read back and the run lays out its sheets.
+    <Fact>
+    Public Sub ReRunStartedAnewReadsThePreviousMatAndFooting()
+        Detail(ReadModel(MatAndFootingXml()))
+        Dim tModel As String = Path.Combine(Path.GetTempPath(), "SelteVoMatFooting.xml")
+        File.WriteAllText(tModel, MatAndFootingXml())
+        cAppDet.DetActivation.GetFileNameModel = tModel
+        cAppDet.DetActivation.PreviousDetFile = Path.ChangeExtension(tModel, ".csdb")
+        Call New cDetailerMain().SaveDetailing(cAppDet.DetActivation.PreviousDetFile, True, True, True)
+        cAppDet.DetActivation.DetAvailable = True
+        cApp.DesignCodeRC = Nothing
+        Assert.True(New cDetailerMain().InitializeDetailer(cAppDet.DetActivation))
+        Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
+        Assert.Equal(1, cAppDet.DetModel(DetModelTypes.Footings).DetObjects.Count)
+        Assert.True(cAppDet.Drawings.Count > 1)
     End Sub
 
     <Fact>
