@@ -50,7 +50,8 @@ Public Class cDetailedProject
 	''' <summary>
 	''' Reads back the sections WriteToXML writes, in any order, up to inEndTag. The preference
 	''' values and view options are read into the project's own sets, which start from the
-	''' application's when the project has none; the model is made of the kind its tag names.
+	''' application's when the project has none; the model is made of the kind its tag names and
+	''' becomes the application's before it is read, as its beams and tendons look their slabs up there.
 	''' </summary>
 	Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
 		If PrefSets Is Nothing Then PrefSets = cAppDet.PrefSets
@@ -68,9 +69,11 @@ Public Class cDetailedProject
 					PrefMain.Drg.Setup.ReadFromXML(inFile, inFile.TagTextEnd)
 				Case "SAFEDetailingModel"
 					DetModel = New cDetModelSAFE
+					cAppDet.DetModel = DetModel
 					DetModel.ReadFromXML(inFile, inFile.TagTextEnd)
 				Case "ETABSDetailingModel"
 					DetModel = New cDetModelETABS
+					cAppDet.DetModel = DetModel
 					DetModel.ReadFromXML(inFile, inFile.TagTextEnd)
 				Case "Drawings"
 					Drawings = New cDrawings

@@ -169,11 +169,13 @@ Public Class fCDMain
         If tProj.DetModel IsNot Nothing Then
             cAppDet.DetModel = tProj.DetModel
             ' The file keeps the bars but not the schedules: each sub-model is marked generated (its
-            ' objects keep their bars) and its schedule is marked afresh from them, as after editing.
+            ' objects keep their bars; the beams' bars are generated anew and the file's edited bars
+            ' put back on them, as a re-run does) and its schedule is marked afresh from them.
             Dim tSubs() As cDetailedSubModel = tProj.DetModel.GetSubModels()
             For i As Integer = 0 To tSubs.GetUpperBound(0)
                 If tSubs(i) IsNot Nothing Then
                     tSubs(i).GenerateRebars()
+                    If TypeOf tSubs(i) Is cDetSubModelBeamsRC Then tSubs(i).ApplyEditedRebarsToCurrent()
                     tSubs(i).UpdateRebarsAfterEditing()
                     If TypeOf tSubs(i) Is cDetSubModelMats Or TypeOf tSubs(i) Is cDetSubModelFootings Then
                         For j As Integer = 0 To tSubs(i).DetObjects.Count - 1
