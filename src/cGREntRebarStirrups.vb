@@ -111,14 +111,24 @@ Friend Class cGREntRebarStirrups
             ' myCBO is only assigned by Draw2D while selected, so a double-click before that draw
             ' does nothing.
             If myCBO Is Nothing Then Return
-            Dim myTxt As String = myCall.CallOut.TextPt.Text
-            Dim myDesig As String = cApp.RebarSet.GetBarDesignation(myTxt)
-            Dim myNumbars As Integer = cApp.RebarSet.GetBarNumbers(myTxt)
+            ' The shared boxes take the run's own values only here, when its edit opens (as
+            ' cGREntRebarExtentSingle does), so a run picked while another bar's boxes are open
+            ' leaves that bar's values in them.
+            Dim myDesig As String = myRE.BarDesig
+            Dim myNumbars As Integer = CInt(myRE.CLine.Length / myRE.Spacing)
 
             myCBO.Items.Clear()
             Dim myDesigs As String()
             myDesigs = cApp.RebarSet.Designations(True)
             myCBO.Items.AddRange(myDesigs)
+            ' If no designation matches, nothing is selected after the Clear above.
+            For i As Integer = 0 To myDesigs.GetUpperBound(0)
+                If myDesigs(i) = myDesig Then
+                    myCBO.SelectedIndex = i
+                    Exit For
+                End If
+            Next
+            myTB.Text = CStr(myNumbars)
             myTB.Visible = True
             myCBO.Visible = True
             myCBOVisible = True
@@ -223,20 +233,6 @@ Friend Class cGREntRebarStirrups
             myTB.Left = myPX - 60
             myTB.Top = myPY
             myTB.Height = myCBO.Height
-            'set  the current values
-            Dim myDesig As String = myRE.BarDesig
-            Dim myNumbars As Integer = CInt(myRE.CLine.Length / myRE.Spacing)
-            'set the combo box index
-            Dim myDesigs As String()
-            myDesigs = cApp.RebarSet.Designations(True)
-            ' If no designation matches, the selected index stays as it was.
-            For i As Integer = 0 To myDesigs.GetUpperBound(0)
-                If myDesigs(i) = myDesig Then
-                    myCBO.SelectedIndex = i
-                    Exit For
-                End If
-            Next
-            myTB.Text = CStr(myNumbars)
         Catch ex As Exception
             Dim myNumbars As Double = myScaleFact
         End Try

@@ -529,16 +529,19 @@ Public Class DetailingTests
         Dim tExt As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
         tBeam.GenerateRebarElevationForEditing()
         Dim tViewer As New cGraphicViewerGDI(New Windows.Forms.PictureBox)
-        tViewer.TextBox = New Windows.Forms.TextBox
+        tViewer.TextBox = New Windows.Forms.TextBox With {.Text = "10"}
         tViewer.ComboBox1 = New Windows.Forms.ComboBox
         tViewer.ComboBox1.Items.AddRange(cApp.RebarSet.Designations(True))
-        tViewer.ComboBox1.SelectedItem = "#6"
+        tViewer.ComboBox1.SelectedIndex = tViewer.ComboBox1.Items.Count - 1
+        Dim tOpen As String = tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text
         Dim tRun As cGREntRebarStirrups = tBeam.RebarExtents.Cast(Of Object).OfType(Of cGREntRebarStirrups).First()
         tRun.Selected = True
         tRun.Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
-        Assert.Equal(CInt(tExt.CLine.Length / tExt.Spacing) & "-" & tExt.BarDesig, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        ' Picked while another bar's boxes are open, the run leaves that bar's values in them.
+        Assert.Equal(tOpen, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
         Dim tMouse As New sMouseMovement
         tRun.OnDoubleClick(tMouse, GrViewerModes.SelectGen)
+        Assert.Equal(CInt(tExt.CLine.Length / tExt.Spacing) & "-" & tExt.BarDesig, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
         tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
         tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
         Dim tBack As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
