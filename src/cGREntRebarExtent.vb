@@ -180,19 +180,28 @@ Friend Class cGREntRebarExtent
     Public Overrides Sub OnDoubleClick(ByRef inArgs As sMouseMovement, ByVal inDrawMode As GrViewerModes)
         Dim CallDesig As String
         Dim strDesig() As String
-        Dim CallNumber As Integer
+        Dim CallNumber, i As Integer
         ' myCBO is assigned only by Draw2D while selected and is cleared after each committed
         ' edit, so a double-click works only after a selected redraw.
         If Selected AndAlso myCBO IsNot Nothing Then
-            'extract call marking from call text
-            Dim tCallMark As String
-            tCallMark = myCall.CallOut.TextPt.Text
-            CallDesig = cApp.RebarSet.GetBarDesignation(tCallMark)
-            CallNumber = cApp.RebarSet.GetBarNumbers(tCallMark)
+            ' The shared boxes take the bar's own size and count (a slab editing call-out may
+            ' show no count) only here, when its edit opens, so a bar picked while another bar's
+            ' boxes are open leaves that bar's values in them.
+            CallDesig = myRE.BarDesig
+            CallNumber = myRE.NumbBarsTot
             'load all possible designations
             myCBO.Items.Clear()
             strDesig = (cApp.RebarSet.Designations(True))
             myCBO.Items.AddRange(strDesig)
+            ' Option Compare Text makes this match case-insensitive; with no match, nothing is
+            ' selected after the Clear above.
+            For i = 0 To strDesig.GetUpperBound(0)
+                If strDesig(i) = CallDesig Then
+                    myCBO.SelectedIndex = i
+                    Exit For
+                End If
+            Next
+            myTB.Text = CStr(CallNumber)
             myTB.Visible = True
             myCBO.Visible = True
             myCBOVisible = True
@@ -370,24 +379,6 @@ Friend Class cGREntRebarExtent
             myTB.Left = CInt(tX - 60)
             myTB.Top = CInt(tY)
             myTB.Height = myCBO.Height
-            Dim CallDesig As String
-            Dim strDesig() As String
-            Dim CallNumber, i As Integer
-            'the bar's own size and count (a slab editing call-out may show no count)
-            CallDesig = myRE.BarDesig
-            CallNumber = myRE.NumbBarsTot
-            'load all possible designations
-            strDesig = (cApp.RebarSet.Designations(True))
-            ' Option Compare Text makes this match case-insensitive; with no match,
-            ' SelectedIndex is left as is. Both controls are refilled from the bar on every
-            ' call.
-            For i = 0 To strDesig.GetUpperBound(0)
-                If strDesig(i) = CallDesig Then
-                    myCBO.SelectedIndex = i
-                    Exit For
-                End If
-            Next
-            myTB.Text = CStr(CallNumber)
 
         Catch ex As System.Exception
             Dim ds As Double = myScaleFact

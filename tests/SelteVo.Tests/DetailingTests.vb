@@ -183,15 +183,21 @@ Public Class DetailingTests
         ' OK marks the schedule anew: a strip with no second bar adds no row of 0 bars.
         tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditing()
         Assert.DoesNotContain(tProj.DetModel(DetModelTypes.Slabs).GetRebarSchedule().Items.Skip(1), Function(r) r.Numbers = 0)
-        ' The bar's edit boxes show its own count and size, though its editing call-out shows no count.
+        ' Picked while another bar's boxes are open (10 of the set's largest size), the bar leaves
+        ' that bar's values in them; once its edit opens they show its own count and size, though
+        ' its editing call-out shows no count.
         cAppDet.PrefMain.Memb.Slab.SetRebarCallOptsForEditing()
         tDR.GenerateView()
         Dim tViewer As New cGraphicViewerGDI(New Windows.Forms.PictureBox)
-        tViewer.TextBox = New Windows.Forms.TextBox
+        tViewer.TextBox = New Windows.Forms.TextBox With {.Text = "10"}
         tViewer.ComboBox1 = New Windows.Forms.ComboBox
         tViewer.ComboBox1.Items.AddRange(cApp.RebarSet.Designations(True))
+        tViewer.ComboBox1.SelectedIndex = tViewer.ComboBox1.Items.Count - 1
+        Dim tOpen As String = tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text
         tDR.RebarExtents(0).Selected = True
         tDR.RebarExtents(0).Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
+        Assert.Equal(tOpen, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        tDR.RebarExtents(0).OnDoubleClick(New sMouseMovement, GrViewerModes.SelectGen)
         Assert.Equal(tExt.NumbBarsTot & "-#6", tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
         ' Cancel puts back the bars the editor opened on: they show again, and OK marks the same schedule.
         Dim tSchedOK As String = tSched(tProj.DetModel)
