@@ -34,14 +34,14 @@ Public Structure sEDWallPanels
     ''' </summary>
     Public Default Property Item(Index As Integer) As sEDWallPanel
         Get
-            If Index >= 0 AndAlso Index <= Count() Then
+            If Items IsNot Nothing AndAlso Index >= 0 AndAlso Index <= Count() Then
                 Return Items(Index)
             Else
                 Return New sEDWallPanel
             End If
         End Get
         Set(value As sEDWallPanel)
-            If Index >= 0 AndAlso Index <= Count() Then
+            If Items IsNot Nothing AndAlso Index >= 0 AndAlso Index <= Count() Then
                 Items(Index) = value
             End If
         End Set
