@@ -353,6 +353,7 @@ Partial Public Class cDetObjMatRC
         aView.FinalizeView()
         myPlanViewBounds = aView.Bounds
         inView.View2D = aView
+        cApp.Tol.ReSetPointMerge()
         Return FunctionResponse.OK
     End Function
     Private Function AddRebarsToPlanView(ByVal inView As cDetBaseView, ByVal inShowAllBars As Boolean, _
