@@ -158,6 +158,32 @@ Public Class fCDMain
             cApp.ShowMsgBox("The file " & tFile & " holds no drawings and no settings.")
             Return
         End If
+        ' The units, design code and rebar set of the run that wrote the file (its activation node)
+        ' are set as the start sets them, before the file's settings and model are read in them;
+        ' the program and the model file stay the ones this start was given.
+        tXML = New cXMLFile(tFile, OpenMode.Input)
+        Do Until tXML.EOF OrElse tXML.TagText = "ZENLELIXDetAppActivation"
+            tXML.ReadNextLine()
+        Loop
+        If tXML.TagText = "ZENLELIXDetAppActivation" Then
+            Dim tAct As New sDetAppActivation(0)
+            tAct.ReadFromXML(tXML, "/ZENLELIXDetAppActivation")
+            With cAppDet.DetActivation
+                .DataBaseUnits = tAct.DataBaseUnits
+                .PresentUnits = tAct.PresentUnits
+                .DesignUnits = tAct.DesignUnits
+                .DesignCodes = tAct.DesignCodes
+                .DetStandards = tAct.DetStandards
+                .RebarSet = tAct.RebarSet
+            End With
+            ' The merge tolerance was set from the size of the model the start read; it is kept.
+            Dim tMerge As Double = cAppDet.PrefMain.Tol.Gen.PointMerge
+            mDetailing.InitializeForActivation()
+            cAppDet.PrefMain.UpdateFromDetPrefSets()
+            cAppDet.PrefMain.ConvertToModelUnits()
+            cAppDet.PrefMain.Tol.Gen.PointMerge = tMerge
+        End If
+        tXML.CloseFile()
         cAppDet.InitializeStateFromXML(tFile)
         cAppDet.RaiseObjectIdCounts(tFile)
         If tDraws.Count > 0 Then cAppDet.Drawings = tDraws

@@ -57,6 +57,15 @@ Module mDetailing
         cApp.PrintDocDrg = New Printing.PrintDocument
         cApp.PrintDocView = New Printing.PrintDocument
         cApp.ErrorMessages.OpenFromXML(cAppDet.GetPathPrefixMessageFile() & "ErrorMessages.CSFD")
+        InitializeForActivation()
+    End Sub
+
+    ''' <summary>
+    ''' The part of the start that the activation's units and design code decide: units, rebar set,
+    ''' sheet sizes and scales, preference sets and their standard's defaults, design code. File >
+    ''' Open Drawings runs it again for the activation a detailing file holds.
+    ''' </summary>
+    Friend Sub InitializeForActivation()
         ' The activation's present units pick the US or metric defaults; the model itself is
         ' detailed in kip-inch units (GenerateMainModelFromFile brings it there).
         Dim tUnits As String = "Metric"
