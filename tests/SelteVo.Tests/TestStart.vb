@@ -19,6 +19,8 @@ Public Module TestStart
     End Function
 
     Public Sub StartApp(ByVal inProgName As String)
+        ' Mono's file dialog opens on the desktop folder and refuses every file name while that folder is missing.
+        Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         cAppDet.DetActivation = New sDetAppActivation(0)
         If inProgName = "Detailer" Then
             cAppDet.DetActivation.ProgName = "Detailer"
