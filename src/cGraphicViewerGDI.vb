@@ -851,6 +851,8 @@ Partial Public Class cGraphicViewerGDI
                   myPaperGrid.Draw2D(Me.myGrBM, Me)
                End If
                '-----------------------------------------------------
+               ' Only a text drawn selected below arms the in-place editor again.
+               myTextBoxActiveForDblClick = False
                myModel.Draw2D(Me.myGrBM, Me) '- finaly draw the model objects
                ' Layer order is background image, grid, model, then temporary drawing objects and
                ' lock symbols on top.
