@@ -287,8 +287,8 @@ Public Class cGrEntCOTextPointer
 
 #Region " Draw "
   Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
+    myCO.TextPt.Alive = myText.ShowTextBox
     If Me.Selected Then
-      myCO.TextPt.Alive = myText.ShowTextBox
       myCO.Draw2D(inPaper, inViewer)
       If myAllowTextEdit Then
         myText.Selected = True

@@ -195,8 +195,8 @@ Public Class cGrEntCOTwoDotCall
       Dim DimAmt As Double = TextLine.Length * myScaleFact
       myCO.TextPt.Text = cApp.WorkUnits.ConvertUnitAndFormatNumber(DimAmt, myDimType)
     End If
+    myCO.TextPt.Alive = myText.ShowTextBox
     If Me.Selected Then
-      myCO.TextPt.Alive = myText.ShowTextBox
       ' While selected, the callout text is hidden and drawn by the edit box instead. The edit box
       ' is placed at the middle of the text rectangle's Y1 edge and turned to the line angle.
       myCO.TextPt.TextProps.Visible = False
