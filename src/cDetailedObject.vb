@@ -244,7 +244,7 @@ Public Class cDetailedObject
         Dim qX As Double = inView.X0
         Dim qY As Double = inView.Y0
         If Me.IsRebarGenerated = False Then Me.GenerateRebars()
-        If aView.IsGenerated = False Then GenerateNewView(aView)
+        If aView.IsGenerated = False Then GenerateNewView(aView) : aView.IsGenerated = True
         ' The view is finalized at the copy's own scales, not at the base view's.
         aView.FinalizeView2D(inView.View2D.ScaleX, inView.View2D.ScaleY)
         ' These are read now because assigning the new View2D replaces them.
