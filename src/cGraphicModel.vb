@@ -1527,6 +1527,7 @@ Public Class cGraphicModel
                         myline2 = inOp.Parameters(1)
                         Line1.Line = myline1
                         Line2.Line = myline2
+                        Res = FunctionResponse.OK
                     Case BasicEntOperations.Offset
 
                     Case BasicEntOperations.Replicate
@@ -1550,12 +1551,14 @@ Public Class cGraphicModel
                             mygrobj = mygrobjs.Item(i)
                             mygrobj.Alive = False
                         Next i
+                        Res = FunctionResponse.OK
                     Case BasicEntOperations.Devide, BasicEntOperations.Combine
 
                 End Select
             Catch ex As Exception
             End Try
         End If
+        Return Res
     End Function
 #End Region
 End Class

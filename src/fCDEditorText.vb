@@ -309,7 +309,7 @@ Public Class fCDEditorText
 
             ' An operation handled above is dropped from the list. Exceptions above are swallowed,
             ' so a failed special case falls through to the model's UndoEnitityOperation. If that
-            ' also fails, the viewer's own undo is tried and the entry stays on the list.
+            ' also fails, the viewer's own undo is tried, which drops the entry if it undoes it.
             If myReturn = FunctionResponse.OK Then
                 RefreshView()
                 cApp.UndoList.Remove(iIndex)
