@@ -133,7 +133,11 @@ Public Class cGrEntTextInRect
                 tTB.TextProps.Color = Color.LightGray
                 tTB.Draw2D(inPaper, inViewer)
             Else
-                myTB.Draw2D(inPaper, inViewer)
+                ' A selected text shows even where its properties hide it, as its frame does (a
+                ' two-dot callout hides its own text while selected and draws it by this one).
+                tTB = myTB
+                If Me.Selected Then tTB.TextProps.Visible = True
+                tTB.Draw2D(inPaper, inViewer)
             End If
         End If
         If Me.Selected Then

@@ -236,14 +236,21 @@ Public Structure sCallOut2D
             tPen.Dispose()
             tBrush.Dispose()
         End If
-        If COType = CallOutTypes.TwoDotCall And tN >= 4 And TextPt.Alive And TextPt.TextProps.Visible And TextPt.Text <> "" Then
-            ' The text of a two-dot callout is written along its line, above it.
+        If COType = CallOutTypes.TwoDotCall And tN >= 4 Then
+            ' The text of a two-dot callout is written along its line, above it. Its rectangle
+            ' (DrawnRect, unturned about the line's middle) is kept also while the text is hidden.
             Dim tTP As sTextProperties = TextPt.TextProps
             If tTP.VAlign = VerAlignTypes.FullAuto Or tTP.VAlign = VerAlignTypes.None Then tTP.VAlign = VerAlignTypes.Top
+            Dim tFont As Font = tTP.GetFont
+            Dim tSize As SizeF = inPaper.MeasureString(TextPt.GetDisplayText, tFont)
+            Dim tStart As PointF = tTP.GetTextStartPoint(inViewer.ProjectedToDevice(TextPt.RefPoint), tSize)
+            TextPt.DrawnRect = New sRectangle2D(inViewer.DeviceToProjectedX(tStart.X), inViewer.DeviceToProjectedY(tStart.Y + tSize.Height), _
+                                                inViewer.DeviceToProjectedW(tSize.Width), inViewer.DeviceToProjectedH(tSize.Height))
+            tFont.Dispose()
             Dim tL As sLine2D
             tL.Pt1 = Points.Points(3)
             tL.Pt2 = Points.Points(4)
-            inViewer.DrawTextAlongLine(inPaper, TextPt.GetDisplayText, tTP, tL)
+            If TextPt.Alive And TextPt.TextProps.Visible Then inViewer.DrawTextAlongLine(inPaper, TextPt.GetDisplayText, tTP, tL)
         Else
             TextPt.Draw2D(inPaper, inViewer)
         End If
