@@ -895,12 +895,14 @@ Public Class cGrView2D
       End Select
     Loop
     ' After loading, the global offset is taken from the outline corner, so later moves add to the
-    ' stored position. The view is marked current.
+    ' stored position; an edited view's outline also holds its added notes, so its offset is the
+    ' corner of its bounds before editing. The view is marked current.
     IDName = myView.IDName
     Caption = myView.Caption.MainText
     myIsCurrent = True
     myTransGlobal.Dx = myView.Outline.X1
     myTransGlobal.Dy = myView.Outline.Y1
+    If myView.Edited Then myTransGlobal.Dx = myView.BoundsPrev.MinX : myTransGlobal.Dy = myView.BoundsPrev.MinY
   End Function
   Public Overrides Function WriteToGraphicFile(ByVal inGRFile As cGraphicFileWriter) As FunctionResponse
     myView.WriteToGraphicFile(inGRFile)
