@@ -1291,18 +1291,8 @@ L0:
                      Else
                         mySkipSelectByMouse = False
                      End If
-                     ' A click in selection mode commits the in-place text editor. Its text goes
-                     ' to the source object, which is drawn again, and the text box is hidden.
-                     If myTextBoxActive Then
-                        If myTextSourceObj IsNot Nothing Then
-                           myTextSourceObj.Caption = myTB.Text
-                           Dim lTB As cGrEntTextInRect = myTextSourceObj
-                           lTB.ShowTextBox = True
-                        End If
-                        myTB.Visible = False
-                        myTextBoxActive = False
-                        myTextBoxActiveForDblClick = False
-                     End If
+                     ' A click in selection mode commits the in-place text editor.
+                     EndTextEditing()
 
                      Me.RefreshDisplay()
                   End If
@@ -3378,6 +3368,23 @@ L0:
 
    End Function
 #Region "Text Editing"
+   '-------------------------------------------------------------------------------------
+   ''' <summary>
+   ''' Commits an open in-place editor: its text goes to the source object, which is drawn again,
+   ''' and the text box is hidden.
+   ''' </summary>
+   Public Sub EndTextEditing()
+      If myTextBoxActive Then
+         If myTextSourceObj IsNot Nothing Then
+            myTextSourceObj.Caption = myTB.Text
+            Dim lTB As cGrEntTextInRect = myTextSourceObj
+            lTB.ShowTextBox = True
+         End If
+         myTB.Visible = False
+         myTextBoxActive = False
+         myTextBoxActiveForDblClick = False
+      End If
+   End Sub
    '-------------------------------------------------------------------------------------
    Private Function StartTextEditing() As FunctionResponse
       Dim lTextBox As sTextBox

@@ -1159,7 +1159,10 @@ Public Class fCDEditorText
 #Region "User Interface Commands"
     Private Sub miOK_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miOK.Click
         ' Edits are copied into myView only here. Cancel skips this step, and myUserResponse
-        ' starts as Cancel, so closing the window any other way also counts as Cancel.
+        ' starts as Cancel, so closing the window any other way also counts as Cancel. A text still
+        ' being typed is committed and drawn first, so it goes into the view as shown.
+        myViewer.EndTextEditing()
+        myViewer.RefreshDisplay()
         UpdateView()
         myUserResponse = UserResponseTypes.OK
         Me.Close()
