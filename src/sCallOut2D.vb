@@ -243,9 +243,7 @@ Public Structure sCallOut2D
             If tTP.VAlign = VerAlignTypes.FullAuto Or tTP.VAlign = VerAlignTypes.None Then tTP.VAlign = VerAlignTypes.Top
             Dim tFont As Font = tTP.GetFont
             Dim tSize As SizeF = inPaper.MeasureString(TextPt.GetDisplayText, tFont)
-            Dim tStart As PointF = tTP.GetTextStartPoint(inViewer.ProjectedToDevice(TextPt.RefPoint), tSize)
-            TextPt.DrawnRect = New sRectangle2D(inViewer.DeviceToProjectedX(tStart.X), inViewer.DeviceToProjectedY(tStart.Y + tSize.Height), _
-                                                inViewer.DeviceToProjectedW(tSize.Width), inViewer.DeviceToProjectedH(tSize.Height))
+            TextPt.SetDrawnRect(inViewer, tTP.GetTextStartPoint(inViewer.ProjectedToDevice(TextPt.RefPoint), tSize), tSize)
             tFont.Dispose()
             Dim tL As sLine2D
             tL.Pt1 = Points.Points(3)

@@ -147,15 +147,22 @@ Public Structure sTextBox
         Dim tBrush As Brush = TextProps.GetBrush
         inPaper.DrawString(tText, tFont, tBrush, tStart)
         inPaper.Restore(tState)
-        ' The drawn rectangle in drawing units (unturned): X1/Y1 at the lower left.
-        DrawnRect = New sRectangle2D(inViewer.DeviceToProjectedX(tStart.X), _
-                                     inViewer.DeviceToProjectedY(tStart.Y + tSize.Height), _
-                                     inViewer.DeviceToProjectedW(tSize.Width), _
-                                     inViewer.DeviceToProjectedH(tSize.Height))
+        Call SetDrawnRect(inViewer, tStart, tSize)
         tBrush.Dispose()
         tFont.Dispose()
         Return True
     End Function
+
+    ''' <summary>
+    ''' DrawnRect of a text drawn at inStart in inSize (device units): the rectangle in drawing units
+    ''' (unturned), X1/Y1 at the lower left.
+    ''' </summary>
+    Friend Sub SetDrawnRect(ByVal inViewer As cGraphicViewerGDI, ByVal inStart As PointF, ByVal inSize As SizeF)
+        DrawnRect = New sRectangle2D(inViewer.DeviceToProjectedX(inStart.X), _
+                                     inViewer.DeviceToProjectedY(inStart.Y + inSize.Height), _
+                                     inViewer.DeviceToProjectedW(inSize.Width), _
+                                     inViewer.DeviceToProjectedH(inSize.Height))
+    End Sub
 
     Public Function WriteToGraphicFile(ByVal inGRF As cGraphicFileWriter) As FunctionResponse Implements iGraphicEntity2D.WriteToGraphicFile
         If Not Alive Or Text = "" Then Return FunctionResponse.OK
