@@ -389,6 +389,7 @@ Public Class cDetBaseView
   Public Sub New()
     XMLTag = "DetBaseView"
     myGrEnts = New cGraphicEntities
+    myView2D = New sView2D("")
   End Sub
 
   ''' <summary>
