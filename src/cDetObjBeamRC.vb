@@ -405,12 +405,7 @@ Partial Public Class cDetObjBeamRC
     '=================================================================================================
     '
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
-        If cAppDet.CurrentDetObj Is Nothing Then
-            cAppDet.CurrentDetObj = Me
-        End If
-        ' The member type is set on whichever object is current, which is this one only when
-        ' none was current before.
-        cAppDet.CurrentDetObj.MemberType = MemberTypes.Beam
+        cAppDet.CurrentDetObj = Me
         Select Case inView.ViewType
             Case MemberDetViewTypes.Elevation
                 GenerateElevationView(inView)
@@ -3052,7 +3047,7 @@ Partial Public Class cDetObjBeamRC
     '=======================================================================================
     '
     Public Function GenerateRebarElevationForEditing() As FunctionResponse
-        cAppDet.CurrentDetObj.MemberType = MemberTypes.Beam
+        cAppDet.CurrentDetObj = Me
         Dim scaleX, scaleY As Double
         Dim tempView As New sView2D("Test")
         Dim i As Integer, j As Integer

@@ -87,6 +87,7 @@ Partial Public Class cDetObjMatRC
         myHasPlanView = False
     End Sub
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
+        cAppDet.CurrentDetObj = Me
         cAppDet.CurrentDetObj.MemberType = MemberTypes.Mat
         Select Case inView.ViewType
             Case MemberDetViewTypes.Plan
@@ -1756,6 +1757,7 @@ Partial Public Class cDetObjMatRC
         ' records the bar extents so editing can be cancelled.
         Dim aBoundBox As sBounds2D = mySDObj.ComputeBounds
 
+        cAppDet.CurrentDetObj = Me
         cAppDet.CurrentDetObj.MemberType = MemberTypes.Mat
         Dim noRegs As Integer
         Dim i As Integer

@@ -166,7 +166,8 @@ Public Class CycleTests
         End Try
     End Sub
 
-    ' An ETABS re-run from the drawings file its exit wrote: each story's slab keeps its own name and views.
+    ' An ETABS re-run from the drawings file its exit wrote: each story's slab keeps its own name and views,
+    ' and so does the wall stack, whose views the slab drawings made in the run left under its own member type.
     <Fact>
     Public Sub ETABSReRunGivesEachStorysSlabItsOwnNameAndViews()
         StartApp("ETABS")
@@ -177,15 +178,15 @@ Public Class CycleTests
         cAppDet.Detailer = New cDetailerETABS
         cAppDet.Detailer.InitializeViewProperties()
         Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
-        Dim tSlabs As Func(Of String()) = Function() Enumerable.Range(0, cAppDet.DetModel(DetModelTypes.Slabs).DetObjects.Count).Select( _
-            Function(i) cAppDet.DetModel(DetModelTypes.Slabs).DetObjects(i)).Select(Function(o) o.Caption & ":" & _
+        Dim tViews As Func(Of DetModelTypes, String()) = Function(t) Enumerable.Range(0, cAppDet.DetModel(t).DetObjects.Count).Select( _
+            Function(i) cAppDet.DetModel(t).DetObjects(i)).Select(Function(o) o.Caption & ":" & _
                 String.Join("|", Enumerable.Range(0, o.BaseViews.Count).Select(Function(k) o.BaseViews(k).IDName))).ToArray()
-        Dim tFirst As String() = tSlabs()
+        Dim tFirst As String() = tViews(DetModelTypes.Slabs).Concat(tViews(DetModelTypes.WallStack)).ToArray()
         Call New cDetailerMain().CloseApplication(Nothing)
         cAppDet.DetActivation.PreviousDetFile = cAppDet.DetActivation.GetFileNameDrawings()
         cAppDet.DetActivation.DetAvailable = True
         Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
-        Assert.Equal(tFirst, tSlabs())
+        Assert.Equal(tFirst, tViews(DetModelTypes.Slabs).Concat(tViews(DetModelTypes.WallStack)).ToArray())
     End Sub
 
     ''' <summary>The next run is a re-run synchronized with the detailing the model's run wrote.</summary>
