@@ -97,7 +97,6 @@ Partial Public Class cDetailedSubModel
 
         Dim tObjI As cDetailedObject = Nothing
         Dim tObjO As cDetailedObject
-        Dim tObjH As cDetailedObject
         Dim tBndsList As sBounds3DList
         Dim tBndsI As sBounds3D
         Dim tBounds As sBounds3D
@@ -183,18 +182,7 @@ Partial Public Class cDetailedSubModel
                     tObjO.BaseViews.Add(tObjI.BaseViews(KK), "")
                 Next
                 ' An empty previous caption never overwrites the current one.
-                If tObjI.Caption <> "" Then
-                    ' A master holding that caption as its new mark takes this object's new mark
-                    ' (with its similar members), so no two masters share a mark.
-                    For KK = 0 To tOcount
-                        tObjH = Me.DetObjects(KK)
-                        If tObjO.IsMaster AndAlso tObjH.IsMaster AndAlso tObjH IsNot tObjO AndAlso tObjH.Caption = tObjI.Caption Then
-                            tObjH.Caption = tObjO.Caption
-                            tObjH.AssignCaptionToSimilarObjects(tObjO.Caption, Me.DetObjects)
-                        End If
-                    Next
-                    tObjO.Caption = tObjI.Caption
-                End If
+                If tObjI.Caption <> "" Then GiveMark(tObjO, tObjI.Caption)
             Else
                 'This object was removed from the previous model and no
                 '  matching object was found in this model
@@ -362,10 +350,26 @@ Partial Public Class cDetailedSubModel
             cAppDet.DetModel.GenerateNewGroup(ModelType, sCap, tListR)
             cAppDet.DetModel.GenerateNewGroup(ModelType, tObjO.Caption, tListN)
         Else
-            tObjN.Caption = tObjO.Caption
+            GiveMark(tObjN, tObjO.Caption)
         End If
         Return FunctionResponse.OK
     End Function
+
+    ''' <summary>
+    ''' inObj takes the mark inCap. A master holding that mark takes inObj's present mark (with its
+    ''' similar members), so no two masters share a mark.
+    ''' </summary>
+    Private Sub GiveMark(ByVal inObj As cDetailedObject, ByVal inCap As String)
+        Dim tObjH As cDetailedObject
+        For KK As Integer = 0 To DetObjects.Count - 1
+            tObjH = Me.DetObjects(KK)
+            If inObj.IsMaster AndAlso tObjH.IsMaster AndAlso tObjH IsNot inObj AndAlso tObjH.Caption = inCap Then
+                tObjH.Caption = inObj.Caption
+                tObjH.AssignCaptionToSimilarObjects(inObj.Caption, Me.DetObjects)
+            End If
+        Next
+        inObj.Caption = inCap
+    End Sub
     Public Overridable Sub DefineDefaultViews()
 
     End Sub

@@ -168,6 +168,7 @@ Public Class CycleTests
 
     ' An ETABS re-run from the drawings file its exit wrote: each story's slab keeps its own name and views,
     ' and so does the wall stack, whose views the slab drawings made in the run left under its own member type.
+    ' Column CA1 made 24x24 leaves the previous column group C1: the three column groups get three marks.
     <Fact>
     Public Sub ETABSReRunGivesEachStorysSlabItsOwnNameAndViews()
         StartApp("ETABS")
@@ -183,10 +184,16 @@ Public Class CycleTests
                 String.Join("|", Enumerable.Range(0, o.BaseViews.Count).Select(Function(k) o.BaseViews(k).IDName))).ToArray()
         Dim tFirst As String() = tViews(DetModelTypes.Slabs).Concat(tViews(DetModelTypes.WallStack)).ToArray()
         Call New cDetailerMain().CloseApplication(Nothing)
+        Dim tText As String = File.ReadAllText(tModel)
+        Dim tAt As Integer = tText.IndexOf("<Caption>CA1</Caption>")
+        Dim tEnd As Integer = tText.IndexOf("</SDBeamXS>", tAt)
+        File.WriteAllText(tModel, tText.Substring(0, tAt) & tText.Substring(tAt, tEnd - tAt).Replace("18", "24") & tText.Substring(tEnd))
         cAppDet.DetActivation.PreviousDetFile = cAppDet.DetActivation.GetFileNameDrawings()
         cAppDet.DetActivation.DetAvailable = True
         Assert.Equal(FunctionResponse.OK, cAppDet.Detailer.RunDetailingFromFile())
         Assert.Equal(tFirst, tViews(DetModelTypes.Slabs).Concat(tViews(DetModelTypes.WallStack)).ToArray())
+        Dim tCols As cDetailedObjects = cAppDet.DetModel(DetModelTypes.ColumnsRC).DetObjects
+        Assert.Equal({"C1", "C2", "C3"}, Enumerable.Range(0, tCols.Count).Select(Function(i) tCols(i)).Where(Function(o) o.IsMaster).Select(Function(o) o.Caption).OrderBy(Function(c) c).ToArray())
     End Sub
 
     ''' <summary>The next run is a re-run synchronized with the detailing the model's run wrote.</summary>
