@@ -194,9 +194,12 @@ Public Class fCDMain
         tXML.CloseFile()
         If tProj.DetModel IsNot Nothing Then
             cAppDet.DetModel = tProj.DetModel
-            ' The file keeps the bars but not the schedules: each sub-model is marked generated (its
-            ' objects keep their bars; the beams' bars are generated anew and the file's edited bars
-            ' put back on them, as a re-run does) and its schedule is marked afresh from them.
+            ' The file keeps the bars of the beams, slabs, mats and footings but not the schedules:
+            ' each sub-model is marked generated (its objects keep their bars; the beams' bars are
+            ' generated anew and the file's edited bars put back on them, as a re-run does) and their
+            ' schedules are marked afresh from them. The column stacks, wall stacks and wall groups
+            ' keep only their drawn views, none of their bars, so their schedules stay empty and the
+            ' tables Edit > Add Views makes of them have no rows.
             Dim tSubs() As cDetailedSubModel = tProj.DetModel.GetSubModels()
             For i As Integer = 0 To tSubs.GetUpperBound(0)
                 If tSubs(i) IsNot Nothing Then
