@@ -118,16 +118,16 @@ Public Class cDetObjSlabRC
     End Function
 
     ''' <summary>
-    ''' The base view generation marks the current object as a mat; a slab stays a slab.
+    ''' The base view generation marks the object as a mat; a slab stays a slab.
     ''' </summary>
     Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
         Dim aResp As FunctionResponse = MyBase.GenerateNewView(inView)
-        If cAppDet.CurrentDetObj Is Me Then Me.MemberType = MemberTypes.Slab
+        Me.MemberType = MemberTypes.Slab
         Return aResp
     End Function
     Public Overrides Function GenerateRebarPlanForEditing() As FunctionResponse
         Dim aResp As FunctionResponse = MyBase.GenerateRebarPlanForEditing()
-        If cAppDet.CurrentDetObj Is Me Then Me.MemberType = MemberTypes.Slab
+        Me.MemberType = MemberTypes.Slab
         Return aResp
     End Function
 
