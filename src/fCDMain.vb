@@ -500,7 +500,8 @@ Public Class fCDMain
     ''' <summary>
     ''' Opens the chosen general preference as a form built from its XML. Member preferences build
     ''' no form of their own (their pages show in fCDPrefGenObject). As in ShowObjectPrefs, each
-    ''' page's values are buffered and read back unless the answer is OK.
+    ''' page's values are buffered and read back unless the answer is OK. New drawings then take
+    ''' the project information as the pages leave it.
     ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
         Dim i As Integer
@@ -524,6 +525,7 @@ Public Class fCDMain
             tDlg.ShowDialog(Me)
             If tDlg.UserResponse <> UserResponseTypes.OK Then tPref.ReadValsFromBuffer("TempPrefMain")
         Next
+        cAppDet.PrefMain.Proj.UpdateFromDetPrefSets()
     End Sub
 
     Private Sub miRebarShapes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miRebarShapes.Click
