@@ -135,8 +135,8 @@ Public Class fCDFilePrintDrawings
             End If
 
             Dim DrgW As Double, DrgH As Double
-            DrgW = cAppDet.PrefMain.Drg.Setup.GetWidth()
-            DrgH = cAppDet.PrefMain.Drg.Setup.GetHeight()
+            DrgW = cAppDet.PrefMain.Drg.Setup.GetWidth() / myUnitFactor
+            DrgH = cAppDet.PrefMain.Drg.Setup.GetHeight() / myUnitFactor
 
             lblDrgW.Text = "Width " & FormatNumber(DrgW, myNDigit, , , TriState.False) & " " & cAppDet.PrefMain.Drg.Setup.DrgUnits
             lblDrgH.Text = "Height " & FormatNumber(DrgH, myNDigit, , , TriState.False) & " " & cAppDet.PrefMain.Drg.Setup.DrgUnits

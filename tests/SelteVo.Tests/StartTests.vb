@@ -33,6 +33,11 @@ Public Class StartTests
         Assert.Equal("mm", cAppDet.PrefMain.Drg.Setup.DrgSizeUnits)
         ' The A1 sheet is 594 mm wide, 25.4 mm to the inch.
         Assert.Equal(594 / 25.4, cAppDet.DrgSizes.GetDrawingWidth(cAppDet.PrefMain.Drg.Setup.DrgSizesID, cAppDet.PrefMain.Drg.Setup.DrgSizeID), 9)
+        ' File > Print Drawings shows it in mm.
+        Using tDlg As New fCDFilePrintDrawings
+            tDlg.Show()
+            Assert.Equal({"Width 594.0 mm", "Height 841.0 mm"}, {tDlg.lblDrgW.Text, tDlg.lblDrgH.Text})
+        End Using
     End Sub
 
     ' A model file that is not there stops the run with its name, before any detailing.
