@@ -24,6 +24,7 @@ Public Class cDetailedObject
 	Private myCapPrev As String
 	Private myPrevBounds As sBounds3D
 	Private myPrevSimilarBounds As sBounds3DList
+	Private myIsRead As Boolean
 
 #End Region
 	Protected myRebarSched As sRebarSchedule
@@ -368,7 +369,9 @@ Public Class cDetailedObject
 			If myIsRebarGenerated = True Then .WriteValueLine("IsRebarGen", myIsRebarGenerated.ToString, inTabs + 1)
 			If myToBeDetailed = True Then .WriteValueLine("IsToDetail", myToBeDetailed.ToString, inTabs + 1)
 
-			Me.Bounds.WriteToXML(inFile, inTabs + 1, "ObjectBounds")
+			' An object read from a file has no source data to give its bounds from (a column stack's
+			' centre line, a wall group's panels, a beam's level): it writes the bounds it was read with.
+			If myIsRead Then myPrevBounds.WriteToXML(inFile, inTabs + 1, "ObjectBounds") Else Me.Bounds.WriteToXML(inFile, inTabs + 1, "ObjectBounds")
 			Me.WriteSimilarObjectInfoToXML(inFile, inTabs + 1)
 
 			.WriteNodeStart("LocalObjects", inTabs + 1)
@@ -384,10 +387,12 @@ Public Class cDetailedObject
 	''' Reads back what WriteToXML writes, up to inEndTag or this object's closing tag. Flags that
 	''' are written only when True start False. The bounds written are those of the run that saved
 	''' the object, so they come back as PreviousBounds, which synchronizing matches against the
-	''' current bounds. The base views read are pointed at this object.
+	''' current bounds, and are written again as they were read. The base views read are pointed at
+	''' this object.
 	''' </summary>
 	Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
 		Dim I As Integer
+		myIsRead = True
 		myIsMaster = False
 		myIsDetailed = False
 		myIsRebarGenerated = False
@@ -451,15 +456,20 @@ Public Class cDetailedObject
 		If Me.IsMaster = True Then
 			Try
 				Dim I As Integer
-				Dim aMod As cDetailedSubModel = Parent
-				Dim strArr() As String = Me.GetSimilarDetObjIDs(True, False)
-				Dim objs As cDetailedObjects = aMod.GetObjectsForSeqIDList(strArr)
+				' An object read from a file writes the similar objects it was read with.
+				Dim tBnds As sBounds3DList = myPrevSimilarBounds
+				If Not myIsRead Then
+					Dim aMod As cDetailedSubModel = Parent
+					Dim strArr() As String = Me.GetSimilarDetObjIDs(True, False)
+					Dim objs As cDetailedObjects = aMod.GetObjectsForSeqIDList(strArr)
+					For I = 0 To objs.Count - 1 : tBnds.Add(objs.Item(I).Bounds) : Next I
+				End If
 				' The section is written only when at least one similar object is found.
-				If objs.Count > 0 Then
+				If tBnds.Count > 0 Then
 					With inFile
 						.WriteNodeStart("SimilarObjects", inTabs)
-						For I = 0 To objs.Count - 1
-							objs.Item(I).Bounds.WriteToXML(inFile, inTabs + 1, "Bounds")
+						For I = 1 To tBnds.Count
+							tBnds.Items(I).WriteToXML(inFile, inTabs + 1, "Bounds")
 						Next I
 						.WriteNodeEnd("SimilarObjects", inTabs)
 					End With
