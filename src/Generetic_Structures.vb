@@ -603,6 +603,17 @@ Public Structure sSDTendons
   End Function
   Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
     Dim outB As Boolean
+    ReDim Items(0)
+    While inFile.EOF = False
+      inFile.ReadNextLine()
+      Select Case inFile.TagText
+        Case "RCBeam"
+          ReDim Preserve Items(Count() + 1)
+          Items(Count()).ReadFromXML(inFile, inFile.TagTextEnd)
+        Case inEndTag
+          Exit While
+      End Select
+    End While
     Return outB
   End Function
   Public Function GetPlines3D() As sGMPlines

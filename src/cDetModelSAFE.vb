@@ -977,6 +977,13 @@ Public Class cDetModelSAFE
                     tDetSubModelTendons = New cDetSubModelTendons
                     tDetSubModelTendons.ReadFromXML(inFile, inFile.TagTextEnd)
                     Me.Item(tDetSubModelTendons.ModelType) = tDetSubModelTendons
+                    ' The model's tendons are those of its tendon objects, one each, as
+                    ' GenerateTendonModel made them; the tendon plans draw them.
+                    mySDModel.Tendons = New sSDTendons(tDetSubModelTendons.DetObjects.Count)
+                    For j As Integer = 1 To mySDModel.Tendons.Count
+                        Dim tTendon As cDetObjTendon = tDetSubModelTendons.DetObjects.Item(j - 1)
+                        mySDModel.Tendons(j) = tTendon.SDTendonObject
+                    Next j
 
                 ' Reading stops at the end tag or at end of file. inEndTag is tested last, so if
                 ' it equalled one of the tags above, that case would be taken instead.

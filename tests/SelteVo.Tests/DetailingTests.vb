@@ -307,6 +307,20 @@ Public Class DetailingTests
         Assert.Equal(tPL.Points(2).X, tEnds(0).CLine.Pt2.X, 6)
         Assert.Equal(tPL.Points(5).X, tEnds(1).CLine.Pt1.X, 6)
         Assert.Equal(tPL.Points(4).X, tEnds(1).CLine.Pt2.X, 6)
+
+        ' Saved, and its model read back as File > Open Drawings reads it: the slab keeps its own
+        ' caption and the tendon, and the all-tendons plan draws the tendon.
+        Dim tFile As String = Path.GetTempFileName()
+        Call New cDetailerMain().SaveDetailing(tFile, True, True, True)
+        Dim tProj As New cDetailedProject
+        Dim tXML As New cXMLFile(tFile, OpenMode.Input)
+        tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
+        tXML.CloseFile()
+        cAppDet.DetModel = tProj.DetModel
+        Dim tSlab As cDetObjectSlab = tProj.DetModel(DetModelTypes.Slabs).DetObjects(0)
+        Dim tPlan As sView2D = tProj.DetModel(DetModelTypes.Tendons).GetViews(DetMaterialTypes.RC, MemberDetViewTypes.PlanAllTendons)(0).View2D
+        Assert.Equal({"", "T1", "1"}, {tSlab.SDSlabObject.Caption, tSlab.SDSlabObject.Tendons(1).IDName,
+                                       If(tPlan.Plines.PLines, {}).Count(Function(p) p.DisplayTag = RCDetViewItems.TendonCLine.ToString).ToString})
     End Sub
 
 #End Region
