@@ -102,8 +102,8 @@ Public Class fCDFilePrintDrawings
     End Property
 
     ''' <summary>
-    ''' Fills the printer list, the paper lists and the drawing size labels. Any exception is
-    ''' swallowed, so the controls filled before the failure stay filled.
+    ''' Fills the printer list, the paper lists, the orientation and the drawing size labels. Any
+    ''' exception is swallowed, so the controls filled before the failure stay filled.
     ''' </summary>
     Private Function InitializeDisplay() As FunctionResponse
         Try
@@ -120,6 +120,9 @@ Public Class fCDFilePrintDrawings
             cboPrinter.SelectedIndex = cIndex
 
             Call UpdatePaperSizeSource()
+            optLandscape.Checked = myPs.DefaultPageSettings.Landscape
+            picLandscape.Visible = optLandscape.Checked
+            picPortrait.Visible = Not optLandscape.Checked
 
 
             ' Next Set Units     
@@ -181,9 +184,9 @@ Public Class fCDFilePrintDrawings
     End Function
 
     ''' <summary>
-    ''' Reloads the size and source lists from myPs. When this runs after loading, setting
-    ''' SelectedIndex to 0 fires the change handlers, which reset the page settings to the first
-    ''' size and the first source.
+    ''' Reloads the size and source lists from myPs, showing the size it holds. When this runs
+    ''' after loading, setting SelectedIndex fires the change handlers, which set the page settings
+    ''' to that size and the first source.
     ''' </summary>
     Private Function UpdatePaperSizeSource() As FunctionResponse
         Try
@@ -201,9 +204,9 @@ Public Class fCDFilePrintDrawings
                 cIndex = cIndex + 1
                 myPapSizes(cIndex) = myPs.PaperSizes(i)
             Next
-            ' When the printer reports no paper sizes, this line throws, and the Catch skips
-            ' filling the source list.
-            cboPaperSize.SelectedIndex = 0
+            ' The size myPs holds is shown, so what is shown is what is printed; -1 (no selection)
+            ' when its name is not in the list.
+            cboPaperSize.SelectedIndex = cboPaperSize.Items.IndexOf(myPs.DefaultPageSettings.PaperSize.PaperName)
 
 
             cboPaperSource.Items.Clear()
@@ -404,6 +407,7 @@ Public Class fCDFilePrintDrawings
                         nPrinted = nPrinted + 1
                         Me.prgMain.Value = nPrinted
                         Me.lblStatus.Text = "Printing Drawing: " & nPrinted.ToString & " of " & l.ToString
+                        myDrgs(i).AssignViewPropsFromViewOpts()
                         myDrgPrinter.GraphicModel = myDrgs(i)
                         If myDrgPrinter.Print = FunctionResponse.OK Then
                         Else

@@ -239,6 +239,8 @@ Public Class GraphicsTests
         ' A print dialog closed without printing first; then 11x17 landscape is chosen.
         Dim tDlg As New fCDFilePrintDrawings
         tDlg.Show()
+        ' It shows the paper it prints on (the queue's default at first).
+        Assert.Equal(cApp.PrintDocDrg.PrinterSettings.DefaultPageSettings.PaperSize.PaperName, tDlg.cboPaperSize.Text)
         tDlg.Close()
         tDlg = New fCDFilePrintDrawings
         tDlg.CurrentDrawing = tDrg
@@ -257,29 +259,33 @@ Public Class GraphicsTests
         Assert.Equal("Ready", tStatus)
 
         ' cups-pdf writes the job's PDF a moment after the spooler takes it; it is done when its
-        ' size stops growing.
+        ' size stops growing. The page is then looked at with Ghostscript (which cups-pdf prints
+        ' with) at 100 dots per inch.
         Dim tNew As String() = {}
-        Dim tSize As Long = -1
-        For i As Integer = 1 To 100
-            Threading.Thread.Sleep(200)
-            If Directory.Exists(tOut) Then tNew = Directory.GetFiles(tOut, "*.pdf").Except(tBefore).ToArray()
-            If tNew.Length > 0 Then
-                If New FileInfo(tNew(0)).Length > 0 And New FileInfo(tNew(0)).Length = tSize Then Exit For
-                tSize = New FileInfo(tNew(0)).Length
-            End If
-        Next
-        Assert.Single(tNew)
+        Dim tPng As String = ""
+        Dim tWaitAndLook As Action = Sub()
+                                         Dim tSize As Long = -1
+                                         For i As Integer = 1 To 100
+                                             Threading.Thread.Sleep(200)
+                                             If Directory.Exists(tOut) Then tNew = Directory.GetFiles(tOut, "*.pdf").Except(tBefore).ToArray()
+                                             If tNew.Length > 0 Then
+                                                 If New FileInfo(tNew(0)).Length > 0 And New FileInfo(tNew(0)).Length = tSize Then Exit For
+                                                 tSize = New FileInfo(tNew(0)).Length
+                                             End If
+                                         Next
+                                         Assert.Single(tNew)
+                                         tPng = Path.ChangeExtension(tNew(0), ".png")
+                                         Dim tArgs As String = "-q -dNOPAUSE -dBATCH -sDEVICE=png16m -r100 -sOutputFile=""" & tPng & """ """ & tNew(0) & """"
+                                         Using tGs As Process = Process.Start(New ProcessStartInfo("gs", tArgs) With {.UseShellExecute = False})
+                                             tGs.WaitForExit()
+                                         End Using
+                                     End Sub
+        tWaitAndLook()
         Dim tPdf As String = File.ReadAllText(tNew(0), System.Text.Encoding.ASCII)
         Assert.Equal(1, System.Text.RegularExpressions.Regex.Matches(tPdf, "/Type\s*/Page[^s]").Count)
         Assert.Contains("/MediaBox [0 0 1224 792]", tPdf)
 
-        ' The page, looked at with Ghostscript (which cups-pdf prints with) at 100 dots per inch:
-        ' the title of the cover sheet is printed where the sheet, fitted to the paper, has it.
-        Dim tPng As String = Path.ChangeExtension(tNew(0), ".png")
-        Dim tArgs As String = "-q -dNOPAUSE -dBATCH -sDEVICE=png16m -r100 -sOutputFile=""" & tPng & """ """ & tNew(0) & """"
-        Using tGs As Process = Process.Start(New ProcessStartInfo("gs", tArgs) With {.UseShellExecute = False})
-            tGs.WaitForExit()
-        End Using
+        ' The title of the cover sheet is printed where the sheet, fitted to the paper, has it.
         Dim tCover As sTextTable = CType(tDrg.GrObjects(0), cGrView2D).View2D.Tables.Tables(1)
         Dim tRow As Integer = Enumerable.Range(1, tCover.NRows).First(Function(r) tCover.GetCellTextBox(r, 1).GetDisplayText = "SCHEMATIC DESIGN DRAWINGS")
         Dim tR As sRectangle2D = tCover.GetCellTextBox(tRow, 1).GetTextRectangle
@@ -297,6 +303,49 @@ Public Class GraphicsTests
         End Using
         File.Delete(tPng)
         File.Delete(tNew(0))
+
+        ' Opened again, it shows the 11x17 landscape it prints on; Selected Drawings prints Beam
+        ' Rebar in the print colours, as All and Current do: no bar or stirrup in the screen's blue
+        ' (the sheets are first given the screen colours of the view options, as the start does).
+        cAppDet.Detailer.InitializeViewProperties()
+        For i As Integer = 0 To cAppDet.Drawings.Count - 1
+            cAppDet.Drawings(i).AssignViewPropsFromViewOpts()
+        Next
+        tBefore = Directory.GetFiles(tOut, "*.pdf")
+        Dim tDlg2 As New fCDFilePrintDrawings With {.CurrentDrawing = tDrg}
+        Dim tShown As String = ""
+        Dim tSelTimer As New Timer With {.Interval = 300}
+        AddHandler tSelTimer.Tick, Sub()
+                                       tSelTimer.Stop()
+                                       Dim tSel As fCDGenListSelection = Application.OpenForms.OfType(Of fCDGenListSelection).First
+                                       tSel.lstMain.SetItemChecked(tSel.lstMain.Items.IndexOf("Beam Rebar"), True)
+                                       tSel.cmdOK.PerformClick()
+                                   End Sub
+        Dim tTimer2 As New Timer With {.Interval = 300}
+        AddHandler tTimer2.Tick, Sub()
+                                     tTimer2.Stop()
+                                     tShown = tDlg2.cboPaperSize.Text & " " & tDlg2.optLandscape.Checked
+                                     tSelTimer.Start()
+                                     tDlg2.btnSelect.PerformClick()
+                                     tDlg2.btnStartPrinting.PerformClick()
+                                     tDlg2.Close()
+                                 End Sub
+        tTimer2.Start()
+        tDlg2.ShowDialog()
+        tWaitAndLook()
+        Dim tBlue As Integer
+        Using tBM As New Bitmap(tPng)
+            For x As Integer = 0 To tBM.Width - 1 Step 2
+                For y As Integer = 0 To tBM.Height - 1 Step 2
+                    Dim tC As Color = tBM.GetPixel(x, y)
+                    If CInt(tC.B) > tC.R + 60 And CInt(tC.B) > tC.G + 60 Then tBlue += 1
+                Next
+            Next
+        End Using
+        File.Delete(tPng)
+        File.Delete(tNew(0))
+        Assert.Equal("11x17 True", tShown)
+        Assert.Equal(0, tBlue)
     End Sub
 
 End Class
