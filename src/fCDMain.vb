@@ -179,12 +179,12 @@ Public Class fCDMain
             ' The merge tolerance was set from the size of the model the start read; it is kept.
             Dim tMerge As Double = cAppDet.PrefMain.Tol.Gen.PointMerge
             mDetailing.InitializeForActivation()
-            cAppDet.PrefMain.UpdateFromDetPrefSets()
-            cAppDet.PrefMain.ConvertToModelUnits()
             cAppDet.PrefMain.Tol.Gen.PointMerge = tMerge
         End If
         tXML.CloseFile()
         cAppDet.InitializeStateFromXML(tFile)
+        cAppDet.PrefMain.UpdateFromDetPrefSets()
+        cAppDet.PrefMain.ConvertToModelUnits()
         cAppDet.RaiseObjectIdCounts(tFile)
         If tDraws.Count > 0 Then cAppDet.Drawings = tDraws
         ' A .csdb has no root node, so the file is read whole as a project for its model.
@@ -500,8 +500,8 @@ Public Class fCDMain
     ''' <summary>
     ''' Opens the chosen general preference as a form built from its XML. Member preferences build
     ''' no form of their own (their pages show in fCDPrefGenObject). As in ShowObjectPrefs, each
-    ''' page's values are buffered and read back unless the answer is OK. New drawings then take
-    ''' the project information as the pages leave it.
+    ''' page's values are buffered and read back unless the answer is OK. New views and drawings
+    ''' then take the preferences as the pages leave them.
     ''' </summary>
     Private Sub miPrefPages_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miPrefPages.Click
         Dim i As Integer
@@ -525,7 +525,8 @@ Public Class fCDMain
             tDlg.ShowDialog(Me)
             If tDlg.UserResponse <> UserResponseTypes.OK Then tPref.ReadValsFromBuffer("TempPrefMain")
         Next
-        cAppDet.PrefMain.Proj.UpdateFromDetPrefSets()
+        cAppDet.PrefMain.UpdateFromDetPrefSets()
+        cAppDet.PrefMain.ConvertToModelUnits()
     End Sub
 
     Private Sub miRebarShapes_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miRebarShapes.Click
