@@ -135,6 +135,9 @@ Public Class fCDFilePrintView
             cboPrinter.SelectedIndex = j
             'paper sizes and paper sources
             UpdatePaperSizeSource()
+            optLandscape.Checked = myPs.DefaultPageSettings.Landscape
+            picLandscape.Visible = optLandscape.Checked
+            picPortrait.Visible = Not optLandscape.Checked
 
             'All IDs for this dialog are global System IDs
 
@@ -166,6 +169,11 @@ Public Class fCDFilePrintView
             txtLeft.Text = FormatNumber(margins.Left / myUnitFactor, myNDigit)
             txtRight.Text = FormatNumber(margins.Right / myUnitFactor, myNDigit)
             txtTop.Text = FormatNumber(margins.Top / myUnitFactor, myNDigit)
+            ' The unit labels name the unit ComputeUnitFactor converts from (the designer says "in").
+            _lbldrgUnits_6.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
+            _lbldrgUnits_7.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
+            _lbldrgUnits_8.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
+            _lbldrgUnits_9.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
 
             'preview
             myViewer = New cGraphicViewerGDI(picPreview)
@@ -201,10 +209,10 @@ Public Class fCDFilePrintView
                 id = id + 1
                 myPapSizes(id) = myPs.PaperSizes(i)
             Next i
-            ' This fires cboPaperSize_SelectedIndexChanged. After loading, that applies the first
-            ' size to myPs. If the printer reports no sizes, this throws, and the catch leaves the
-            ' source list unfilled.
-            cboPaperSize.SelectedIndex = 0
+            ' The size myPs holds is shown, so what is shown is what is printed; -1 (no selection)
+            ' when its name is not in the list. This fires cboPaperSize_SelectedIndexChanged, which
+            ' after loading applies that size to myPs.
+            cboPaperSize.SelectedIndex = cboPaperSize.Items.IndexOf(myPs.DefaultPageSettings.PaperSize.PaperName)
 
             'paper sources
             cboPaperSource.Items.Clear()
@@ -326,7 +334,11 @@ Public Class fCDFilePrintView
         'start printing and quit dialog
         Try
             myEnablePrint = True
+            cApp.OutputDevice = OutputDevices.Printer
+            myView.AssignViewPropsFromViewOpts()
             PrintView(False)
+            cApp.OutputDevice = OutputDevices.GDIPlus
+            myView.AssignViewPropsFromViewOpts()
         Catch ex As Exception
         End Try
     End Sub

@@ -38,6 +38,12 @@ Public Class StartTests
             tDlg.Show()
             Assert.Equal({"Width 594.0 mm", "Height 841.0 mm"}, {tDlg.lblDrgW.Text, tDlg.lblDrgH.Text})
         End Using
+        ' File > Print View names its margins' unit, and shows the paper and orientation it prints on.
+        Using tDlg As New fCDFilePrintView With {.GrView = cAppDet.Drawings(0).GrObjects(0)}
+            tDlg.Show()
+            Dim tPage As Drawing.Printing.PageSettings = cApp.PrintDocView.PrinterSettings.DefaultPageSettings
+            Assert.Equal("12.7 mm " & tPage.PaperSize.PaperName & " " & tPage.Landscape, tDlg.txtTop.Text & " " & tDlg._lbldrgUnits_6.Text & " " & tDlg.cboPaperSize.Text & " " & tDlg.optLandscape.Checked)
+        End Using
     End Sub
 
     ' A model file that is not there stops the run with its name, before any detailing.
