@@ -244,8 +244,8 @@ Public Structure sDOMetricDisplay
         ShowSymbols = inPref.Item(DetDimensionFormatMetric.ShowSymbolMetric.ToString)
         BarSpacingRound = inPref.Item(DetDimensionFormatMetric.BarSpRoundMetric.ToString)
 
-        ' BasicSymbolM, BasicSymbolCM and BasicSymbolMM are not set here and must be filled
-        ' before this call. ToUpper on a Nothing string throws.
+        ' BasicSymbolM, BasicSymbolCM and BasicSymbolMM are not set here; InitializeDimFormats
+        ' fills them at the start (mDetailing.InitializeForActivation).
         If inPref.Item(DetDimensionFormatMetric.UCase.ToString) Then
             UnitSymbolM = BasicSymbolM.ToUpper
             UnitSymbolCM = BasicSymbolCM.ToUpper

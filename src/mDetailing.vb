@@ -71,6 +71,7 @@ Module mDetailing
         Dim tUnits As String = "Metric"
         If cAppDet.DetActivation.PresentUnits <= eDataBaseUnits.Eng_Kip_ft Then tUnits = "US"
         cApp.WorkUnits = New cWorkUnitsZENLELIX
+        cApp.WorkUnits.InitializeDimFormats(cAppDet.PrefMain.Units.DimFormats)
         cApp.WorkUnits.AssignUnitCodes(cAppDet.PrefMain.Units.ModelItemUnits, eDataBaseUnits.Eng_Kip_in)
         If tUnits = "US" Then
             cApp.WorkUnits.InitializeFromFile(cApp.ResurcePath & "General\WorkUnits.ssf", WorkUnitTypes.US)
