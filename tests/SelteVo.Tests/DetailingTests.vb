@@ -157,12 +157,7 @@ Public Class DetailingTests
             Strip("CSB", "StripB", 300, 0, 300, 480, 120, myStripB) & "</RebarStrips>" & vbLf))
         Dim tSched As Func(Of cDetailedModel, String) = Function(m) String.Join(" ", m(DetModelTypes.Slabs).GetRebarSchedule().Items.Skip(1).Select(
             Function(r) r.BarShape.Mark & "x" & r.Numbers & "=" & r.BarShape.CutLength.ToString("F2")))
-        Dim tName As String = Path.GetTempFileName()
-        Call New cDetailerMain().SaveDetailing(tName, True, True, True)
-        Dim tProj As New cDetailedProject
-        Dim tFile As New cXMLFile(tName, OpenMode.Input)
-        tProj.ReadFromXML(tFile, "/" & tProj.XMLTag)
-        tFile.CloseFile()
+        Dim tProj As cDetailedProject = SavedAndReadBack()
         ' The bars read back keep their shapes: the schedule marked from them is the one saved.
         tProj.DetModel(DetModelTypes.Slabs).UpdateRebarsAfterEditing()
         Assert.Equal(tSched(tDet), tSched(tProj.DetModel))
@@ -310,12 +305,7 @@ Public Class DetailingTests
 
         ' Saved, and its model read back as File > Open Drawings reads it: the slab keeps its own
         ' caption and the tendon, and the all-tendons plan draws the tendon.
-        Dim tFile As String = Path.GetTempFileName()
-        Call New cDetailerMain().SaveDetailing(tFile, True, True, True)
-        Dim tProj As New cDetailedProject
-        Dim tXML As New cXMLFile(tFile, OpenMode.Input)
-        tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
-        tXML.CloseFile()
+        Dim tProj As cDetailedProject = SavedAndReadBack()
         cAppDet.DetModel = tProj.DetModel
         Dim tSlab As cDetObjectSlab = tProj.DetModel(DetModelTypes.Slabs).DetObjects(0)
         Dim tPlan As sView2D = tProj.DetModel(DetModelTypes.Tendons).GetViews(DetMaterialTypes.RC, MemberDetViewTypes.PlanAllTendons)(0).View2D
@@ -330,6 +320,17 @@ Public Class DetailingTests
     ' The example's beams run over 18 in square columns at 0, 300 and 600: faces at 9, 291, 309
     ' and 591, clear spans of 282.
     Private Const myLn As Double = 282
+
+    ' The detailing saved to a file and read back as File > Open Drawings reads its model.
+    Private Shared Function SavedAndReadBack() As cDetailedProject
+        Dim tName As String = Path.GetTempFileName()
+        Call New cDetailerMain().SaveDetailing(tName, True, True, True)
+        Dim tProj As New cDetailedProject
+        Dim tFile As New cXMLFile(tName, OpenMode.Input)
+        tProj.ReadFromXML(tFile, "/" & tProj.XMLTag)
+        tFile.CloseFile()
+        Return tProj
+    End Function
 
     Private Shared Function BarsOf(ByVal inProf As sSDAstProfile) As List(Of sRebarExtentSingle)
         Dim tBars As New List(Of sRebarExtentSingle)
