@@ -170,10 +170,9 @@ Public Class fCDFilePrintView
             txtRight.Text = FormatNumber(margins.Right / myUnitFactor, myNDigit)
             txtTop.Text = FormatNumber(margins.Top / myUnitFactor, myNDigit)
             ' The unit labels name the unit ComputeUnitFactor converts from (the designer says "in").
-            _lbldrgUnits_6.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
-            _lbldrgUnits_7.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
-            _lbldrgUnits_8.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
-            _lbldrgUnits_9.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
+            For Each tLbl As Label In {_lbldrgUnits_6, _lbldrgUnits_7, _lbldrgUnits_8, _lbldrgUnits_9}
+                tLbl.Text = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Units
+            Next
 
             'preview
             myViewer = New cGraphicViewerGDI(picPreview)
