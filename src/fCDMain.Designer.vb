@@ -37,6 +37,7 @@ Partial Class fCDMain
         Me.miPan = New System.Windows.Forms.ToolStripMenuItem("Pan")
         Me.miGraphicsTest = New System.Windows.Forms.ToolStripMenuItem("Graphics Test...")
         Me.mnuEdit = New System.Windows.Forms.ToolStripMenuItem("&Edit")
+        Me.miUndo = New System.Windows.Forms.ToolStripMenuItem("&Undo")
         Me.miEditText = New System.Windows.Forms.ToolStripMenuItem("Edit View Text and Dimensions...")
         Me.miViewProps = New System.Windows.Forms.ToolStripMenuItem("View Properties...")
         Me.miAddViews = New System.Windows.Forms.ToolStripMenuItem("Add Views to New Drawings...")
@@ -78,7 +79,8 @@ Partial Class fCDMain
         '
         Me.mnuFile.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSaveDetailing, Me.miSaveSettings, Me.miSaveProject, Me.miOpenDrawings, Me.miReRun, Me.miExport, Me.miPrintDrawings, Me.miPrintView, Me.miExit})
         Me.mnuView.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSelect, Me.miZoomWindow, Me.miZoomAll, Me.miZoomPrevious, Me.miZoomIn, Me.miZoomOut, Me.miPan, Me.miGraphicsTest})
-        Me.mnuEdit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miEditText, Me.miViewProps, Me.miAddViews, Me.miRenumber})
+        Me.mnuEdit.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miUndo, Me.miEditText, Me.miViewProps, Me.miAddViews, Me.miRenumber})
+        Me.miUndo.ShortcutKeys = System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.Z
         Me.mnuDetailing.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miBeamRebars, Me.miBeamSections, Me.miSlabRebars, Me.miSlabSections})
         Me.mnuPrefs.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miSheetSetup, Me.miPrefPages, Me.miRebarShapes, Me.miSlabPrefs, Me.miBeamPrefs, Me.miMatPrefs, Me.miFootingPrefs, Me.miViewOptions})
         Me.mnuMain.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.mnuFile, Me.mnuView, Me.mnuEdit, Me.mnuDetailing, Me.mnuPrefs})
@@ -141,7 +143,7 @@ Partial Class fCDMain
         miPrintDrawings, miPrintView, miExit As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuView, miSelect, miZoomWindow, miZoomAll, miZoomPrevious, miZoomIn, miZoomOut, miPan, _
         miGraphicsTest As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents mnuEdit, miEditText, miViewProps, miAddViews, miRenumber As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuEdit, miUndo, miEditText, miViewProps, miAddViews, miRenumber As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuDetailing, miBeamRebars, miBeamSections, miSlabRebars, miSlabSections As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents mnuPrefs, miSheetSetup, miPrefPages, miRebarShapes, miSlabPrefs, miBeamPrefs, miMatPrefs, miFootingPrefs, _
         miViewOptions As System.Windows.Forms.ToolStripMenuItem

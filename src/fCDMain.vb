@@ -309,6 +309,14 @@ Public Class fCDMain
 
 #Region "Edit"
     ''' <summary>
+    ''' Undoes the newest entry of cApp.UndoList (the viewer's deletes and moves), as the text
+    ''' editor's Undo does, and redraws the current sheet.
+    ''' </summary>
+    Private Sub miUndo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miUndo.Click
+        myViewer.UndoOperation()
+    End Sub
+
+    ''' <summary>
     ''' The editor takes the notes out of the view it is given and puts them back only on OK, so,
     ''' as the title import does, it edits a prepared copy, which takes the view's place after OK.
     ''' </summary>
