@@ -815,13 +815,13 @@ Public Class cGrView2D
   End Property
   ''' <summary>
   ''' Draws the view items and the drawn entities; DrawViewFirst puts the view items underneath. A
-  ''' selected view shows its outline.
+  ''' selected view shows its outline on the screen, never on a printed sheet.
   ''' </summary>
   Public Overrides Function Draw2D(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI) As Boolean
     If myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
     myGrEnts.Draw2D(inPaper, inViewer)
     If Not myDrawViewFirst Then myView.Draw2D(inPaper, inViewer)
-    If Selected Then
+    If Selected AndAlso Not TypeOf inViewer Is cGrPrinterDrawing Then
       Dim vOutline As sRectangle2D = myView.Outline
       vOutline.DrawProps = New sDrawProperties(Color.Blue, 1)
       vOutline.Draw2D(inPaper, inViewer)

@@ -306,11 +306,13 @@ Public Class GraphicsTests
 
         ' Opened again, it shows the 11x17 landscape it prints on; Selected Drawings prints Beam
         ' Rebar in the print colours, as All and Current do: no bar or stirrup in the screen's blue
-        ' (the sheets are first given the screen colours of the view options, as the start does).
+        ' (the sheets are first given the screen colours of the view options, as the start does),
+        ' and no blue outline round a view selected on it.
         cAppDet.Detailer.InitializeViewProperties()
         For i As Integer = 0 To cAppDet.Drawings.Count - 1
             cAppDet.Drawings(i).AssignViewPropsFromViewOpts()
         Next
+        cAppDet.Drawings.Cast(Of cDrawing).First(Function(d) d.Caption = "Beam Rebar").GrObjects(0).Selected = True
         tBefore = Directory.GetFiles(tOut, "*.pdf")
         Dim tDlg2 As New fCDFilePrintDrawings With {.CurrentDrawing = tDrg}
         Dim tShown As String = ""
