@@ -318,7 +318,8 @@ Public Class fCDMain
 
     ''' <summary>
     ''' The editor takes the notes out of the view it is given and puts them back only on OK, so,
-    ''' as the title import does, it edits a prepared copy, which takes the view's place after OK.
+    ''' as the title import does, it edits a prepared copy, which takes the view's place after OK,
+    ''' on the sheet and in the main window's undo entries.
     ''' </summary>
     Private Sub miEditText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miEditText.Click
         Dim i As Integer
@@ -332,6 +333,11 @@ Public Class fCDMain
         If tDlg.UserResponse = UserResponseTypes.OK Then
             For i = 0 To myDrawing.GrViews.Count - 1
                 If myDrawing.GrViews(i) Is tView Then myDrawing.GrViews.SetItem(i, tCopy)
+            Next
+            For Each tOp As cOperation In cApp.UndoList
+                For i = 0 To tOp.TargetObjets.Count - 1
+                    If tOp.TargetObjets(i) Is tView Then tOp.TargetObjets.SetItem(i, tCopy)
+                Next
             Next
             myDrawing.ClearSelection()
         End If
