@@ -1676,6 +1676,7 @@ L0:
                   Me.RefreshDisplay()
                   RaiseEvent ObjectsDeleted(myModel.SelectedObjects)
                   cApp.UndoList.AddNew("Delete", lList, "None")
+                  myModel.ClearSelection()
                End If
             End If
          Case Windows.Forms.Keys.Left

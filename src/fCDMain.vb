@@ -31,9 +31,11 @@ Public Class fCDMain
 
     ''' <summary>
     ''' KeyPreview is set on the form, so keys reach the viewer here whatever control has focus.
+    ''' Arrow keys that nudge a selection go no further, so they do not switch the left tabs.
     ''' </summary>
     Private Sub fCDMain_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         myViewer.OnKeyDown(sender, e)
+        e.Handled = e.KeyCode >= Keys.Left AndAlso e.KeyCode <= Keys.Down AndAlso myDrawing IsNot Nothing AndAlso myDrawing.SelectedObjects.Count > 0
     End Sub
 
     Private Sub fCDMain_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
