@@ -92,13 +92,15 @@ Public Class fCDMain
         myViewer.RefreshDisplay()
     End Sub
 
-    ''' <summary>The view selected on the current drawing, else its first view.</summary>
+    ''' <summary>The view selected on the current drawing, else its first live view.</summary>
     Private Function CurrentView() As cGrView2D
         If myDrawing Is Nothing Then Return Nothing
         For Each tObj As cGraphicObject In myDrawing.SelectedObjects
             If TypeOf tObj Is cGrView2D Then Return CType(tObj, cGrView2D)
         Next
-        If myDrawing.GrViews.Count > 0 Then Return myDrawing.GrViews(0)
+        For Each tView As cGrView2D In myDrawing.GrViews
+            If tView.Alive Then Return tView
+        Next
         Return Nothing
     End Function
 
