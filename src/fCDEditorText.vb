@@ -257,7 +257,7 @@ Public Class fCDEditorText
 
     Private Sub frmA001RoofMain_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         myViewer.OnKeyUp(sender, e)
-
+        SetMenuBAr()
     End Sub
 
 #End Region
@@ -300,6 +300,15 @@ Public Class fCDEditorText
                             ' negative turns each target back.
                             Dim myAngle As Double = CType(myOper.Parameters(0), Double)
                             myGRObj.RotateZLocal(-myAngle)
+                        Next i
+                        myReturn = FunctionResponse.OK
+                    Case "Align Text"
+                        ' Parameters(i) holds the angle the i-th text had and the move it was given.
+                        For i As Integer = 0 To myOper.TargetObjets.Count - 1
+                            Dim myText As cGrEntTextInRect = CType(myOper.TargetObjets.Item(i), cGrEntTextInRect)
+                            Dim myOld() As Double = CType(myOper.Parameters(i), Double())
+                            myText.Move(-myOld(1), -myOld(2), 0)
+                            myText.RotateZLocal(myText.Angle - myOld(0))
                         Next i
                         myReturn = FunctionResponse.OK
                 End Select
@@ -1000,12 +1009,14 @@ Public Class fCDEditorText
 
     ''' <summary>
     ''' Lines up every selected dimension line and text box; callouts are skipped. A text box is
-    ''' turned to the target angle and, for the line types, moved onto the nearest snap line.
+    ''' turned to the target angle and, for the line types, moved onto the nearest snap line. One
+    ''' "Align Text" undo entry takes back the texts; dimension lines are not in it.
     ''' </summary>
     Private Sub AlignObjects(ByVal inType As AlignObjectTypes)
         Dim Index As Integer = myGRModel.SelectedObjects.Count - 1
         Dim ang As Double
         Dim newDx, newDy As Double
+        Dim myTexts As New cGraphicObjects, myOlds As New List(Of Object)
         If Index >= 0 Then
             Dim mySnapLines As sLines2D = myGRModel.GetSnapLines
             Dim mySnapPts As sPoints2D = myGRModel.GetSnapPoints
@@ -1141,6 +1152,8 @@ Public Class fCDEditorText
                                 ang = 1000.0
                         End Select
 
+                        myTexts.Add(myText, "")
+                        myOlds.Add(New Double() {myText.Angle, newDx, newDy})
                         If ang < 1000 Then
                             ' Rotates by the gap between the current and target angles. Text at
                             ' 30° aligned to 90° gives MyDelRotDegs = 60 and RotateZLocal(-60).
@@ -1151,8 +1164,10 @@ Public Class fCDEditorText
 
                 End Select
             Next i
+            cApp.UndoList.AddNew("Align Text", myTexts, myOlds.ToArray)
             myViewer.RefreshDisplay()
         End If
+        SetMenuBAr()
     End Sub
 #End Region
 
