@@ -333,11 +333,7 @@ Public Class fCDFilePrintView
         'start printing and quit dialog
         Try
             myEnablePrint = True
-            cApp.OutputDevice = OutputDevices.Printer
-            myView.AssignViewPropsFromViewOpts()
             PrintView(False)
-            cApp.OutputDevice = OutputDevices.GDIPlus
-            myView.AssignViewPropsFromViewOpts()
         Catch ex As Exception
         End Try
     End Sub
@@ -363,6 +359,8 @@ Public Class fCDFilePrintView
         If Not myEnablePrint Then Exit Function 'do not update preview first time.
 
         Try
+            cApp.OutputDevice = OutputDevices.Printer
+            myView.AssignViewPropsFromViewOpts()
             Dim numObj As Integer
             Dim desc As String
             Dim paperWidth, paperHeight As Double
@@ -528,6 +526,8 @@ Public Class fCDFilePrintView
 
             End If
         Catch ex As Exception
+        Finally
+            cApp.OutputDevice = OutputDevices.GDIPlus
         End Try
     End Function
     Private Function HandleMultiPageTablePrinting(ByVal inPreviewOnly As Boolean) As FunctionResponse

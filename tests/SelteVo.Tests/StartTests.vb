@@ -39,10 +39,20 @@ Public Class StartTests
             Assert.Equal({"Width 594.0 mm", "Height 841.0 mm"}, {tDlg.lblDrgW.Text, tDlg.lblDrgH.Text})
         End Using
         ' File > Print View names its margins' unit, and shows the paper and orientation it prints on.
-        Using tDlg As New fCDFilePrintView With {.GrView = cAppDet.Drawings(0).GrObjects(0)}
+        ' Activated, it previews a beam's elevation in the colours it prints in: no bar in the
+        ' screen's blue of the view options the start sets.
+        cAppDet.Detailer.InitializeViewProperties()
+        Using tDlg As New fCDFilePrintView With {.GrView = cAppDet.Drawings.Cast(Of cDrawing).First(Function(d) d.Caption = "Beam Rebar").GrObjects(0)}
             tDlg.Show()
             Dim tPage As Drawing.Printing.PageSettings = cApp.PrintDocView.PrinterSettings.DefaultPageSettings
             Assert.Equal("12.7 mm " & tPage.PaperSize.PaperName & " " & tPage.Landscape, tDlg.txtTop.Text & " " & tDlg._lbldrgUnits_6.Text & " " & tDlg.cboPaperSize.Text & " " & tDlg.optLandscape.Checked)
+            Dim tFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            GetType(Windows.Forms.Form).GetMethod("OnActivated", tFlags).Invoke(tDlg, New Object() {EventArgs.Empty})
+            Using tBM As Drawing.Bitmap = CType(tDlg.GetType.GetField("myViewer", tFlags).GetValue(tDlg), cGraphicViewerGDI).DrawnImage
+                Dim tC As Drawing.Color() = Enumerable.Range(0, tBM.Width * tBM.Height).Select(Function(k) tBM.GetPixel(k Mod tBM.Width, k \ tBM.Width)).ToArray()
+                Assert.True(tC.Any(Function(c) c.GetBrightness < 0.3))
+                Assert.Equal(0, tC.Count(Function(c) CInt(c.B) > c.R + 60 And CInt(c.B) > c.G + 60))
+            End Using
         End Using
     End Sub
 
