@@ -1048,8 +1048,8 @@ Public Class fCDEditorText
                                 Line2D.Pt2.X = Line2D.Pt1.X
 
                             Case AlignObjectTypes.Dir45
-                                Line2D.Pt2.X = Line2D.Pt1.X + Len
-                                Line2D.Pt2.Y = Line2D.Pt1.Y
+                                Line2D.Pt2.X = Line2D.Pt1.X + If(Line2D.GetDx >= 0, Len, -Len) * Cos(PI / 4)
+                                Line2D.Pt2.Y = Line2D.Pt1.Y + If(Line2D.GetDy >= 0, Len, -Len) * Sin(PI / 4)
                         End Select
                         ' The edited line is assigned back through the Line property so that the
                         ' entity takes the new end point.
@@ -1059,6 +1059,7 @@ Public Class fCDEditorText
                     Case "GrEntTextInRect"
                         Dim myText As cGrEntTextInRect = CType(myObj, cGrEntTextInRect)
                         Dim myPt As sPoint2D = myText.TextBox.RefPoint
+                        newDx = 0 : newDy = 0
                         Select Case inType
                             Case AlignObjectTypes.DirX
                                 ang = 0.0
