@@ -13,6 +13,7 @@ Partial Public Class fCDFileImportDrawingTitle
     ''' </summary>
     Private myUserResp As UserResponseTypes = UserResponseTypes.Cancel
     Private myViewer As cGraphicViewerGDI
+    Private myMainUndoList As cOperations = cApp.UndoList
     Private myWidth As Double
     Private myHeight As Double
     Private myMargin As sMargins2D
@@ -28,6 +29,7 @@ Partial Public Class fCDFileImportDrawingTitle
         End Get
     End Property
     Private Sub fCDFileImportDrawingTitle_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cApp.UndoList = New cOperations
         ' This sets the application-wide text size, not just this dialog's.
         cApp.CurrentTextSizeInInch = 0.2
         myViewer = New cGraphicViewerGDI(picMain)
@@ -128,6 +130,10 @@ Partial Public Class fCDFileImportDrawingTitle
         Else
             MsgBox("No View is Available. Select and Open File to Import View.", MsgBoxStyle.Information)
         End If
+    End Sub
+
+    Private Sub fCDFileImportDrawingTitle_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        cApp.UndoList = myMainUndoList
     End Sub
 
     Private Sub cmdCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdCancel.Click

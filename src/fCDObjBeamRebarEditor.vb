@@ -11,6 +11,7 @@ Public Class fCDObjBeamRebarEditor
     Private myResponse As UserResponseTypes = UserResponseTypes.Ignore
     Private myInternal As Boolean = True
     Private WithEvents myVEle As cGraphicViewerGDI
+    Private myMainUndoList As cOperations = cApp.UndoList
     Private myDetModel As cDetailedSubModel
     Private myDetObj As cDetObjBeamRC
     Private myDetObjID As Integer
@@ -24,6 +25,7 @@ Public Class fCDObjBeamRebarEditor
     Private myY2 As Double
 
     Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cApp.UndoList = New cOperations
         ' Resize fires when Width and Height are set below, before myVEle exists. myInternal keeps
         ' Resize from resetting the view until Load ends.
         myInternal = True
@@ -239,6 +241,7 @@ Public Class fCDObjBeamRebarEditor
     ''' </summary>
     Private Sub fCDObjBeamRebarEditor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString, True)
+        cApp.UndoList = myMainUndoList
     End Sub
 
     Private Sub fCDObjBeamRebarEditor_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize

@@ -7,6 +7,7 @@ Public Class fCDObjBeamSectionEditor
 
     Private WithEvents myVEle As cGraphicViewerGDI
     Private WithEvents myVXS As cGraphicViewerGDI
+    Private myMainUndoList As cOperations = cApp.UndoList
 
     Private myDetModel As cDetailedSubModel
     Private myDetObj As cDetailedObject
@@ -40,6 +41,7 @@ Public Class fCDObjBeamSectionEditor
     Private myInternal As Boolean = True
 
     Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cApp.UndoList = New cOperations
         ' myInternal keeps the Resize handler from redrawing before the viewers exist.
         myInternal = True
         Me.Visible = False
@@ -736,6 +738,7 @@ Public Class fCDObjBeamSectionEditor
         ' Restores the option hidden in InitializeDisplay.
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString, True)
         myTimer1.Enabled = False
+        cApp.UndoList = myMainUndoList
     End Sub
 
     Private Sub frmBeamSectionEditor_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint

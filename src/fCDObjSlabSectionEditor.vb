@@ -10,6 +10,7 @@ Public Class fCDObjSlabSectionEditor
     Private myInternal As Boolean = True
     Private WithEvents myVPlan As cGraphicViewerGDI
     Private WithEvents myVXS As cGraphicViewerGDI
+    Private myMainUndoList As cOperations = cApp.UndoList
     Private myDrawTool As ToolStripButton
     Private myTempObIDs() As Integer
     Private myDetObjs As cDetailedObjects
@@ -41,6 +42,7 @@ Public Class fCDObjSlabSectionEditor
     End Sub
 
     Private Sub Form_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        cApp.UndoList = New cOperations
 
         myInternal = True
         Me.Visible = False
@@ -476,6 +478,7 @@ Public Class fCDObjSlabSectionEditor
 
     Private Sub frmSlabSectionEditor_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkSlab.ToString, True)
+        cApp.UndoList = myMainUndoList
     End Sub
 
     ''' <summary>
