@@ -20,7 +20,6 @@ Partial Class fCDEditorText
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Dim miAlignAlongVLine As System.Windows.Forms.ToolStripMenuItem
         Dim miBringForward As System.Windows.Forms.ToolStripButton
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(fCDEditorText))
         Me.stbMain = New System.Windows.Forms.StatusStrip
@@ -102,7 +101,7 @@ Partial Class fCDEditorText
         Me.miTextProps3 = New System.Windows.Forms.ToolStripMenuItem
         Me.miDimLineProps3 = New System.Windows.Forms.ToolStripMenuItem
         Me.hlpMain = New System.Windows.Forms.HelpProvider
-        miAlignAlongVLine = New System.Windows.Forms.ToolStripMenuItem
+        Me.miAlignAlongVLine = New System.Windows.Forms.ToolStripMenuItem
         miBringForward = New System.Windows.Forms.ToolStripButton
         Me.mnuOneTextDim.SuspendLayout()
         Me.ToolStripContainer1.ContentPanel.SuspendLayout()
@@ -116,9 +115,9 @@ Partial Class fCDEditorText
         '
         'miAlignAlongVLine
         '
-        miAlignAlongVLine.Name = "miAlignAlongVLine"
-        miAlignAlongVLine.Size = New System.Drawing.Size(221, 22)
-        miAlignAlongVLine.Text = "Nearest Vertical Line"
+        Me.miAlignAlongVLine.Name = "miAlignAlongVLine"
+        Me.miAlignAlongVLine.Size = New System.Drawing.Size(221, 22)
+        Me.miAlignAlongVLine.Text = "Nearest Vertical Line"
         '
         'miBringForward
         '
@@ -196,7 +195,7 @@ Partial Class fCDEditorText
         '
         'miTxtAlign
         '
-        Me.miTxtAlign.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miAlignAlongX, Me.miAlignAlongY, Me.miAlignAlong45, Me.ToolStripSeparator12, Me.miAlignAlongPoint, Me.miAlignAlongLine, Me.ToolStripSeparator13, Me.miAlignAlongHLine, miAlignAlongVLine})
+        Me.miTxtAlign.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.miAlignAlongX, Me.miAlignAlongY, Me.miAlignAlong45, Me.ToolStripSeparator12, Me.miAlignAlongPoint, Me.miAlignAlongLine, Me.ToolStripSeparator13, Me.miAlignAlongHLine, Me.miAlignAlongVLine})
         Me.miTxtAlign.Name = "miTxtAlign"
         Me.miTxtAlign.Size = New System.Drawing.Size(317, 22)
         Me.miTxtAlign.Text = "Align Text"
@@ -789,6 +788,7 @@ Partial Class fCDEditorText
     Friend WithEvents miAlignAlongY As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents miAlignAlongLine As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents miAlignAlongHLine As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents miAlignAlongVLine As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator14 As System.Windows.Forms.ToolStripSeparator
     Friend WithEvents miAlignAlong45 As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator12 As System.Windows.Forms.ToolStripSeparator

@@ -993,6 +993,9 @@ Public Class fCDEditorText
     Private Sub miAlignAlongHLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAlignAlongHLine.Click
         AlignObjects(AlignObjectTypes.LineX)
     End Sub
+    Private Sub miAlignAlongVLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAlignAlongVLine.Click
+        AlignObjects(AlignObjectTypes.LineY)
+    End Sub
     Private Sub miAlignAlongLine_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miAlignAlongLine.Click
         AlignObjects(AlignObjectTypes.Line)
     End Sub
@@ -1009,8 +1012,9 @@ Public Class fCDEditorText
 
     ''' <summary>
     ''' Lines up every selected dimension line and text box; callouts are skipped. A text box is
-    ''' turned to the target angle and, for the line types, moved onto the nearest snap line. One
-    ''' "Align Text" undo entry takes back the texts; dimension lines are not in it.
+    ''' turned to the target angle and, for the line types, moved onto the nearest snap line; for
+    ''' Nearest Point it is moved, unturned, onto the nearest snap point. One "Align Text" undo
+    ''' entry takes back the texts; dimension lines are not in it.
     ''' </summary>
     Private Sub AlignObjects(ByVal inType As AlignObjectTypes)
         Dim Index As Integer = myGRModel.SelectedObjects.Count - 1
@@ -1150,6 +1154,16 @@ Public Class fCDEditorText
                                 End If
 
                             Case AlignObjectTypes.Point
+                                'find nearest snap point, no turn
+                                Dim MinDist As Double = Single.MaxValue
+                                For j As Integer = 1 To mySnapPts.Count
+                                    Dim d As Double = myPt.DistanceFromPoint(mySnapPts(j))
+                                    If d < MinDist Then
+                                        newDx = mySnapPts(j).X - myPt.X
+                                        newDy = mySnapPts(j).Y - myPt.Y
+                                        MinDist = d
+                                    End If
+                                Next
                                 ang = 1000.0
                         End Select
 
@@ -1254,6 +1268,7 @@ Public Class fCDEditorText
 
             miAlignAlong45.Enabled = True
             miAlignAlongHLine.Enabled = True
+            miAlignAlongVLine.Enabled = True
             miAlignAlongLine.Enabled = True
             miAlignAlongPoint.Enabled = True
             miAlignAlongX.Enabled = True
@@ -1274,6 +1289,7 @@ Public Class fCDEditorText
 
             miAlignAlong45.Enabled = False
             miAlignAlongHLine.Enabled = False
+            miAlignAlongVLine.Enabled = False
             miAlignAlongLine.Enabled = False
             miAlignAlongPoint.Enabled = False
             miAlignAlongX.Enabled = False
