@@ -621,6 +621,7 @@ Public Class fCDFilePrintView
 
             '1 scale the table rect to fit on the page
             newTApp.Scale(1 / lDiv, 1 / wDiv)
+            ScaleTableText(newTApp, lDiv)
             'set up the soon to be cloned view to have just the current table
             newSView2D.Tables.Tables = New sTextTable(1) {}
             newSView2D.Tables.Tables(1) = newTApp
@@ -713,6 +714,7 @@ Public Class fCDFilePrintView
 
         ' Scales the whole view by its outline, not just the table.
         newSView2D.Scale(1 / lDiv, 1 / wDiv)
+        ScaleTableText(newSView2D.Tables.Tables(1), lDiv)
         newV = New cGrView2D
         newV.IsCurrent = True
         newV.View2D = newSView2D
@@ -752,6 +754,17 @@ Public Class fCDFilePrintView
             End If
         End If
     End Function
+
+    ''' <summary>
+    ''' Cell text sizes are absolute, so a table scaled to the page has its text scaled by hand.
+    ''' </summary>
+    Private Sub ScaleTableText(ByRef inTable As sTextTable, ByVal inDiv As Double)
+        For r As Integer = 1 To inTable.NRows
+            For c As Integer = 1 To inTable.NCols
+                inTable.Text(r, c).Fmt.Size = inTable.Text(r, c).Fmt.Size / inDiv
+            Next
+        Next
+    End Sub
 #End Region
 
 #Region "Compute Unit Factor"

@@ -54,6 +54,15 @@ Public Class StartTests
                 Assert.Equal(0, tC.Count(Function(c) CInt(c.B) > c.R + 60 And CInt(c.B) > c.G + 60))
             End Using
         End Using
+        ' A table scaled to fit the paper scales its text with its cells.
+        Dim tView As cGrView2D = cAppDet.Drawings.Cast(Of cDrawing).First(Function(d) d.Caption = "General Notes").GrObjects.Cast(Of Object).OfType(Of cGrView2D).First(Function(v) v.View2D.CheckOnlyHasTables)
+        Using tDlg As New fCDFilePrintView With {.GrView = tView}
+            tDlg.Show()
+            Dim tFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            GetType(Windows.Forms.Form).GetMethod("OnActivated", tFlags).Invoke(tDlg, New Object() {EventArgs.Empty})
+            Dim tT As sTextTable = CType(CType(tDlg.GetType.GetField("myViewer", tFlags).GetValue(tDlg), cGraphicViewerGDI).GraphicModel.GrObjects(0), cGrView2D).View2D.Tables.Tables(1)
+            Assert.Equal(tT.Border.Width / tView.View2D.Tables.Tables(1).Border.Width, tT.Text(1, 1).Fmt.Size / tView.View2D.Tables.Tables(1).Text(1, 1).Fmt.Size, 6)
+        End Using
     End Sub
 
     ' A model file that is not there stops the run with its name, before any detailing.
