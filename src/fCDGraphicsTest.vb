@@ -1,6 +1,13 @@
 Public Class fCDGraphicsTest
     Private WithEvents myVPlan As cGraphicViewerGDI
     Private myModelPlan As cGraphicModel
+    Private myMainUndoList As cOperations = cApp.UndoList
+    Private Sub fCDGraphicsTest_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cApp.UndoList = New cOperations
+    End Sub
+    Private Sub fCDGraphicsTest_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
+        cApp.UndoList = myMainUndoList
+    End Sub
     ''' <summary>
     ''' Each call replaces the viewer and model on PictureBox1, so only this view is shown.
     ''' ResetView runs after the view is added.

@@ -306,7 +306,7 @@ Public Class fCDMain
     Private Sub miGraphicsTest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miGraphicsTest.Click
         If CurrentView() Is Nothing Then Return
         Dim tDlg As New fCDGraphicsTest
-        tDlg.SetView(CurrentView().View2D)
+        tDlg.SetView(CType(CurrentView().Clone, cGrView2D).View2D)
         tDlg.ShowDialog(Me)
     End Sub
 #End Region

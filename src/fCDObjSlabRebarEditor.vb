@@ -11,6 +11,7 @@ Public Class fCDObjSlabRebarEditor
     Private myInternal As Boolean = True
     Private WithEvents myVPlan As cGraphicViewerGDI
     Private WithEvents myVReg As cGraphicViewerGDI
+    Private myMainUndoList As cOperations = cApp.UndoList
     Private myDetObj As cDetObjectSlab
     Private myDetObjID As Integer   'Just for accont and updating the slabPlist combo
     Private myTempBV As cDetBaseViews
@@ -46,6 +47,7 @@ Public Class fCDObjSlabRebarEditor
     ''' they are. The beam section marks hidden in InitializeDisplayMultiObj show again.
     ''' </summary>
     Private Sub frmRCDSlabPlanEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        cApp.UndoList = myMainUndoList
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString(), True)
         Select Case myDetObj.MemberType
             Case MemberTypes.Slab
@@ -55,6 +57,7 @@ Public Class fCDObjSlabRebarEditor
         End Select
     End Sub
     Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cApp.UndoList = New cOperations
         Me.Visible = False
         myInternal = True
         ' Anchors are Left|Top while the form is sized in code, so the picture boxes are not
