@@ -42,11 +42,11 @@ Public Class StartTests
         ' Activated, it previews a beam's elevation in the colours it prints in: no bar in the
         ' screen's blue of the view options the start sets.
         cAppDet.Detailer.InitializeViewProperties()
+        Dim tFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
         Using tDlg As New fCDFilePrintView With {.GrView = cAppDet.Drawings.Cast(Of cDrawing).First(Function(d) d.Caption = "Beam Rebar").GrObjects(0)}
             tDlg.Show()
             Dim tPage As Drawing.Printing.PageSettings = cApp.PrintDocView.PrinterSettings.DefaultPageSettings
             Assert.Equal("12.7 mm " & tPage.PaperSize.PaperName & " " & tPage.Landscape, tDlg.txtTop.Text & " " & tDlg._lbldrgUnits_6.Text & " " & tDlg.cboPaperSize.Text & " " & tDlg.optLandscape.Checked)
-            Dim tFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
             GetType(Windows.Forms.Form).GetMethod("OnActivated", tFlags).Invoke(tDlg, New Object() {EventArgs.Empty})
             Using tBM As Drawing.Bitmap = CType(tDlg.GetType.GetField("myViewer", tFlags).GetValue(tDlg), cGraphicViewerGDI).DrawnImage
                 Dim tC As Drawing.Color() = Enumerable.Range(0, tBM.Width * tBM.Height).Select(Function(k) tBM.GetPixel(k Mod tBM.Width, k \ tBM.Width)).ToArray()
@@ -58,7 +58,6 @@ Public Class StartTests
         Dim tView As cGrView2D = cAppDet.Drawings.Cast(Of cDrawing).First(Function(d) d.Caption = "General Notes").GrObjects.Cast(Of Object).OfType(Of cGrView2D).First(Function(v) v.View2D.CheckOnlyHasTables)
         Using tDlg As New fCDFilePrintView With {.GrView = tView}
             tDlg.Show()
-            Dim tFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
             GetType(Windows.Forms.Form).GetMethod("OnActivated", tFlags).Invoke(tDlg, New Object() {EventArgs.Empty})
             Dim tT As sTextTable = CType(CType(tDlg.GetType.GetField("myViewer", tFlags).GetValue(tDlg), cGraphicViewerGDI).GraphicModel.GrObjects(0), cGrView2D).View2D.Tables.Tables(1)
             Assert.Equal(tT.Border.Width / tView.View2D.Tables.Tables(1).Border.Width, tT.Text(1, 1).Fmt.Size / tView.View2D.Tables.Tables(1).Text(1, 1).Fmt.Size, 6)
