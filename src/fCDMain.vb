@@ -196,17 +196,28 @@ Public Class fCDMain
         tXML = New cXMLFile(tFile, OpenMode.Input)
         tProj.ReadFromXML(tXML, "/" & tProj.XMLTag)
         tXML.CloseFile()
+        Dim tPrev As New cDetailedProject
+        tXML = New cXMLFile(tFile, OpenMode.Input)
+        tPrev.ReadFromXML(tXML, "/" & tPrev.XMLTag)
+        tXML.CloseFile()
         If tProj.DetModel IsNot Nothing Then
             cAppDet.DetModel = tProj.DetModel
             ' The file keeps the bars of the beams, slabs, mats and footings but not the schedules:
-            ' each sub-model is marked generated (its objects keep their bars; the beams' bars are
-            ' generated anew and the file's edited bars put back on them, as a re-run does) and their
+            ' each sub-model is marked generated (its objects keep their bars; the bars of the beams,
+            ' and of the slabs and mats, whose layout the file does not keep, are generated anew and
+            ' the file's edited bars put back on them, as a re-run does) and their
             ' schedules are marked afresh from them. The column stacks, wall stacks and wall groups
             ' keep only their drawn views, none of their bars, so their schedules stay empty and the
             ' tables Edit > Add Views makes of them have no rows.
             Dim tSubs() As cDetailedSubModel = tProj.DetModel.GetSubModels()
             For i As Integer = 0 To tSubs.GetUpperBound(0)
                 If tSubs(i) IsNot Nothing Then
+                    If TypeOf tSubs(i) Is cDetSubModelSlabs Or TypeOf tSubs(i) Is cDetSubModelMats Then
+                        For j As Integer = 0 To tSubs(i).DetObjects.Count - 1
+                            DirectCast(tSubs(i).DetObjects(j), cDetObjectSlab).GenerateRebars()
+                            DirectCast(tSubs(i).DetObjects(j), cDetObjectSlab).SynchronizeWithPrevious(tPrev.DetModel.GetSubModels()(i).DetObjects(j))
+                        Next
+                    End If
                     tSubs(i).GenerateRebars()
                     If TypeOf tSubs(i) Is cDetSubModelBeamsRC Then tSubs(i).ApplyEditedRebarsToCurrent()
                     tSubs(i).UpdateRebarsAfterEditing()

@@ -1042,7 +1042,7 @@ Public Structure sSDAstProfile
     Public Function SynchoriseWithPrevious(ByVal inPrev As sSDAstProfile) As FunctionResponse
         If Peaks.Count = inPrev.Peaks.Count Then
             Dim Co As Integer
-            For Co = 1 To Peaks.Count - 1
+            For Co = 1 To Peaks.Count
                 Peaks(Co).SynchoriseWithPrevious(inPrev.Peaks(Co))
             Next Co
         End If
