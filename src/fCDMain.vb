@@ -205,8 +205,8 @@ Public Class fCDMain
             ' The file keeps the bars of the beams, slabs, mats and footings but not the schedules:
             ' each sub-model is marked generated (its objects keep their bars; the bars of the beams,
             ' and of the slabs and mats, whose layout the file does not keep, are generated anew and
-            ' the file's edited bars put back on them, as a re-run does) and their
-            ' schedules are marked afresh from them. The column stacks, wall stacks and wall groups
+            ' the file's edited bars put back on them, as a re-run does) and their schedules are
+            ' marked afresh from them. The column stacks, wall stacks and wall groups
             ' keep only their drawn views, none of their bars, so their schedules stay empty and the
             ' tables Edit > Add Views makes of them have no rows.
             Dim tSubs() As cDetailedSubModel = tProj.DetModel.GetSubModels()
