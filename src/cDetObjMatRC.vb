@@ -1643,7 +1643,8 @@ Partial Public Class cDetObjMatRC
 
     ''' <summary>
     ''' Each current region is synchronised with every earlier region whose original centreline
-    ''' matches. If several match, the last one applied wins.
+    ''' matches. If several match, the last one applied wins. The bar lines and provided steel
+    ''' are then made again.
     ''' </summary>
     Public Function SynchoriseRebarRegions(ByVal inPrevRegs As sDetailRegionsMat) As FunctionResponse
         Dim aCount As Integer = myDetRegions.Count
@@ -1654,6 +1655,13 @@ Partial Public Class cDetObjMatRC
                     myDetRegions.Items(i).SynchoriseWithPrevious(inPrevRegs.Items(j))
                 End If
             Next
+            For j = 1 To myDetRegions.Items(i).TopQuads.Count
+                myDetRegions.Items(i).TopQuads.Items(j).GenerateAllBarsAsLines()
+            Next
+            For j = 1 To myDetRegions.Items(i).BotQuads.Count
+                myDetRegions.Items(i).BotQuads.Items(j).GenerateAllBarsAsLines()
+            Next
+            myDetRegions.Items(i).UpdateProvidedProfile()
         Next
     End Function
     Public Overrides Function SynchronizeWithPrevious(ByVal inObj As cDetObjectSlab) As FunctionResponse
