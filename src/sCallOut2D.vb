@@ -526,14 +526,15 @@ Public Structure sCallOut2D
 
 #Region " Compare and XML "
     ''' <summary>
-    ''' 0 when the other callout has the same text and mark, otherwise 1.
+    ''' An ObjectCompareResults value, as cApp.CompareObjectsMatch reads it: ExactMatch when the
+    ''' other callout has the same text and mark, otherwise None.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
-        If obj Is Nothing OrElse obj.GetType IsNot GetType(sCallOut2D) Then Return 1
+        If obj Is Nothing OrElse obj.GetType IsNot GetType(sCallOut2D) Then Return ObjectCompareResults.None
         Dim tOth As sCallOut2D = CType(obj, sCallOut2D)
         Dim tA As sPoint2D = tOth.MarkPt, tB As sPoint2D = MarkPt
-        If tOth.TextPt.Text = TextPt.Text And Math.Abs(tA.X - tB.X) < 0.000001 And Math.Abs(tA.Y - tB.Y) < 0.000001 Then Return 0
-        Return 1
+        If tOth.TextPt.Text = TextPt.Text And Math.Abs(tA.X - tB.X) < 0.000001 And Math.Abs(tA.Y - tB.Y) < 0.000001 Then Return ObjectCompareResults.ExactMatch
+        Return ObjectCompareResults.None
     End Function
 
     Private Shared Sub WritePoints(ByRef inFile As cXMLFile, ByVal inTag As String, ByVal inPts As sPoints2D, ByVal inTabs As Integer)

@@ -120,7 +120,7 @@ Public Structure sLineDotCall
             tLine = obj
             '
             '
-            If Me.CallOut.CompareTo(tLine.CallOut) = 0 Then iRes = ObjectCompareResults.PartailMatch
+            If cApp.CompareObjectsMatch(Me.CallOut, tLine.CallOut, False) Then iRes = ObjectCompareResults.PartailMatch
 
         Catch ex As Exception
             '
