@@ -1179,7 +1179,7 @@ Public Class fCDEditorText
 
                 End Select
             Next i
-            cApp.UndoList.AddNew("Align Text", myTexts, myOlds.ToArray)
+            If myTexts.Count > 0 Then cApp.UndoList.AddNew("Align Text", myTexts, myOlds.ToArray)
             myViewer.RefreshDisplay()
         End If
         SetMenuBAr()
