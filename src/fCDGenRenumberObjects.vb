@@ -118,8 +118,13 @@ Public Class fCDGenRenumberObjects
     '<<<<<<< textbox >>>>>>
     Private Sub txtFormat_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFormat.TextChanged
         Dim sTemplate As String = txtFormat.Text
-        ' Previews the label for 1. For example, "B-###" gives "B-1" and "B-00#" gives "B-001".
-        lblSample.Text = Format(1, sTemplate)
+        ' Previews the label for 1. For example, "B-###" gives "B-1" and "B-00#" gives "B-001". A
+        ' template Format cannot read (a lone letter such as "W" while typing) shows no sample.
+        Try
+            lblSample.Text = Format(1, sTemplate)
+        Catch ex As Exception
+            lblSample.Text = ""
+        End Try
     End Sub
     '<<<<<<< buttons >>>>>>
     Private Sub cmdUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdUpdate.Click
@@ -162,6 +167,12 @@ Public Class fCDGenRenumberObjects
         Dim tLabel As String
         If optAuto.Checked = True Then
             iName = txtFormat.Text
+            Try
+                Format(1, iName)
+            Catch ex As Exception
+                MessageBox.Show("This Label Template is not valid.", "Invalid Template", MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Return
+            End Try
             numDetObjs = myModel.DetObjects.Count
             j = 0
             For i As Int32 = 0 To numDetObjs - 1
