@@ -2249,7 +2249,7 @@ L0:
          Case "P", "p"
             lPar = myKeySeq.Split(","c)
             lUB = lPar.GetUpperBound(0)
-            If lUB > 0 Then
+            If lUB > 0 AndAlso IsNumeric(lPar(0).Substring(1)) AndAlso IsNumeric(lPar(1)) Then
                I = lPar(0).Length - 1
                ldx = CDbl(lPar(0).Substring(1, I))
                ldy = CDbl(lPar(1))
