@@ -282,6 +282,7 @@ Public Class fCDEditorText
                             Dim myGRObj As cGraphicObject = CType(myOper.TargetObjets.Item(i), cGraphicObject)
                             myGRObj.Alive = False
                         Next i
+                        myGRModel.ClearSelection()
                         myViewer.RefreshDisplay()
                         cApp.UndoList.Remove(iIndex)
                         myReturn = FunctionResponse.OK
@@ -377,7 +378,7 @@ Public Class fCDEditorText
         End If
         SetMenuBAr()
     End Sub
-    Private Sub miPaste_Executed(ByVal sender As Object, ByVal e As System.EventArgs) Handles miPaste.Click, miPaste1.Click
+    Private Sub miPaste_Executed(ByVal sender As Object, ByVal e As System.EventArgs) Handles miPaste.Click, miPaste1.Click, miPaste4.Click, miPaste5.Click
         Dim lngCount As Integer = myClipShapes.Count
         Dim cutTendons As New cGraphicObjects
         If lngCount > 0 Then
@@ -448,6 +449,7 @@ Public Class fCDEditorText
             ' No undo entry is pushed when every selected item was a skipped type, but the view is
             ' refreshed either way.
             If DelObjects.Count > 0 Then cApp.UndoList.AddNew("Delete", DelObjects)
+            myGRModel.ClearSelection()
             RefreshView()
         End If
         SetMenuBAr()
@@ -480,6 +482,7 @@ Public Class fCDEditorText
 
             Next i
             If DelObjects.Count > 0 Then cApp.UndoList.AddNew("Cut", DelObjects)
+            myGRModel.ClearSelection()
             RefreshView()
         End If
         SetMenuBAr()
@@ -549,8 +552,6 @@ Public Class fCDEditorText
     ''' it.
     ''' </summary>
     Private Sub myViewer_DrawEnded(ByVal Sender As cGraphicViewerGDI, ByVal Path As sPath2D) Handles myViewer.DrawEnded
-        ' SetDrawMode turns Undo off while drawing, and it comes back here once a draw finishes.
-        miUndo.Enabled = True
         ' Of the object-drawing tools, only a text pointer is kept; any other drawn object is
         ' marked dead.
         If (myViewer.DrawMode = GrViewerModes.DrawObject AndAlso Not myCurrDrawObj Is Nothing) Then
@@ -578,6 +579,9 @@ Public Class fCDEditorText
                 ' three-click ending.
                 AddDimLine3Point(Path.Point(1), Path.Point(2), Path.Point(3))
         End Select
+        ' SetDrawMode turns Undo off while drawing, and it comes back here once a draw finishes and
+        ' has added its entry, if there is anything to undo.
+        miUndo.Enabled = cApp.UndoList.Count > 0
         myViewer.RefreshDisplay()
 
     End Sub
@@ -817,7 +821,7 @@ Public Class fCDEditorText
 
     End Sub
     Private Sub SetSelectionMode(ByVal inTool As ToolStripButton)
-        miUndo.Enabled = True
+        miUndo.Enabled = cApp.UndoList.Count > 0
         picMain.Cursor = Cursors.Default
         miSelectByPointer.Checked = True
         myViewer.DrawMode = GrViewerModes.SelectGen
@@ -1014,7 +1018,7 @@ Public Class fCDEditorText
     ''' Lines up every selected dimension line and text box; callouts are skipped. A text box is
     ''' turned to the target angle and, for the line types, moved onto the nearest snap line; for
     ''' Nearest Point it is moved, unturned, onto the nearest snap point. One "Align Text" undo
-    ''' entry takes back the texts; dimension lines are not in it.
+    ''' entry takes back the texts turned or moved; dimension lines are not in it.
     ''' </summary>
     Private Sub AlignObjects(ByVal inType As AlignObjectTypes)
         Dim Index As Integer = myGRModel.SelectedObjects.Count - 1
@@ -1167,8 +1171,10 @@ Public Class fCDEditorText
                                 ang = 1000.0
                         End Select
 
-                        myTexts.Add(myText, "")
-                        myOlds.Add(New Double() {myText.Angle, newDx, newDy})
+                        If ang < 1000 Or newDx <> 0 Or newDy <> 0 Then
+                            myTexts.Add(myText, "")
+                            myOlds.Add(New Double() {myText.Angle, newDx, newDy})
+                        End If
                         If ang < 1000 Then
                             ' Rotates by the gap between the current and target angles. Text at
                             ' 30° aligned to 90° gives MyDelRotDegs = 60 and RotateZLocal(-60).
