@@ -434,14 +434,17 @@ Partial Public Class cDetObjMatRC
         Return FunctionResponse.OK
     End Function
     ''' <summary>
-    ''' The caption (else the ID) of each continuous beam at the middle of its centre line, written
-    ''' along the beam and never upside down.
+    ''' The caption of each continuous beam (its detailed RC beam's, as on the beam framing plans,
+    ''' else its own, else its ID) at the middle of its centre line, written along the beam and
+    ''' never upside down.
     ''' </summary>
     Private Function GenerateBeamCaptionsInPlan() As sAnnotations2D
         Dim aAnn As New sAnnotations2D(0)
+        Dim aDetBeams As cDetailedSubModel = cAppDet.DetModel(DetModelTypes.BeamsRC)
         For i = 1 To mySDObj.ContBeams.Count
             Dim aBeam As sSDRCContBeam = mySDObj.ContBeams(i)
-            Dim aText As String = aBeam.Caption
+            Dim aDet As cDetailedObjects = If(aDetBeams Is Nothing, New cDetailedObjects, aDetBeams.GetObjectsForSeqIDList({aBeam.IDName}))
+            Dim aText As String = If(aDet.Count > 0, aDet(0).Caption, aBeam.Caption)
             If aText = "" Then aText = aBeam.IDName
             If aText <> "" Then
                 Dim aAng As Double = aBeam.CLine.AngleDeg

@@ -440,8 +440,9 @@ Public Class fCDMain
 
     ''' <summary>
     ''' After OK every view of the sub model is regenerated with the new labels, on the drawings
-    ''' and when added later. A view on a sheet keeps its own caption through the update, so the
-    ''' objects' views then take their base view's new caption.
+    ''' and when added later; the slab, mat and footing objects drop the plan they keep, which tags
+    ''' the beams too, so their plans on the drawings are drawn again. A view on a sheet keeps its
+    ''' own caption through the update, so the objects' views then take their base view's new caption.
     ''' </summary>
     Private Sub miRenumber_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miRenumber.Click
         Dim i, j As Integer
@@ -454,6 +455,11 @@ Public Class fCDMain
         Dim tBVs As cDetBaseViews = tSub.GetBaseViews()
         For i = 0 To tBVs.Count - 1
             tBVs(i).IsModified = True
+        Next
+        For i = 0 To cAppDet.DetModel.SubModelCount
+            For j = 0 To If(cAppDet.DetModel(i) Is Nothing, -1, cAppDet.DetModel(i).DetObjects.Count - 1)
+                cAppDet.DetModel(i).DetObjects(j).ResetBaseViewsForUpdating()
+            Next
         Next
         cAppDet.Detailer.UpdateViewsOnDrawings()
         For i = 0 To cAppDet.Drawings.Count - 1
