@@ -434,9 +434,9 @@ Partial Public Class cDetObjMatRC
         Return FunctionResponse.OK
     End Function
     ''' <summary>
-    ''' The caption of each continuous beam (its detailed RC beam's, as on the beam framing plans,
-    ''' else its own, else its ID) at the middle of its centre line, written along the beam and
-    ''' never upside down.
+    ''' The caption of each continuous beam (its detailed RC beam's with its sequence ID when the
+    ''' preferences ask, as on the beam framing plans, else its own, else its ID) at the middle of
+    ''' its centre line, written along the beam and never upside down.
     ''' </summary>
     Private Function GenerateBeamCaptionsInPlan() As sAnnotations2D
         Dim aAnn As New sAnnotations2D(0)
@@ -445,6 +445,7 @@ Partial Public Class cDetObjMatRC
             Dim aBeam As sSDRCContBeam = mySDObj.ContBeams(i)
             Dim aDet As cDetailedObjects = If(aDetBeams Is Nothing, New cDetailedObjects, aDetBeams.GetObjectsForSeqIDList({aBeam.IDName}))
             Dim aText As String = If(aDet.Count > 0, aDet(0).Caption, aBeam.Caption)
+            If aDet.Count > 0 AndAlso cAppDet.PrefMain.Memb.BeamRC.PlanDispSeqID Then aText &= "(" & aDet(0).SequenceID & ")"
             If aText = "" Then aText = aBeam.IDName
             If aText <> "" Then
                 Dim aAng As Double = aBeam.CLine.AngleDeg
