@@ -104,10 +104,12 @@ Public Class fCDMain
         Return Nothing
     End Function
 
-    ''' <summary>The sub model of the current detailed object, else the one of inType.</summary>
+    ''' <summary>The sub model of the detailed object selected in the tree, else the one of inType.
+    ''' cAppDet.CurrentDetObj is not read: the detailing sets it to each object it draws.</summary>
     Private Function CurrentSubModel(ByVal inType As DetModelTypes) As cDetailedSubModel
-        If cAppDet.CurrentDetObj IsNot Nothing AndAlso TypeOf cAppDet.CurrentDetObj.Parent Is cDetailedSubModel Then
-            Return CType(cAppDet.CurrentDetObj.Parent, cDetailedSubModel)
+        Dim tObj As cDetailedObject = If(tvDrawings.SelectedNode Is Nothing, Nothing, TryCast(tvDrawings.SelectedNode.Tag, cDetailedObject))
+        If tObj IsNot Nothing AndAlso TypeOf tObj.Parent Is cDetailedSubModel Then
+            Return CType(tObj.Parent, cDetailedSubModel)
         End If
         Return cAppDet.DetModel(inType)
     End Function
