@@ -583,14 +583,14 @@ Public Class cDetBaseView
     Try
       Dim tempnewcap As String
       tempnewcap = Me.Caption
-      ' Replace changes every occurrence of inOldCap, not just the first.
-      tempnewcap = tempnewcap.Replace(inOldCap, inNewCap)
+      ' Only the first occurrence, the object's label, is changed ("1:Sect:1" gives "B1:Sect:1").
+      tempnewcap = Replace(tempnewcap, inOldCap, inNewCap, 1, 1)
 
       Me.Caption = tempnewcap
 
       ' Any exception is swallowed. If this line fails, the Caption above has already been
       ' changed.
-      Me.myView2D.Caption.MainText = Me.myView2D.Caption.MainText.Replace(inOldCap, inNewCap)
+      Me.myView2D.Caption.MainText = Replace(Me.myView2D.Caption.MainText, inOldCap, inNewCap, 1, 1)
     Catch ex As Exception
       ' just ignore the whole thing
     End Try
