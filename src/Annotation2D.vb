@@ -314,6 +314,8 @@ Public Structure sSectionCut2D
                 y1 = -ls(nl).Pt1.Y
                 pt = New PointF(x1, y1)
                 inPaper.DrawString(RefTag, font1, br1, pt)
+                font1.Dispose()
+                br1.Dispose()
             End If
         End If
     End Function
