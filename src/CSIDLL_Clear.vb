@@ -714,11 +714,11 @@ Public Structure sDOPrefMat
         BarCall.ShowTBMark = False
     End Sub
     ''' <summary>
-    ''' Reloads the mat callout options from the slab preference set.
+    ''' Reloads the mat callout options from the mat preference set.
     ''' </summary>
     Public Sub ReSetRebarCallOpts()
         Dim tPref As cDetPreferance
-        tPref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainSlab)
+        tPref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainMat)
         BarCall.UpdateFromPrefs(tPref)
     End Sub
 End Structure
@@ -791,6 +791,7 @@ Public Structure sDOPrefColumn
         MinSpliceL = cApp.WorkUnits.ConvertToModelUnits(MinSpliceL, DataTypes.Length)
         HoopLength = cApp.WorkUnits.ConvertToModelUnits(HoopLength, DataTypes.Length)
         HoopSp = cApp.WorkUnits.ConvertToModelUnits(HoopSp, DataTypes.Length)
+        TieSP = cApp.WorkUnits.ConvertToModelUnits(TieSP, DataTypes.Length)
     End Sub
 End Structure
 ''' <summary>
