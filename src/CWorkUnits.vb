@@ -258,7 +258,7 @@ L0:
         Add("A", "Area", Label("L") & "^2", Me.Factor("L") ^ 2, Decimals("L"))
         Add("V", "Volume", Label("L") & "^3", Me.Factor("L") ^ 3, Decimals("L"))
         Add("ML", "Mass/Length", Label("M") & "/" & Label("L"), Me.Factor("M") / Me.Factor("L"), 2)
-        Add("EI", "Modulus-Inertia", Label("SF") & "-" & Label("X") & "^2", Me.Factor("SF") * Me.Factor("X"), 0)
+        Add("EI", "Modulus-Inertia", Label("SF") & "-" & Label("X") & "^2", Me.Factor("SF") * Me.Factor("X") ^ 2, 0)
         Add("EA", "Modulus-Area", Label("SF"), Me.Factor("SF"), 0)
         Add("EL", "Stiffness", Label("SF") & "-" & Label("X"), Me.Factor("EI") / Me.Factor("X"), 0)
         Add("XA", "XSArea", Label("X") & "^2", Me.Factor("X") ^ 2, Decimals("R"))
