@@ -170,8 +170,7 @@ Partial Public Structure sDODrawingScalesList
   ''' <summary>
   ''' Returns the index of the smallest factor that is not below the input, so an exact match
   ''' returns itself. Example: 60 in the metric list gives 7 (1:75). An input below the smallest
-  ''' factor gives the second-to-last index. An input equal to the smallest factor finds no
-  ''' smaller one and falls through with 0.
+  ''' factor or equal to it gives the last index.
   ''' </summary>
   Public Function GetIndexForNextHigherFactor(ByVal inScaleFact As Double) As Integer
     Dim J As Integer
@@ -180,7 +179,7 @@ Partial Public Structure sDODrawingScalesList
     If inScaleFact > Items(ScalesID).Items(1).Factor Then
       Return 1
     ElseIf inScaleFact < Items(ScalesID).Items(tempBound).Factor Then
-      Return tempBound - 1
+      Return tempBound
     End If
 
     For J = 1 To tempBound
@@ -189,6 +188,7 @@ Partial Public Structure sDODrawingScalesList
         Return J - 1
       End If
     Next J
+    Return tempBound
   End Function
 
 
@@ -269,8 +269,8 @@ Partial Public Structure sDODrawingScalesList
 
     I = Me.GetIndex(inScaleFact)
     tempScale = Me.Items(ScalesID).Items(I).Caption
-    ' The caption always comes back wrapped, for example "(Scale = 1:50)".
-    tempScale = "(Scale = " & tempScale & ")"
+    ' By default the caption comes back wrapped, for example "(Scale = 1:50)".
+    If inIncludeParenthesis Then tempScale = "(Scale = " & tempScale & ")"
     GetScaleCaption = tempScale
   End Function
 
@@ -1002,6 +1002,7 @@ Public Class cDetBaseViews
     ' An empty IDName becomes the 1-based list position after adding, so the third view gets
     ' "3".
     If inObj.IDName = "" Then inObj.IDName = CStr(Me.List.Count)
+    Return inObj
   End Function
 
 
