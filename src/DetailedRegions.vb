@@ -97,6 +97,7 @@ Public Structure sDetailRegionsMat
       Next
       .WriteNodeEnd(XMLTag, inTabs)
     End With
+    myBool = True
     Return myBool
   End Function
 
@@ -129,6 +130,7 @@ Public Structure sDetailRegionsMat
                     Exit Do
             End Select
         Loop
+        ReDim Preserve Items(myIndex)
         Return myBool
     End Function
 End Structure
