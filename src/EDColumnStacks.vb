@@ -307,7 +307,7 @@ Public Structure sEDColumnsRC
 
                 Case inEndTag
                     ReDim Preserve Me.Items(Count)
-                    Exit Do
+                    Return True
             End Select
         Loop
     End Function
@@ -494,7 +494,7 @@ Public Structure sEDColumnStack
                 End If
 
                 Dim NList(iLast - iOffset) As String
-                Dim iNew As Integer = 0 - iOffset 'to add zero if servies
+                Dim iNew As Integer = -1 - iOffset 'to add zero if servies
                 For i = 0 To iLast
                     ' Empty entries and this stack's own IDName are dropped, compared without
                     ' case, so the result lists only the other stacks.
@@ -550,7 +550,7 @@ Public Structure sEDColumnStack
             Dim inTol As Double = Tol.PointMerge
             If IsEqual(CLine.Length, toObject.CLine.Length) And _
                IsEqual(GetBaseAngle, toObject.GetBaseAngle) Then
-                Dim bNoMatch As Boolean = False
+                Dim bNoMatch As Boolean = (Me.Columns.Count <> toObject.Columns.Count)
                 If Me.Columns.Count = toObject.Columns.Count Then
                     For i = 1 To Me.Columns.Count
                         ' Columns are compared position by position, so two stacks match only
@@ -688,8 +688,8 @@ Public Structure sEDColumnStacks
                 'Start a new stack
                 iGroup += 1
                 ' This copies the structure, so the Caption, MasterID and SimilarList set on
-                ' Me.Items(i) below do not reach the returned master. On the copy, only
-                ' IsMaster and the appended similar IDs are set.
+                ' Me.Items(i) below reach the returned master through the copy made again
+                ' after the search for similar stacks.
                 outStacks(iGroup) = Me.Items(i)
                 similar(i) = True
                 outStacks.Items(iGroup).IsMaster = True
@@ -720,6 +720,7 @@ Public Structure sEDColumnStacks
                         End If
                     End If
                 Next ii
+                outStacks.Items(iGroup) = Me.Items(i)
             End If
         Next
         ' Trims the result to one entry per group. The non-master stacks stay only in this
