@@ -687,7 +687,7 @@ Public Structure sEDWallObjects
                                 ' One shared mid-plane point within Tol.PointMerge is enough
                                 ' to connect two walls. Their edges need not coincide along
                                 ' their length.
-                                If colPts(j).CheckOnPoint(pts(k), Tol.PointMerge) Then
+                                If Not anyFound AndAlso colPts(j).CheckOnPoint(pts(k), Tol.PointMerge) Then
 
                                     ' With inCheckPlane set, the planes through the first
                                     ' three points of each wall must match. A candidate with
@@ -793,7 +793,7 @@ Public Structure sEDWallObjects
 
                 Case inEndTag
                     ReDim Preserve Me.Items(Count)
-                    Exit Do
+                    Return True
             End Select
         Loop
     End Function
