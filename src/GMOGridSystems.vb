@@ -142,6 +142,7 @@ Public Class cGMOGridSystems : Inherits cBaseCollection
         ' This overwrites any IDName the object already had, unlike cGeometricObjects.Add, which
         ' names only unnamed objects.
         inObj.IDName = List.Count
+        Return inObj
     End Function
 
     Public Shadows Sub Remove(ByVal Index As Integer)
