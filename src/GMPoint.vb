@@ -289,7 +289,7 @@ Partial Public Structure sGMPoint
     End Function
 
     Public Function CheckOnLine(ByRef Line1 As sGMLine, ByVal inTol As Double) As Boolean
-        Return CheckPointOnLine(Line1, Me, cApp.Tol.PointMerge)
+        Return CheckPointOnLine(Line1, Me, inTol)
     End Function
 
     Public Function CheckOnLineXY(ByRef Line1 As sGMLine, ByVal inTol As Double) As Boolean
@@ -464,6 +464,8 @@ Partial Public Structure sGMPoint
             End Select
 
         Loop
+
+        Return Me
 
     End Function
 
@@ -760,6 +762,7 @@ Public Structure sGMPoints
             Next i
         Loop While c
 
+        If Me.Points IsNot Nothing Then outSort = Me.Points.Clone
         Return outSort
 
     End Function
