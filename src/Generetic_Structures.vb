@@ -226,13 +226,12 @@ Public Structure sSDTendon
         For j As Integer = (i + 1) To GotPeakCnt
           If Abs(outPts.Points(j).X - outPts.Points(i).X) <= inDistTol Then
             outPts.Points(j).Alive = False
-            outPts.Points(i).Y = Max(outPts.Points(j).Y, outPts.Points(i).Y)
-
             If Abs(outPts.Points(j).Y - outPts.Points(i).Y) <= GotMinPeak Then
               outPts.Points(i).X = (outPts.Points(j).X + outPts.Points(i).X) / 2.0#
             ElseIf outPts.Points(j).Y > outPts.Points(i).Y Then
               outPts.Points(i).X = outPts.Points(j).X
             End If
+            outPts.Points(i).Y = Max(outPts.Points(j).Y, outPts.Points(i).Y)
           End If
         Next j
       End If
@@ -362,9 +361,12 @@ Public Structure sSDTendon
     Curve3D.XMLTag = "Curve3D"
     With inFile
       .WriteNodeStart(inTag, inTabs)
+      .WriteValueLine("ModelID", ModelID, inTabs + 1)
       .WriteValueLine("IDName", IDName, inTabs + 1)
       .WriteValueLine("Caption", Caption, inTabs + 1)
       .WriteValueLine("GroupID", GroupID, inTabs + 1)
+      .WriteValueLine("IsMaster", IsMaster, inTabs + 1)
+      .WriteValueLine("MasterID", MasterID, inTabs + 1)
       ' END_DETAILER_VERSION_10_8_0
       .WriteValueLine("PropType", PropType, inTabs + 1) 'END_DETAILER_VERSION_10_9_0
       .WriteValueLine("Layer", Layer, inTabs + 1) 'END_DETAILER_VERSION_10_9_0
