@@ -67,6 +67,7 @@ Public Structure sMatPropRC
             .WriteValueLine("CoverB1", cApp.DblToStr(CoverB), inTabs)
             .WriteValueLine("CoverT1", cApp.DblToStr(CoverT), inTabs)
             .WriteValueLine("ConcFc", cApp.DblToStr(ConcFc), inTabs)
+            .WriteValueLine("RebarFy", cApp.DblToStr(RebarFy), inTabs)
             .WriteValueLine("RebarFys", cApp.DblToStr(RebarFys), inTabs)
             .WriteValueLine("RebarPrefix", RebarPrefix, inTabs)
             .WriteValueLine("RebarSuffix", RebarSuffix, inTabs)
