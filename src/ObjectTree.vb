@@ -47,6 +47,7 @@ Public Class cObjectTree
         If inObj.IDName = "" Then
             inObj.IDName = CStr(List.Count)
         End If
+        Return inObj
     End Function
     Public Shadows Sub Remove(ByVal Index As Integer)
         ' An out-of-range index is ignored without error.
@@ -98,9 +99,11 @@ Public Class cObjectTree
                     inTree.ReadFromXML(inFile, "/Child")
                     myNodes.Add(inTree, "")
                 Case inEndTag
+                    ReadFromXML = True
                     Exit While
                 ' This tag ends the read even when another end tag was requested.
                 Case "/Root"
+                    ReadFromXML = True
                     Exit While
             End Select
         End While
@@ -118,6 +121,7 @@ Public Class cTreeNodes
         If inObj.IDName = "" Then
             inObj.IDName = CStr(List.Count)
         End If
+        Return inObj
     End Function
     Public Shadows Sub Remove(ByVal Index As Integer)
         If Index > Count - 1 Or Index < 0 Then
