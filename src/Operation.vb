@@ -72,10 +72,14 @@ Public Class cOperations
     Public Function AddNew(ByVal inID As String, ByVal inObjs As cBaseCollection, ByVal ParamArray inParam() As Object) As cOperation
         ' An Object() passed to a ParamArray goes through as that array, so the parameters are not
         ' wrapped a second time.
-        List.Add(New cOperation(inID, inObjs, inParam))
+        Dim newOp As New cOperation(inID, inObjs, inParam)
+        List.Add(newOp)
+        Return newOp
     End Function
     Public Function AddNew(ByVal inID As String, ByVal inType As String, ByVal inObjs As cBaseCollection, ByVal ParamArray inParam() As Object) As cOperation
-        List.Add(New cOperation(inID, inType, inObjs, inParam))
+        Dim newOp As New cOperation(inID, inType, inObjs, inParam)
+        List.Add(newOp)
+        Return newOp
     End Function
     Public Function Add(ByVal inObj As cOperation, Optional ByVal inKey As String = "") As cOperation
         If inKey = "" Then
@@ -86,6 +90,7 @@ Public Class cOperations
         If inObj.IDName = "" Then
             inObj.IDName = CStr(List.Count)
         End If
+        Return inObj
     End Function
     Public Shadows Sub Remove(ByVal Index As Integer)
         If Index > Count - 1 Or Index < 0 Then
