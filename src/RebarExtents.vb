@@ -353,6 +353,7 @@ Public Structure sRebarExtentStirrup
             Dim lNos As Integer = CInt(inNos * (lTot / Spacing))
             Rebar.Mark = inDetObj.UpdateRebarSchedule(Rebar, lNos)
         End If
+        Return Rebar.Mark
     End Function
     Public Property Tag() As String Implements iRebarExtent.Tag
         Get
