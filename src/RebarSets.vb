@@ -27,6 +27,7 @@ Public Structure sRebarCSI
         obj.Alive = Me.Alive
         obj.Area = Me.Area
         obj.Diameter = Me.Diameter
+        obj.UnitType = Me.UnitType
         obj.RType = Me.RType
         Duplicate = obj
     End Function
