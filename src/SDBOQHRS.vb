@@ -42,9 +42,9 @@ Public Structure sSDBOQHRS
 
     Public Function GenerateTable() As sTextTable
         Dim mCount As Integer = Items.GetUpperBound(0)
-        ' A bill with zero or one line is rejected with an exception rather than drawn, and
+        ' A bill with no lines is rejected with an exception rather than drawn, and
         ' GenerateTableView passes that exception on.
-        If mCount < 2 Then Throw New System.Exception("No Data in BOQ Table")
+        If mCount < 1 Then Throw New System.Exception("No Data in BOQ Table")
 
         Dim nCols As Integer = 8
         Dim mRows As Double
@@ -95,12 +95,11 @@ Public Structure sSDBOQHRS
                 ' Total length is Length times Number, converted and formatted for display. For
                 ' example, Length 3 and Number 4 give 12 in model units before conversion.
                 mTotLen = cApp.WorkUnits.ConvertUnitAndFormatNumber(Items(ID).Length * Items(ID).Number, DataTypes.BOQLength)
-                ' The same total length is kept as a number in detailing units, because the weight
-                ' below needs a number, not the formatted text.
+                ' The same total length is also kept as a number in detailing units.
                 mTotLenG = cApp.WorkUnits.ConvertUnitFromModelToDet(Items(ID).Number * Items(ID).Length, DataTypes.BOQLength)
-                ' Total weight multiplies UnitWt by the total length already converted to
-                ' detailing units, not by the model-unit value.
-                mTotWt = cApp.WorkUnits.ConvertUnitAndFormatNumber(Items(ID).UnitWt * mTotLenG, DataTypes.BOQWeight)
+                ' Total weight multiplies UnitWt by the total length in model units, then
+                ' converts the result once.
+                mTotWt = cApp.WorkUnits.ConvertUnitAndFormatNumber(Items(ID).UnitWt * Items(ID).Length * Items(ID).Number, DataTypes.BOQWeight)
                 mNum = cApp.WorkUnits.ConvertUnitAndFormatNumber(mTotLenG, DataTypes.GenNumber)
                 With mTable
                     .DefineRow(itemCount, 0.5, VerAlignTypes.Mid, _
@@ -185,8 +184,8 @@ Public Structure sSDBOQRC
                 .DefineColumn(4, 1.0#, "Units", HorAlignTypes.Mid)
                 .DefineRow(itemCount, 1.0#, VerAlignTypes.Mid, _
                  "Sr. No.", _
-                 "Group", "Section", _
-                  "Length (Ft)", "Unit Weight (lb/Ft)", "Number", "Total Length (Ft)", "Total Weight (lb)")
+                 "Item", "Quantity", _
+                  "Units", "", "", "", "")
                 .SetRowFormat(itemCount, Color.Black, Color.White, 10, True, False, VerAlignTypes.Mid, False, 0)
                 For i As Integer = 1 To mCount
                     Dim ID As Integer = i
