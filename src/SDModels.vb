@@ -107,7 +107,7 @@ Public Structure sSDRCWall
         aSLn.Rotate(aAng)
 
         'see if it is in the given direction and within the view depth
-        If (aSLn.Pt1.X < aLen And aSLn.Pt2.X > 0) OrElse (aSLn.Pt1.X <= 0 And aSLn.Pt2.X > 0) Then
+        If (aSLn.Pt1.X < aLen And aSLn.Pt2.X > 0) OrElse (aSLn.Pt2.X < aLen And aSLn.Pt1.X > 0) Then
             ' At least one end must lie strictly between 0 and inViewDepth in front of the
             ' line. An end exactly on the line does not count.
             If (aSLn.Pt1.Y > 0 And aSLn.Pt1.Y < inViewDepth) OrElse (aSLn.Pt2.Y > 0 And aSLn.Pt2.Y < inViewDepth) Then
