@@ -41,8 +41,10 @@ Public Structure sSDSlabDsnPoint
                 Case "AstB"
                     AstB = inFile.ValDouble
                 Case inEndTag
+                    ReadFromXML = True
                     Exit Do
                 Case "/DesignPoint"
+                    ReadFromXML = True
                     Exit Do
             End Select
         Loop
