@@ -330,7 +330,9 @@ Public Structure sSDAstPeak
         Dim intReturn As New sSDAstPeak
         intReturn.LimitP1 = LimitP1
         intReturn.AtStart = AtStart
+        intReturn.AtLeft50High = AtLeft50High
         intReturn.High = High
+        intReturn.AtRight50High = AtRight50High
         intReturn.AtEnd = AtEnd
         intReturn.LimitP2 = LimitP2
         intReturn.BarExts = BarExts
