@@ -103,7 +103,9 @@ Public Structure sEDColumnStacksHRS
         ' same value at the MasterID assignment in the inner loop.
         gStacks.Items(gCount).MasterID = i.ToString
         Items(i).IsMaster = True
+        Items(i).MasterID = i.ToString
         Items(i).SimilarList = Items(i).IDName
+        gStacks.Items(gCount).SimilarList = Items(i).IDName
         ' Caption is the preference prefix plus the group number, so with prefix P the third
         ' group is P3.
         Items(i).Caption = IdStr & gCount.ToString
@@ -980,7 +982,7 @@ Public Structure sFraction
   ' <returns>The hash code for the Fraction</returns>
   Public Overrides Function GetHashCode() As Integer
     ' Equal fractions hash alike because their stored terms are identical after normalization.
-    Return Convert.ToInt32((num Xor den) And &HFFFFFFFF)
+    Return (num Xor den).GetHashCode()
   End Function
 #End Region
 
