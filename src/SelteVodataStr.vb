@@ -272,7 +272,7 @@ Public Structure sEDXSRebarLayout
                     XBarList = inFile.ValString
                 Case "BarsAlongY"
                     YBarList = inFile.ValString
-                Case "BarsAtCornesr"
+                Case "BarsAtCorners", "BarsAtCornesr"
                     CornerBars = inFile.ValString
                 Case "TotalBars" '(not inputable)
                     TotalBars = inFile.ValString
