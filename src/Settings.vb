@@ -780,6 +780,7 @@ Public Structure sObjParam
          .WriteValueLine("Label", Me.Label, inTabs + 1)
          .WriteValueLine("Value", Me.Value, inTabs + 1)
          .WriteValueLine("Units", Me.Units, inTabs + 1)
+         .WriteValueLine("DataType", Me.DataType, inTabs + 1)
          ' Editable and Visible are written only when False.
          If Not Me.Editable Then
             .WriteValueLine("Editable", Me.Editable.ToString, inTabs + 1)
@@ -951,6 +952,9 @@ Public Structure sObjParams
                If nParams > Me.Params.GetUpperBound(0) Then
                   ReDim Preserve Me.Params(nParams + 100)
                End If
+               ' Editable and Visible are stored only when False, so both start as True.
+               Me.Params(nParams).Editable = True
+               Me.Params(nParams).Visible = True
                Me.Params(nParams).ReadFromXML(inFile, inEndTag)
             Case inEndTag, "/" & Me.XMLTag
                ReDim Preserve Me.Params(nParams)
