@@ -381,7 +381,7 @@ Partial Public Structure sEDWallDetQuad
                                         ' bar's outer end and takes that bar's far end code. The
                                         ' end bar is then dropped through Alive = False.
                                         aBarCallsStart(iCall1).L = aBarCallsEnd(iCall2).X - aBarCallsStart(iCall1).X
-                                        aBarCallsStart(iCall1).ShapeEnd2 = aBarCallsEnd(iCall2).ShapeEnd2
+                                        aBarCallsStart(iCall1).ShapeEnd2 = aBarCallsEnd(iCall2).ShapeEnd1
                                     End If
                                 End If
                             Case Else
@@ -464,7 +464,7 @@ Partial Public Structure sEDWallDetQuad
                             aBar2 = New sEDWallDetQuad.sEDBarCallData((aBarLEnd / 2) + aShortEndBarL, -aShortEndBarL, aBarY1, aCornerOffset, aBarY1, aCornerOffset, -aYCo)
                             aBar2.AssignBarShapeData(aBarDesig, aBarDia, RebarShapeCodes.Straight, RebarEndCodes.Cut, RebarEndCodes.Curtail, FlipAxisTypes.None)
                             aBar3 = New sEDWallDetQuad.sEDBarCallData((aBarLEnd / 2) + aShortEndBarL, -aShortEndBarL, aBarY2, aCornerOffset, aBarY2, aCornerOffset, aYCo)
-                            aBar3.AssignBarShapeData(aBarDesig, aBarDia, RebarShapeCodes.Straight, RebarEndCodes.Cut, RebarEndCodes.Curtail, FlipAxisTypes.None)
+                            aBar3.AssignBarShapeData(aBarDesig, aBarDia, RebarShapeCodes.Straight, RebarEndCodes.Cut, RebarEndCodes.Curtail, FlipAxisTypes.GlobalX)
                         End If
                     Else
                         ' For a wall meeting at an angle, the U-bar starts inside that wall's half
@@ -525,7 +525,7 @@ Partial Public Structure sEDWallDetQuad
                             aBar1 = New sEDWallDetQuad.sEDBarCallData(aBar1EndX, aBarEdgeCover, aBarY1, aCornerOffset, aBarY1, -aCornerOffset, -aYCo)
                             aBar2 = New sEDWallDetQuad.sEDBarCallData(aBar23X, aOverEndBarL, aBarY1, aBar1EndX + aCornerOffset, aBarY1, aCornerOffset, -aYCo)
                             aBar2.AssignBarShapeData(aBarDesig, aBarDia, RebarShapeCodes.Straight, RebarEndCodes.Curtail, RebarEndCodes.Curtail, FlipAxisTypes.None)
-                            aBar3 = New sEDWallDetQuad.sEDBarCallData(aBar23X, aOverEndBarL, aBarY2, aBar1EndX + aCornerOffset, aBarY2, -aCornerOffset, aYCo)
+                            aBar3 = New sEDWallDetQuad.sEDBarCallData(aBar23X, aOverEndBarL, aBarY2, aBar1EndX + aCornerOffset, aBarY2, aCornerOffset, aYCo)
                             aBar3.AssignBarShapeData(aBarDesig, aBarDia, RebarShapeCodes.Straight, RebarEndCodes.Curtail, RebarEndCodes.Curtail, FlipAxisTypes.GlobalX)
                         Else
                             aBar2 = New sEDWallDetQuad.sEDBarCallData((aBarLEnd / 2) + aShortEndBarL, -aShortEndBarL, aBarY1, aCornerOffset, aBarY1, aCornerOffset, -aYCo)
@@ -672,9 +672,9 @@ Partial Public Structure sEDWallDetQuad
             aCallCount = Math.Max(aCallCount, 2)  'don't know why but need to do this
             aL = aS2Dist - aS1Dist
             aL2 = aL / (aCallCount - 1)
-            ' This spacing rule gives, for aL = 44 and 3 bars, a first pass of 22, then (44 - 22)
-            ' / 2 = 11. The dots land at 7.5, 18.5 and 29.5 from the quad's left edge.
-            aL2 = (aL - aL2) / (aCallCount - 1)
+            ' This spacing rule gives, for aL = 44 and 3 bars, a first pass of 22, then 22 × 2 / 3
+            ' = 14.67. The dots land at about 9.33, 24 and 38.67 from the quad's left edge.
+            aL2 = aL2 * (aCallCount - 1) / aCallCount
             ' The dot size comes from the bar area, e.g. 0.2 gives 0.57. aS3Dist and aR12 were
             ' already worked out with the earlier 0.5, so moving this line above the edge cases
             ' would shift the end columns.
