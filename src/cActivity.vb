@@ -89,7 +89,9 @@ Public Class cActivityLog
             myMessageLabel.Text = "Detailing: " & inCap
             myMessageLabel.Refresh()
         End If
-        Return myCurrAct.AddNew(inCap)
+        Dim nAct As cActivity = myCurrAct.AddNew(inCap)
+        nAct.ActivityType = inType
+        Return nAct
     End Function
     ''' <summary>
     ''' Unlike the single-argument overload, this returns Nothing when there is no current activity.
