@@ -394,9 +394,10 @@ Public Class cApp
         ' overlap. TempPath must end with a separator, because the name is appended directly. The
         ' file is deleted only when ForRelease is set.
         Dim TempFile As String = cApp.TempPath & "a.xml"
+        Dim TempXmlFile As cXMLFile = Nothing
 
         Try
-            Dim TempXmlFile As New cXMLFile(TempFile, OpenMode.Output)
+            TempXmlFile = New cXMLFile(TempFile, OpenMode.Output)
             inObj.WriteToXML(TempXmlFile, 0)
             TempXmlFile.CloseFile()
             TempXmlFile = New cXMLFile(TempFile, OpenMode.Input)
@@ -405,6 +406,12 @@ Public Class cApp
             If ForRelease Then Kill(TempFile)
             Return FunctionResponse.OK
         Catch Ex As Exception
+            If TempXmlFile IsNot Nothing Then
+                Try
+                    TempXmlFile.CloseFile()
+                Catch
+                End Try
+            End If
             Return FunctionResponse.NotOK
         End Try
 
@@ -412,9 +419,10 @@ Public Class cApp
 
     Public Shared Function CloneObject(ByRef inObj As iGraphicEntity2D, ByRef outObj As iGraphicEntity2D) As FunctionResponse
 
+        Dim TempXmlFile As cXMLFile = Nothing
         Try
             Dim TempFile As String = cApp.TempPath & "a.xml"
-            Dim TempXmlFile As New cXMLFile(TempFile, OpenMode.Output)
+            TempXmlFile = New cXMLFile(TempFile, OpenMode.Output)
             inObj.WriteToXML(TempXmlFile, 0)
             TempXmlFile.CloseFile()
             TempXmlFile = New cXMLFile(TempFile, OpenMode.Input)
@@ -423,6 +431,12 @@ Public Class cApp
             If ForRelease Then Kill(TempFile)
             Return FunctionResponse.OK
         Catch Ex As Exception
+            If TempXmlFile IsNot Nothing Then
+                Try
+                    TempXmlFile.CloseFile()
+                Catch
+                End Try
+            End If
             Return FunctionResponse.NotOK
         End Try
 
@@ -494,7 +508,7 @@ Public Class cApp
         Dim jbnX As Double
         ' Double.Parse follows the current culture and throws on empty or malformed text.
         jbnX = Double.Parse(inVal)
-        If jbnX = Double.NaN Then jbnX = 0
+        If Double.IsNaN(jbnX) Then jbnX = 0
         Return jbnX
 
     End Function
@@ -1332,7 +1346,7 @@ Public Class cApp
 
     Public Shared Function ShowMsgBox(ByVal inMsg1 As String, ByVal inMsg2 As String) As UserResponseTypes
 
-        MessageBox.Show(inMsg1, "SAFE", MessageBoxButtons.OK, MessageBoxIcon.Information, _
+        MessageBox.Show(inMsg1 & vbCrLf & inMsg2, "SAFE", MessageBoxButtons.OK, MessageBoxIcon.Information, _
             MessageBoxDefaultButton.Button1, MessageBoxOptions.DefaultDesktopOnly)
 
         Return Nothing
