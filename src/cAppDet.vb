@@ -459,8 +459,8 @@ Partial Public Class cAppDet
                                                 If Not opts.ShowPlacement Then
                                                     Exit For
                                                 End If
-                                                If j <= nUniqPlaces Then
-                                                    outCall = outCall & placeSep & GetBarPlcementText(uniqPlaces(j))
+                                                If j <= nPlaces Then
+                                                    outCall = outCall & placeSep & GetBarPlcementText(places(j))
                                                 End If
                                                 Exit For
                                             End If
@@ -471,7 +471,7 @@ Partial Public Class cAppDet
 
                             End If
 
-                        ElseIf opts.ShowDesig Then
+                        Else
                             If nUniqMarks = 1 Then
                                 outCall = uniqMarks(1)
 
@@ -505,8 +505,8 @@ Partial Public Class cAppDet
                                                 If Not opts.ShowPlacement Then
                                                     Exit For
                                                 End If
-                                                If j <= nUniqPlaces Then
-                                                    outCall = outCall & placeSep & GetBarPlcementText(uniqPlaces(j))
+                                                If j <= nPlaces Then
+                                                    outCall = outCall & placeSep & GetBarPlcementText(places(j))
                                                 End If
                                                 Exit For
                                             End If
@@ -543,15 +543,15 @@ Partial Public Class cAppDet
                                     If outCall <> "" Then
                                         outCall = outCall & "+" & desigCount(i) & barMarkNumbSep & uniqDesigs(i)
                                         If opts.ShowPlacement Then
-                                            If i <= nUniqPlaces Then
-                                                outCall = outCall & placeSep & GetBarPlcementText(uniqPlaces(i))
+                                            If nUniqPlaces > 0 Then
+                                                outCall = outCall & placeSep & GetBarPlcementText(GetPlaceForEntry(uniqDesigs(i), desigs, places))
                                             End If
                                         End If
                                     Else
                                         outCall = outCall & desigCount(i) & barMarkNumbSep & uniqDesigs(i)
                                         If opts.ShowPlacement Then
-                                            If i <= nUniqPlaces Then
-                                                outCall = outCall & placeSep & GetBarPlcementText(uniqPlaces(i))
+                                            If nUniqPlaces > 0 Then
+                                                outCall = outCall & placeSep & GetBarPlcementText(GetPlaceForEntry(uniqDesigs(i), desigs, places))
                                             End If
                                         End If
                                     End If
@@ -780,7 +780,7 @@ Partial Public Class cAppDet
                     End If
 
                 ElseIf opts.ShowDesig Then 'show Desig
-                    If inNumber1 > 0 Then
+                    If tnumber > 0 Then
                         If opts.ShowNumber Then
                             outCall = tNumber.ToString & barMarkNumbSep
                         End If
@@ -946,6 +946,19 @@ Partial Public Class cAppDet
             Case Else
                 Return True
         End Select
+    End Function
+
+    ''' <summary>
+    ''' Returns the placement at the first position where inList matches inEntry, or "".
+    ''' </summary>
+    Private Shared Function GetPlaceForEntry(ByVal inEntry As String, ByRef inList() As String, ByRef inPlaces() As String) As String
+        Dim k As Integer
+        For k = 0 To Math.Min(inList.GetUpperBound(0), inPlaces.GetUpperBound(0))
+            If Trim$(inList(k)) = Trim$(inEntry) Then
+                Return inPlaces(k)
+            End If
+        Next
+        Return ""
     End Function
 
     ''' <summary>
