@@ -134,6 +134,8 @@ Public Structure sDetAppActivation
             Me.DetAvailable = False
         End If
 
+        bOK = True
+        Return bOK
     End Function
 
     ''' <summary>
