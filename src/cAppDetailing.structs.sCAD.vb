@@ -139,7 +139,7 @@ Public Structure sRevisions
         Set(ByVal Value As sRevison)
             If Index > 0 And Index <= Me.Count() Then
                 Me.Items(Index) = Value
-            ElseIf Index >= 0 Then
+            ElseIf Index > 0 Then
                 ReDim Preserve Me.Items(Index)
                 Me.Items(Index) = Value
             End If
