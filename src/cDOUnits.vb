@@ -91,9 +91,9 @@ Public Structure sDOItemUnits
                 MomentL = BasicUnitTypes.Foot
 
             Case BasicUnitTypes.Ton
-                StressF = BasicUnitTypes.MTon
+                StressF = BasicUnitTypes.Ton
                 StressL = BasicUnitTypes.Inch
-                MomentF = BasicUnitTypes.MTon
+                MomentF = BasicUnitTypes.Ton
                 MomentL = BasicUnitTypes.Foot
         End Select
 
