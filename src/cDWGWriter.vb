@@ -18,7 +18,7 @@ Public Class cDWGWriter
     Private Const DWG_ISO_LONG_DASH_DOUBLE_DOT As String = "ACAD_ISO05W100"
     Private Const DWG_ISO_LONG_DASH_TRIPLE_DOT As String = "ACAD_ISO06W100"
     Private Const DWG_ISO_DOT As String = "ACAD_ISO07W100"
-    Private Const DWG_DASH_DOT As String = "ACAD_ISO010W100"
+    Private Const DWG_DASH_DOT As String = "ACAD_ISO10W100"
 
     ' line types for AutoCAD LT
     Private Const DWG_CONTINUOUS As String = "CONTINUOUS"
@@ -88,8 +88,11 @@ Public Class cDWGWriter
 
     Public Overrides Function FinalizeWrite() As FunctionResponse
         ' Quit closes the AutoCAD instance, so no writes are possible after this.
-        acadDoc.SaveAs(myFileName)
-        acadApp.Quit()
+        Try
+            acadDoc.SaveAs(myFileName)
+        Finally
+            acadApp.Quit()
+        End Try
     End Function
 
     ''' <summary>
@@ -357,6 +360,11 @@ Public Class cDWGWriter
         iCenter(2) = 0
         ' The radius is scaled by the same factor as the centre.
         circleObj = moSpace.AddCircle(iCenter, (inRadius * sFac))
+        Try
+            circleObj.Layer = GetLayer(inFmt)
+            circleObj.TrueColor.ColorIndex = 256 'ByLayer
+        Catch ex As Exception
+        End Try
     End Function
 
 
@@ -411,13 +419,10 @@ Public Class cDWGWriter
                             ReDim Preserve myText(lineIndex)
                             If len > temp Then
                                 myText(lineIndex) = myVals(colIndex)
+                                temp = len
                             Else
-                                lineIndex = lineIndex + 1
-                                ReDim Preserve myText(lineIndex)
-                                temp = 0
-                                ' Steps the loop back so the same word is tried again on the new
-                                ' line.
-                                colIndex = colIndex - 1
+                                myText(lineIndex) = myVals(colIndex)
+                                temp = len
                             End If
                             ' Wrapping stops once more than five lines exist, and the remaining
                             ' words are ignored in the scale.
@@ -534,9 +539,10 @@ Public Class cDWGWriter
                 End Try
                 .TrueColor.ColorIndex = 256 'ByLayer
                 .Height = AcadTextHeight
-                ' Attachment point 1 is top left, so insPt is always the top-left corner of the
-                ' text block.
-                .AttachmentPoint = 1
+                .Rotation = cApp.DegToRadDouble(AcadTextAngle)
+                ' The attachment point follows the alignment, so insPt is the matching point of
+                ' the text block.
+                .AttachmentPoint = CInt(Trim(myVAlign))
             End With
         Catch ex As Exception
         End Try
