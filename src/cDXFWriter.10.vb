@@ -182,8 +182,14 @@ Partial Public Class cDXFWriter
 
         PrintLine(FH, " 72")
         PrintLine(FH, "    5")
+        Dim mText As String = Replace(Replace(Replace(inObj.Text, vbCrLf, "\P"), vbCr, "\P"), vbLf, "\P")
+        Do While Len(mText) > 250
+            PrintLine(FH, "3")
+            PrintLine(FH, mText.Substring(0, 250))
+            mText = mText.Substring(250)
+        Loop
         PrintLine(FH, "1")
-        PrintLine(FH, inObj.Text)
+        PrintLine(FH, mText)
         PrintLine(FH, " 73")
         PrintLine(FH, "    1")
         PrintLine(FH, " 44")
