@@ -245,7 +245,7 @@ Partial Public Class cDXFWriter
         '
         PrintLine(f2n, "LTYPE")
         PrintLine(f2n, "5")
-        PrintLine(f2n, "39 F")
+        PrintLine(f2n, "39F")
         PrintLine(f2n, "100")
         PrintLine(f2n, "AcDbSymbolTableRecord")
         PrintLine(f2n, "100")
@@ -276,7 +276,7 @@ Partial Public Class cDXFWriter
         '
         PrintLine(f2n, "LTYPE")
         PrintLine(f2n, "5")
-        PrintLine(f2n, "3 A0")
+        PrintLine(f2n, "3A0")
         PrintLine(f2n, "100")
         PrintLine(f2n, "AcDbSymbolTableRecord")
         PrintLine(f2n, "100")
