@@ -255,10 +255,10 @@ Partial Public Class cDXFWriter
         ' Group 40 is the total pattern length and must equal the sum of the absolute values of
         ' the 49 elements below. Here that is 4 + 1 + 0.5 + 1 = 6.5 symbols, so a Symbol of 0.1
         ' gives 0.65.
-        PrintLine(f2n, CStr(2 * Dash + Space + Dot + Space))
+        PrintLine(f2n, (2 * Dash + Space + Dot + Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(2 * Dash))
+        PrintLine(f2n, (2 * Dash).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         ' A group 74 value of 0 marks a plain element with no embedded shape or text, so no
         ' further codes follow for it.
@@ -267,19 +267,19 @@ Partial Public Class cDXFWriter
 
         ' A negative 49 value is a gap and a positive one is a drawn dash.
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(-Space))
+        PrintLine(f2n, (-Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(Dot))
+        PrintLine(f2n, Dot.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(-Space))
+        PrintLine(f2n, (-Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
@@ -307,16 +307,16 @@ Partial Public Class cDXFWriter
 
         PrintLine(f2n, "40")
         ' This is dash plus gap, 2 + 1 = 3 symbols, matching the two elements below.
-        PrintLine(f2n, CStr(Dash + Space))
+        PrintLine(f2n, (Dash + Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(Dash))
+        PrintLine(f2n, Dash.ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(-Space))
+        PrintLine(f2n, (-Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
@@ -344,16 +344,16 @@ Partial Public Class cDXFWriter
 
         PrintLine(f2n, "40")
         ' This is the 4-symbol dash plus the 2-symbol gap below, 6 symbols in all.
-        PrintLine(f2n, CStr(2 * Dash + 2 * Space))
+        PrintLine(f2n, (2 * Dash + 2 * Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(2 * Dash))
+        PrintLine(f2n, (2 * Dash).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
 
         PrintLine(f2n, "49")
-        PrintLine(f2n, CStr(-2 * Space))
+        PrintLine(f2n, (-2 * Space).ToString(System.Globalization.CultureInfo.InvariantCulture))
 
         PrintLine(f2n, "74")
         PrintLine(f2n, "0")
@@ -404,6 +404,7 @@ Partial Public Class cDXFWriter
         ' output. Each user layer takes the next handle: 79 gives "4F", 80 gives "50", 81 gives
         ' "51" and so on. Handles must be unique within the file.
         For I = 1 To UBound(Tables)
+            If TableValue = &H5A Then TableValue += 1 'handle 5A belongs to the active viewport
             PrintLine(f2n, "  0")
             PrintLine(f2n, "LAYER")
             PrintLine(f2n, "  5")
