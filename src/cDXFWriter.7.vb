@@ -83,6 +83,9 @@ Partial Public Class cDXFWriter
         FileClose(EndFileNumber)
         Return True
 Zage:
+        On Error Resume Next
+        FileClose(f2n)
+        FileClose(EndFileNumber)
         Return False
     End Function
 
