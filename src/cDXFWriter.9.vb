@@ -18,7 +18,7 @@ Partial Public Class cDXFWriter
         Dim FileNo As Integer
 
         Dim Layer, Ltype As String, I As Integer
-        Dim X, Y As Single
+        Dim X, Y As Double
         Dim ScaleFactor As Double
         Dim CommaPosition As Integer, ColorIndex As Short
         Dim MainString As String
@@ -409,7 +409,7 @@ Partial Public Class cDXFWriter
         WordWidth = GetTextWidth(OrigStrings(0) + "X", inTProps.Size)
         NewStr(LineCount) = OrigStrings(0)
 
-        For I = 0 To SSis
+        For I = 1 To SSis
             If OrigStrings(I) = "" Then GoTo 1230
             If Left(OrigStrings(I), 1) = "|" Then
                 CommaPosition = Len(OrigStrings(I))
@@ -432,6 +432,7 @@ Partial Public Class cDXFWriter
                     ReDim Preserve NewStr(LineCount)
                     If WidthNeeded > WordWidth Then
                         NewStr(LineCount) = OrigStrings(I)
+                        WordWidth = WidthNeeded
                     Else
                         LineCount = LineCount + 1
                         ReDim Preserve NewStr(LineCount)
