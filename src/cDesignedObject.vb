@@ -30,6 +30,7 @@ Public Class cDesignedObject
 
             Case DataTypes.GenNumber
                 ' takes the current preferences
+                Return cApp.WorkUnits.ConvertUnitAndFormatNumber(inVal, DataTypes.GenNumber)
             Case DataTypes.Length
                 Return cApp.WorkUnits.ConvertUnitAndFormatNumber(inVal, DataTypes.Length)
             Case DataTypes.XSSize
