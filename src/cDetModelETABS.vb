@@ -602,9 +602,9 @@ Public Class cDetModelETABS
                 ' Implicit conversion, so a non-numeric entry throws InvalidCastException. The
                 ' number indexes ContBeamsRC.
                 Dim myInt As Integer = inObjList(myCnt)
-                mySDBeams.Items(myCnt) = mySDModel.ContBeamsRC(myInt)
-                mySDBeams.Items(myCnt).IsMaster = False
-                mySDBeams.Items(myCnt).SimilarList = ""
+                mySDBeams.Items(myTot) = mySDModel.ContBeamsRC(myInt)
+                mySDBeams.Items(myTot).IsMaster = False
+                mySDBeams.Items(myTot).SimilarList = ""
             End If
         Next
         ReDim Preserve mySDBeams.Items(myTot)
@@ -672,9 +672,9 @@ Public Class cDetModelETABS
             If inObjList(myCnt) <> "" Then
                 myTot += 1
                 Dim myInt As Integer = inObjList(myCnt)
-                mySDBeams.Items(myCnt) = mySDModel.BeamsHRS(myInt)
-                mySDBeams.Items(myCnt).IsMaster = False
-                mySDBeams.Items(myCnt).SimilarList = ""
+                mySDBeams.Items(myTot) = mySDModel.BeamsHRS(myInt)
+                mySDBeams.Items(myTot).IsMaster = False
+                mySDBeams.Items(myTot).SimilarList = ""
             End If
         Next
         ReDim Preserve mySDBeams.Items(myTot)
