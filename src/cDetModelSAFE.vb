@@ -67,6 +67,7 @@ Public Class cDetModelSAFE
         Application.DoEvents()
         If cApp.UserAction = UserResponseTypes.Cancel Then
             tCurrentActivity.ChangeStatus(FunctionResponse.Cancelled)
+            cApp.ActivityLog.CurrentActivity = tStoredActivity
             IsGenerated = False
             Return FunctionResponse.Cancelled
         End If
@@ -800,6 +801,7 @@ Public Class cDetModelSAFE
         Dim i As Integer
         Dim tNOldModels As Integer
         Dim ExcQ As Exception
+        Dim tResult As FunctionResponse = FunctionResponse.OK
 
         tNOldModels = mySubModels.GetUpperBound(0)
         ' As in GenerateRebars, a failing sub-model is reported and the rest still run.
@@ -808,9 +810,10 @@ Public Class cDetModelSAFE
                 Me.Item(CType(i, DetModelTypes)).ApplyEditedRebarsToCurrent()
             Catch ExcQ
                 cApp.HandleException(ExcQ, "Main Model", "Can not Synchronize Rebars, Model-" & i.ToString, ExceptionActions.ShowMessageAndLog)
+                tResult = FunctionResponse.NotOK
             End Try
         Next i
-        Return FunctionResponse.NotOK
+        Return tResult
     End Function
     '-----------------------------------------------------------------------------------------
     Public Overrides Function GetPlanGridLinesAccrossLine(ByVal inLine As sLine2D) As sGridLines2D
@@ -859,9 +862,9 @@ Public Class cDetModelSAFE
             tSDGroupContBeams.Items(tNew).IsMaster = True
             tSDGroupContBeams.Items(tNew).SimilarList = tGroupStr
             For j = 2 To tCountGr
-                ' Each other member's design points are combined with the master's through
+                ' The master's design points are combined with each other member's through
                 ' UpdateMaxValues, and each member records the master's IDName as its MasterID.
-                tSDGroupContBeams.Items(j).DesignPts.UpdateMaxValues(tSDGroupContBeams.Items(tNew).DesignPts)
+                tSDGroupContBeams.Items(tNew).DesignPts.UpdateMaxValues(tSDGroupContBeams.Items(j).DesignPts)
                 tSDGroupContBeams.Items(j).MasterID = tSDGroupContBeams.Item(tNew).IDName
             Next j
             '------------------------------------------------------------------------
