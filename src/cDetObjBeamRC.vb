@@ -762,7 +762,7 @@ Partial Public Class cDetObjBeamRC
                 ext.CallDx = callDx
                 ext.CallDy = -callDy
                 callY = y0 + ext.Origin.Point.Y
-                baseViewEle.Add(GenerateRebarCallForAllBars(ext, RCDetViewItems.RebarBeamTop.ToString, RCDetViewItems.RebarBeamCall.ToString, callX0, callY, iniTextfor_BackBoneDimLine))
+                baseViewEle.Add(GenerateRebarCallForAllBars(ext, RCDetViewItems.RebarBeamBot.ToString, RCDetViewItems.RebarBeamCall.ToString, callX0, callY, iniTextfor_BackBoneDimLine))
                 y0 -= (2 * callDy)
             Next
         Next
@@ -1269,8 +1269,9 @@ Partial Public Class cDetObjBeamRC
 
         ' Top and bottom profiles are scaled so the required outline spans 75 % of the
         ' elevation height. Av is scaled to 50 %. For example, an elevation 24 high and a
-        ' profile 4 high give ff = 4.5. A profile of zero height gives no usable factor.
-        Dim ff As Double = 0.75 * bnds.Height / bndPf.Height
+        ' profile 4 high give ff = 4.5. A profile of zero height is left unscaled.
+        Dim ff As Double = 1.0
+        If bndPf.Height > 0 Then ff = 0.75 * bnds.Height / bndPf.Height
 
         Ast1.Scale(1.0, ff)
         Ast4.Scale(1.0, ff)
@@ -1432,6 +1433,7 @@ Partial Public Class cDetObjBeamRC
     End Function
 
     Private Function DetermineSpansAndSupports() As Boolean
+        myTol = cAppDet.PrefMain.Tol.Beams
         ' Duplicate design points are removed before the profiles are taken from them.
         mySDObj.DesignPts.RemoveDuplicates(myTol.AstDistTol)
         myTopProf = mySDObj.DesignPts.GetTopAstProfile(myTol.MinAstVal)
@@ -1745,10 +1747,11 @@ Partial Public Class cDetObjBeamRC
                             Dim curtData As sDOBarCurtailRule, cLen1, cLen2, cLen3, cLen4 As Double
                             Dim bCount As Integer, barN As Integer
                             ' Beams with fewer than 5 spans always use Int1. Longer beams use
-                            ' Int1 only at peaks 2 and Count - 1 and Int2 elsewhere.
+                            ' Int1 only at the first and last interior peaks (2 and the span
+                            ' count) and Int2 elsewhere.
                             If mySpans.Count < 5 Then
                                 curtData = myDetPref.BarCurtail.TopBars.Int1
-                            ElseIf i = 2 Or i = mySpans.Count - 1 Then
+                            ElseIf i = 2 Or i = mySpans.Count Then
                                 curtData = myDetPref.BarCurtail.TopBars.Int1
                             Else
                                 curtData = myDetPref.BarCurtail.TopBars.Int2
@@ -2186,8 +2189,8 @@ Partial Public Class cDetObjBeamRC
         Dim cutbend As RebarEndCodes = myDetPref.RebarCutCode
         Dim lapBend As RebarEndCodes = myDetPref.RebarLapCode
         Dim curtailCode As RebarEndCodes = myDetPref.RebarCurtailCode
-        Dim leftbend As RebarEndCodes = myDetPref.BarCurtail.TopBars.ExtL.StartBend1
-        Dim rightBend As RebarEndCodes = myDetPref.BarCurtail.TopBars.ExtL.StartBend2
+        Dim leftbend As RebarEndCodes = myDetPref.BarCurtail.BotBars.ExtL.StartBend1
+        Dim rightBend As RebarEndCodes = myDetPref.BarCurtail.BotBars.ExtL.StartBend2
         If Not myDetPref.UseRules Then
             leftbend = endBend
             rightBend = endBend
@@ -2796,7 +2799,7 @@ Partial Public Class cDetObjBeamRC
         If inPeakID - 1 > sCount Then Exit Function
 
         ' The first top peak uses span 1, the last uses the last span, and interior peaks the
-        ' larger of spans inPeakID and inPeakID + 1.
+        ' larger of spans inPeakID - 1 and inPeakID.
         If inPeakID = 1 Then
             If inUseClearL Then
                 Return mySpans(1).ClearLength
@@ -2811,9 +2814,9 @@ Partial Public Class cDetObjBeamRC
             End If
         Else
             If inUseClearL Then
-                Return Math.Max(mySpans(inPeakID).ClearLength, mySpans(inPeakID + 1).ClearLength)
+                Return Math.Max(mySpans(inPeakID - 1).ClearLength, mySpans(inPeakID).ClearLength)
             Else
-                Return Math.Max(mySpans(inPeakID).Length, mySpans(inPeakID + 1).Length)
+                Return Math.Max(mySpans(inPeakID - 1).Length, mySpans(inPeakID).Length)
             End If
         End If
     End Function
@@ -3147,7 +3150,7 @@ Partial Public Class cDetObjBeamRC
                 ext.CallDy = -callDy
                 callY = y0 + ext.Origin.Point.Y
                 Dim oexts As New cGREntRebarExtentSingle(ext, scaleX, _
-                    RCDetViewItems.RebarBeamTop.ToString, _
+                    RCDetViewItems.RebarBeamBot.ToString, _
                                        RCDetViewItems.RebarBeamCall.ToString, callX0, callY, Me)
                 myExts.Add(oexts, "")
                 y0 -= (2 * callDy)
@@ -3461,9 +3464,11 @@ Partial Public Class cDetObjBeamRC
             End With
             'now regenerate meshGlobal
             GenerateRebarSchedule()
+            Return FunctionResponse.OK
         Catch ex As System.Exception
-            ' Any read failure is swallowed and the schedule is left as it was.
+            ' A read failure is reported to the caller and the schedule is left as it was.
             Dim oo As Boolean = cApp.ForRelease
+            Return FunctionResponse.NotOK
         End Try
     End Function
     '
