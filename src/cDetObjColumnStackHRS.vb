@@ -75,7 +75,7 @@ Public Class cDetObjColumnStackHRS
                     aCaption = Me.Caption & ":Elevation-" & (cntr + 2).ToString
                     AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), aCaption, _
                                     MemberDetViewTypes.Elevation, sScale, j, bnds, aSecCut, aRefPt, "")
-                    eleScale = 0
+                    eleScale = mySDObj.Columns(cnt).Height / j
                     cntr = cntr + 1
                     ' The column that overflowed starts the new view's tag.
                     BaseViews.Item(cntr).Tag = cnt.ToString
@@ -92,7 +92,7 @@ Public Class cDetObjColumnStackHRS
         ' The integer becomes the string "1". GenerateSectionView reads it back with CInt as a
         ' 1-based column index, so this section shows the first column.
         viewTag = cntr
-        aCaption = Me.Caption & ":" & cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionCaption(cntr)
+        aCaption = Me.Caption & ":" & cAppDet.PrefMain.Memb.ColumnHRS.DefScales.GetSectionCaption(cntr)
         Dim aDetView As cDetBaseView = AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), _
                         aCaption, MemberDetViewTypes.Section, sScale, j, bnds, aSecCut, aRefPt, "")
         aDetView.IDTag = viewTag
