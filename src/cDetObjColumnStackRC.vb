@@ -97,7 +97,7 @@ Partial Public Class cDetObjColumnStackRC
                     myCaption = Me.Caption & ":" & "Elevation-" & (StoryIDAt + 2).ToString
                     Call AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), myCaption, MemberDetViewTypes.Elevation, myParentW, myParentW, _
                                     myViewBounds, AnRefLine, AnRefPoint, "")
-                    CurrentZOffset2DView = 0
+                    CurrentZOffset2DView = mySDObj.Columns(i).Height / myParentW
 
                     StoryIDAt = StoryIDAt + 1
                     BaseViews.Item(StoryIDAt).Tag = i.ToString
@@ -723,6 +723,7 @@ Partial Public Class cDetObjColumnStackRC
 
             myHeaderCaption = myListHeader.Item(StoryCount).Tag
             If (myHeaderCaption = "") Then Continue For
+            View2D = New sView2D("")
             Dim AllIDs As String() = myHeaderCaption.Split((",").ToCharArray)
             ' The first column of the run stands for the whole group.
             iCol = CInt(AllIDs(0))
@@ -1005,7 +1006,9 @@ Partial Public Class cDetObjColumnStackRC
                 Else
                     NoOfBar = 2
                 End If
-                SpacingR = (toStation - fromStation) / (NoOfBar - 1)
+                If (NoOfBar > 1) Then
+                    SpacingR = (toStation - fromStation) / (NoOfBar - 1)
+                End If
 
                 '*****Apply Local Transformation
                 'Rotate Objects by 90 degree to transform Local Axes into Global Axes
