@@ -171,7 +171,11 @@ Partial Public Class cDetObjMatRC
         ' The plan outline is built once and cached in myPlanView until ResetBaseViewsForUpdating
         ' clears the flag. Every plan variant and the Ast profile views reuse it.
         If myHasPlanView Then
-            inView.View2D = myPlanView
+            Dim aCachedView As sView2D = myPlanView.Duplicate
+            aCachedView.Caption.MainText = inView.Caption
+            aCachedView.Caption.MainDispTag = RCDetViewItems.ViewCaption.ToString
+            aCachedView.FinalizeView()
+            inView.View2D = aCachedView
             Return FunctionResponse.OK
         End If
         Dim aView As New sView2D("Test")
