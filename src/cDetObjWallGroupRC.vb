@@ -246,7 +246,7 @@ Partial Public Class cDetObjWallGroupRC
         aNum = cApp.WorkUnits.ConvertUnitAndFormatNumber(Abs(aMaxY - aMinY), DataTypes.XSSize)
 
         ' The overall height dimension sits 18 units left of the outline.
-        aDimLine = New sDimLine2D(aNum, aMinX - aOffset, 0, aMinX - aOffset, aMaxY)
+        aDimLine = New sDimLine2D(aNum, aMinX - aOffset, aMinY, aMinX - aOffset, aMaxY)
         aDimLine.DispTag = RCDetViewItems.SlabXSDim.ToString
         aDimLines.Add(aDimLine)
 
@@ -255,13 +255,11 @@ Partial Public Class cDetObjWallGroupRC
             aDimLine = New sDimLine2D(aNum, aMinX, aMaxY + aOffset, aMaxX, aMaxY + aOffset)
             aDimLine.DispTag = RCDetViewItems.SlabXSDim.ToString
             aDimLines.Add(aDimLine)
-            aView2D.DimLines.Add(aDimLines)
 
             'add rebar dimension line
             aPoints = aView2D.Areas.GetUniquePoints()
-            ' Points are shifted so that the outline's lower-left corner is at (0,0) before
-            ' the segment dimensions are built.
-            aPoints.Move(-aBounds.MinX, -aBounds.MinY)
+            ' Points are kept in the outline's own coordinates when the segment dimensions
+            ' are built.
 
             aOffset = 12.0#
             aPoints.SortByCordinate("X")
@@ -290,8 +288,7 @@ Partial Public Class cDetObjWallGroupRC
         'add wall dimension line
         aPoints = aView2D.Areas.GetUniquePoints()
         ' Same approach for the vertical segment dimensions: X is set to 0, distinct Y
-        ' stations are kept, and the dimensions are placed at X = -12.
-        aPoints.Move(-aBounds.MinX, -aBounds.MinY)
+        ' stations are kept, and the dimensions are placed 12 units left of the outline.
 
         aOffset = 12.0#
         aPoints.SortByCordinate("Y")
@@ -307,7 +304,7 @@ Partial Public Class cDetObjWallGroupRC
                 aVal = System.Math.Abs(aPoints(l + 1).Y - aPoints(l).Y)
                 If aVal > 12.0# Then
                     aNum = cApp.WorkUnits.ConvertUnitAndFormatNumber(aVal, DataTypes.Length)
-                    aDimLine = New sDimLine2D(aNum, -aOffset, aPoints(l).Y, -aOffset, aPoints(l + 1).Y)
+                    aDimLine = New sDimLine2D(aNum, aMinX - aOffset, aPoints(l).Y, aMinX - aOffset, aPoints(l + 1).Y)
                     aDimLine.DispTag = RCDetViewItems.WallDim.ToString
                     aDimLines.Add(aDimLine)
                 End If
@@ -321,8 +318,8 @@ Partial Public Class cDetObjWallGroupRC
         aWSize = cApp.CurrentTextSizeInInch
         aSNStory = DetModel.StoryName(mySDObj.Panels(aPanelNo).StoryID)
         aTopEL = "(EL. " & cApp.WorkUnits.ConvertUnitAndFormatNumber(aMaxY, DataTypes.Length) & ")"
-        ' The elevation labels use the bounds before the point shift, so they show the panel's
-        ' own Y coordinates.
+        ' The elevation labels use the outline bounds, so they show the panel's own Y
+        ' coordinates.
         aBotEL = "(EL. " & cApp.WorkUnits.ConvertUnitAndFormatNumber(aMinY, DataTypes.Length) & ")"
         'add text for top story num
         aWSize *= inView.ScaleX * 0.9
@@ -812,8 +809,8 @@ Partial Public Class cDetObjWallGroupRC
             For j = 1 To aNDots
                 aDots.Points(j).Dia = aDotDia
             Next
-            ' The callout text is fixed as "#8" whatever BarDia is.
-            aCO = New sCallOut2D("#8", 0, -aT / 2, aCoDX, aT / 2 + aCoDY)
+            ' The callout text is the joint's own bar designation.
+            aCO = New sCallOut2D(aJoints(i).BarDesig, 0, -aT / 2, aCoDX, aT / 2 + aCoDY)
             aCO.DispTag = RCDetViewItems.RebarWallXSCall.ToString
 
             aDots.AssignDispTag(RCDetViewItems.RebarWallXSXs.ToString)
