@@ -624,8 +624,7 @@ Partial Public Class cDetPreferance
                             AttachControlToHlpProv(inHelpProvider, newCtrl)
                         Case "RadioButton"
                             ' The XP style wires the button to myUIRB, which handles
-                            ' CheckedChanged. The other style wires it to myRB, which
-                            ' RefreshControlValue writes to. In the XP branch a value that does
+                            ' CheckedChanged. The other style wires it to myRB. In the XP branch a value that does
                             ' not convert is ignored; in the other branch the conversion error is
                             ' not caught.
                             Select Case cApp.UserInterfaceStyle
@@ -755,11 +754,11 @@ Partial Public Class cDetPreferance
                                     End Try
                                 Case Else
                                     ' Old Style Interface
-                                    newCtrl = New CheckBox
                                     Dim nChk As CheckBox
                                     nChk = CType(newCtrl, CheckBox)
                                     nChk.Checked = CType(myValue, Boolean)
                                     myChk = nChk
+                                    myUIChk = nChk
                                     myCtrl = nChk
                             End Select
 
@@ -940,7 +939,7 @@ Partial Public Class cDetPreferance
 
                     Case "Button"
                     Case "RadioButton"
-                        myRB.Checked = CType(myValue, Boolean)
+                        CType(myCtrl, RadioButton).Checked = CType(myValue, Boolean)
 
                     Case "TextBox"
                         myCtrl.Text = myValue
@@ -949,7 +948,7 @@ Partial Public Class cDetPreferance
                         myCtrl.Text = Me.Caption
 
                     Case "CheckBox"
-                        myChk.Checked = CType(myValue, Boolean)
+                        CType(myCtrl, CheckBox).Checked = CType(myValue, Boolean)
 
                     Case "ComboGroup"
                         ' Get the index in the combobox for the current value.
@@ -1275,6 +1274,7 @@ Partial Public Class cDetPreferance
         Dim newPref As cDetPreferance
         Dim procFile As New cXMLFile(inFile, OpenMode.Input)
 
+        Try
         Do Until procFile.EOF = True
             procFile.ReadNextLine()
             Select Case procFile.TagText
@@ -1288,7 +1288,9 @@ Partial Public Class cDetPreferance
 
             End Select
         Loop
+        Finally
         procFile.CloseFile()
+        End Try
         procFile = Nothing
 
     End Function
@@ -1326,17 +1328,18 @@ Partial Public Class cDetPreferance
                             argPref = cAppDet.PrefSets(actArg)
                             ' The target preference set is saved to the "Temp2" buffer before the
                             ' dialog opens, so Cancel can restore it afterwards. The buffer is
-                            ' deleted either way, and nested dialogs reuse the same buffer name.
-                            argPref.SaveValsInBuffer("Temp2")
+                            ' deleted either way, and each dialog uses its own buffer name.
+                            Dim bufID As String = "Temp2" + Guid.NewGuid().ToString("N")
+                            argPref.SaveValsInBuffer(bufID)
 
                             nxForm.DetPrefernce = cAppDet.PrefSets(actArg)
                             nxForm.ShowDialog()
                             If nxForm.UserResponse = UserResponseTypes.Cancel Then
-                                argPref.ReadValsFromBuffer("Temp2")
+                                argPref.ReadValsFromBuffer(bufID)
                             End If
                             nxForm.Dispose()
 
-                            argPref.KillBufferFile("Temp2")
+                            argPref.KillBufferFile(bufID)
 
                             ' CurrentXMLForm is put back to the calling form, because
                             ' RefreshControlsFromPrefs and the unit-change logic act on whatever
