@@ -192,9 +192,9 @@ Public Class cDetSubModelBeamsRC
                 For J As Integer = 1 To numExpObj
                     If inExpIDList(J) = newBeamObject.SequenceID Then
                         lblBeamNo += 1
-                        ' Replace removes every occurrence of the ID text from the list string;
-                        ' separators are not touched here.
-                        orgBeamObjList = orgBeamObjList.Replace(inExpIDList(J), "")
+                        ' Removes every whole occurrence of the ID from the list string, leaving IDs
+                        ' that merely contain it; separators are not touched here.
+                        orgBeamObjList = Text.RegularExpressions.Regex.Replace(orgBeamObjList, "(?<!\w)" & Text.RegularExpressions.Regex.Escape(inExpIDList(J)) & "(?!\w)", "")
                         With newBeamObject
                             .IsMaster = True
                             .ToBeDetailed = True
