@@ -71,7 +71,7 @@ Public Class cDetSubModelMats
     End Function
     ''' <summary>
     ''' Builds a plan without bars from the first mat object, then overlays each footing's outlines
-    ''' and name. This needs at least one object in DetObjects.
+    ''' and name. With no object in DetObjects the view is empty and NotOK returned.
     ''' </summary>
     Private Function GenerateFramingView(ByVal inView As cDetBaseView) As FunctionResponse
         Dim scaleX, scaleY As Double
@@ -88,6 +88,10 @@ Public Class cDetSubModelMats
 
         matPlanView = New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, scaleX, scaleY, baseBnds, CType(Me, cDetailedObject), cl, New sPoint3D, "")
 
+        If DetObjects.Count = 0 Then
+            inView.View2D = New sView2D("Test")
+            Return FunctionResponse.NotOK
+        End If
         rebarView = CType(DetObjects.Item(0), cDetObjMatRC)
         rebarView.GenerateNewView(matPlanView)
 
