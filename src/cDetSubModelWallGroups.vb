@@ -108,10 +108,13 @@ Public Class cDetSubModelWallGroups
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.RebarTable
                 Call GenerateRebarTableView(inView)
+                Return FunctionResponse.OK
             Case MemberDetViewTypes.RebarSchedule
                 Call GenerateRebarScheduleView(inView)
+                Return FunctionResponse.OK
             Case MemberDetViewTypes.BOQ
                 Call GenerateBOQView(inView)
+                Return FunctionResponse.OK
             Case Else
                 Return FunctionResponse.NotOK
         End Select
