@@ -125,8 +125,7 @@ Public Structure sCellView2D
         ' Any failure, such as a missing or unreadable image file, is swallowed and nothing is
         ' drawn.
         Try
-            Dim bmp As Image
-            bmp = System.Drawing.Image.FromFile(ImageFile)
+            Using bmp As Image = System.Drawing.Image.FromFile(ImageFile)
             Dim fX1 As Single = inViewer.ProjectedToDeviceX(inRect.X1)
             Dim fY1 As Single = inViewer.ProjectedToDeviceY(inRect.Y1)
             Dim dOWidth As Single = inViewer.ProjectedToDeviceW(inRect.Width)
@@ -152,6 +151,7 @@ Public Structure sCellView2D
                 dOWidth = CSng(modW * scale)
                 dOHeight = CSng(modDpth * scale)
             Else
+                Y1 = dOHeight
             End If
             fX1 += X1
             ' Subtracting moves to the top-left corner that DrawImage expects, because GDI+ y
@@ -159,6 +159,7 @@ Public Structure sCellView2D
             fY1 -= Y1
 
             inPaper.DrawImage(bmp, fX1, fY1, dOWidth, dOHeight)
+            End Using
         Catch ex As Exception
 
         End Try
