@@ -240,7 +240,7 @@ Public Class cDetailedObject
         Dim aView As cDetBaseView
         Dim cBVID As String = inView.BaseViewID
         aView = myBaseViews.GetBaseView(cBVID, True)
-        If aView Is Nothing Then Exit Function
+        If aView Is Nothing Then Return FunctionResponse.NotOK
         ' The origin is read before View2D is replaced and restored by MoveView below.
         Dim qX As Double = inView.X0
         Dim qY As Double = inView.Y0
@@ -262,6 +262,7 @@ Public Class cDetailedObject
         inView.PreviousBounds = qBPrev
         inView.IsCurrent = True
         inView.AssignViewPropsFromViewOpts()
+        Return FunctionResponse.OK
     End Function
     Public Overridable Property MemberType() As MemberTypes
         Get
@@ -381,6 +382,7 @@ Public Class cDetailedObject
 			myBaseViews.WriteToXML(inFile, inTabs + 1)
 			.WriteNodeEnd(XMLTag, inTabs)
 		End With
+		Return True
 	End Function
 
 	''' <summary>
