@@ -41,9 +41,12 @@ Public Class cDetailedProject
 		If inTag <> "" Then XMLTag = inTag
 		' When the file cannot be opened, nothing is written and no header is produced.
 		If xFile.IsFileOpen Then
-			xFile.WriteHeaderLine("SAFEDetailer-" & Application.ProductVersion & " (" & Application.CompanyName & ")")
-			Me.WriteToXML(xFile, 0)
-			xFile.CloseFile()
+			Try
+				xFile.WriteHeaderLine("SAFEDetailer-" & Application.ProductVersion & " (" & Application.CompanyName & ")")
+				Me.WriteToXML(xFile, 0)
+			Finally
+				xFile.CloseFile()
+			End Try
 		End If
 	End Function
 
