@@ -447,6 +447,8 @@ Public Class cDetailer
                 Case DrawingTypes.FrameFraming
                     cSub = tDM(DetModelTypes.Frame)
                     tGVs = cSub.GetViews(inMats(i), MemberDetViewTypes.Elevation)
+                Case Else
+                    tGVs = New cGrViews2D()
             End Select
 
             ' Generate new drawings from views and orders
