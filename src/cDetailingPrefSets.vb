@@ -82,7 +82,7 @@ Public Class cDetailingPrefSets
         Else
             Throw New System.Exception("Resource Files Not Found.")
         End If
-        Return FunctionResponse.NotOK
+        Return FunctionResponse.OK
     End Function
 
 #End Region
