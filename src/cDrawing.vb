@@ -244,8 +244,8 @@ Public Partial Class cDrawing
         myTitleView("Revisions", 2, 1) = myRevisions.Item(1).IDName
         myTitleView("Revisions", 2, 2) = myRevisions.Item(1).Desc
         myTitleView("Revisions", 2, 3) = myRevisions.Item(1).RevDate
-        If aCount > aRowCount Then
-          aNewCount = aCount - aRowCount - 2
+        If aCount >= aRowCount Then
+          aNewCount = aCount - aRowCount + 3
         Else
           aNewCount = 2
         End If
@@ -262,8 +262,8 @@ Public Partial Class cDrawing
         myTitleView("Revisions", 2, 3) = myRevisions.Item(1).Desc
         myTitleView("Revisions", 2, 4) = myRevisions.Item(1).RevDate
         myTitleView("Revisions", 2, 5) = myRevisions.Item(1).DoneBy
-        If aCount > aRowCount Then
-          aNewCount = aCount - aRowCount - 2
+        If aCount >= aRowCount Then
+          aNewCount = aCount - aRowCount + 3
         Else
           aNewCount = 2
         End If
