@@ -11,7 +11,7 @@ Public Class cDrawings
     Inherits cBaseCollection
 
     ''' <summary>
-    ''' inObj's IDName is overwritten with its 1-based position after the append, so the third
+    ''' inObj's IDName is overwritten with one more than the highest IDName in the set, so the third
     ''' drawing added gets 3. Remove does not renumber the rest, so numbers can have gaps until the
     ''' set is reloaded.
     ''' </summary>
@@ -20,22 +20,31 @@ Public Class cDrawings
         If inKey = "" Then
             inKey = inObj.IDName
         End If
+        Dim newID As Integer = NextIDName()
         Me.List.Add(inObj)
-        inObj.IDName = Me.List.Count
+        inObj.IDName = newID
         Return inObj
 
     End Function
+    Private Function NextIDName() As Integer
+        Dim maxID As Integer = 0
+        For i As Integer = 0 To Me.Count - 1
+            If CInt(Val(Me(i).IDName)) > maxID Then maxID = CInt(Val(Me(i).IDName))
+        Next
+        Return maxID + 1
+    End Function
     ''' <summary>
-    ''' Numbered the same way as Add: the new drawing's IDName is the list count after it is
-    ''' appended.
+    ''' Numbered the same way as Add: the new drawing's IDName is one more than the highest IDName
+    ''' in the set.
     ''' </summary>
     Public Shadows Function AddNew(Optional ByVal inKey As String = "") As cDrawing
         Dim tmp As New cDrawing
         If inKey = "" Then
             inKey = tmp.IDName
         End If
+        Dim newID As Integer = NextIDName()
         Me.List.Add(tmp)
-        tmp.IDName = Me.List.Count
+        tmp.IDName = newID
         Return tmp
     End Function
     ''' <summary>
