@@ -73,12 +73,13 @@ Public Class cGREntRectRounded
         Call MyPth.AddArc(CSng(myW - L2), CSng(myH - L2), CSng(L2), CSng(L2), 0, 90) ' C.W. starting at upper right
         Call MyPth.AddArc(0, CSng(myH - L2), CSng(L2), CSng(L2), 90, 90)    ' C.W. starting at lower right Full
         ' Closes the outline up the left side back to the first arc.
-        Call MyPth.AddLine(0, CSng(myH - L2), 0, CSng(L2))
+        Call MyPth.AddLine(0, CSng(myH - myRad), 0, CSng(myRad))
 
         ' Flatten turns the arcs into line segments, so PathPoints can be used directly as
         ' polyline vertices.
         Call MyPth.Flatten()
         ArrowArray = MyPth.PathPoints
+        Call MyPth.Dispose()
         UB = ArrowArray.GetUpperBound(0)
 
         ' Define outter polyline
