@@ -211,7 +211,7 @@ Public Class cGeometricModel
         myMatrix = sMatrix.Identity()
     End Function
     Public Overloads Overrides Sub Move(ByVal Dx As Double, ByVal Dy As Double, ByVal Dz As Double)
-        myMatrix = myMatrix.Add(myMatrix, sMatrix.Translation(Dx, Dy, Dz))
+        myMatrix = sMatrix.Multiply(myMatrix, sMatrix.Translation(Dx, Dy, Dz))
     End Sub
     Public Sub RotateX(ByVal Angle As Double)
         ' RotateX and RotateY put the new rotation before the current matrix in the product.
@@ -501,10 +501,11 @@ Public Class cGeometricModel
 
         ' Objects read from the file are appended to myObjects. Objects already present, such as
         ' the axis notation, stay.
-        ReadFromXML(f, "/" & XMLTag)
-
-
-        f.CloseFile()
+        Try
+            ReadFromXML(f, "/" & XMLTag)
+        Finally
+            f.CloseFile()
+        End Try
     End Function
     Public Overrides Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         ' The count written includes every object in myObjects.
