@@ -19,6 +19,7 @@ Public Class cGeometricModels
         If inObj.IDName = "" Then
             inObj.IDName = CStr(List.Count)
         End If
+        Return inObj
 
     End Function
     Public Overloads Sub Remove(ByVal Index As Integer)
