@@ -46,6 +46,18 @@ Partial Public Class cGeometricObject
         Call Initialize(inRefPtCount, 0)
     End Sub
 
+    Private Shared Function FindWholeName(ByVal inExp As String, ByVal inName As String) As Integer
+        Dim Pos As Integer = InStr(inExp, inName, CompareMethod.Text)
+        Do While Pos > 0
+            If (Pos = 1 OrElse Not Char.IsLetterOrDigit(inExp(Pos - 2))) AndAlso _
+               (Pos - 1 + inName.Length >= inExp.Length OrElse Not Char.IsLetterOrDigit(inExp(Pos - 1 + inName.Length))) Then
+                Return Pos
+            End If
+            Pos = InStr(Pos + 1, inExp, inName, CompareMethod.Text)
+        Loop
+        Return 0
+    End Function
+
     ''' <summary>
     ''' Parameter and reference point arrays get count + 1 slots, and slot 0 is never used. Every
     ''' loop in this class runs from 1 to GetUpperBound(0).
@@ -783,7 +795,7 @@ Partial Public Class cGeometricObject
 
                 ' InStr finds only the first occurrence, and each of the two passes replaces one
                 ' occurrence per name. A name used a third time stays as text.
-                Pos = InStr(inExp, inVarIDs(ind), CompareMethod.Text)
+                Pos = FindWholeName(inExp, inVarIDs(ind))
                 If Pos > 0 Then
                     'replace name with value
                     curVal = Me.myGeomParams.Params(ind).Value
@@ -804,7 +816,7 @@ Partial Public Class cGeometricObject
                 'check to make sure that name is not part of a function name
                 'for now assume not and operator to proceed
                 VarLen = inVarIDs(ind).Length
-                Pos = InStr(inExp, inVarIDs(ind), CompareMethod.Text)
+                Pos = FindWholeName(inExp, inVarIDs(ind))
                 If Pos > 0 Then
                     'replace name with value
                     curVal = Me.myGeomParams.Params(ind).Value
