@@ -27,6 +27,7 @@ Public Class cGeometricObjects : Inherits cBaseCollection
         If inKey = "" Then inKey = inObj.IDName
         MyBase.List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = List.Count
+        Return inObj
     End Function
 
     Public Shadows Sub Remove(ByVal Index As Integer)
