@@ -116,14 +116,13 @@ Public Class cGrEntCOTextPointer
   End Sub
 
   ''' <summary>
-  ''' Handle Index-1 follows point Index, so the handle list must hold at least as many entries as
-  ''' the callout has points.
+  ''' Handle Index-1 follows point Index, for as many points as have handles.
   ''' </summary>
   Protected Overridable Function LocateHandles() As FunctionResponse 'Locate the sizing handles at the callout points
     Dim PCnt As Integer = myCO.Points.Count
     Dim Index As Integer
     Dim myPt As sPoint2D
-    For Index = 1 To PCnt
+    For Index = 1 To Math.Min(PCnt, SizingHandles.Count)
       myPt = myCO.Points(Index)
       SizingHandles(Index - 1).SetPosition(myPt.X, myPt.Y)
     Next
