@@ -134,9 +134,9 @@ Partial Public Class cGrEntLineDouble : Inherits cGrEntLine
             myShowCL = False
         End If
         If Selected Then
-            myLins.SetDrawProps(DrawProperties)
-        Else
             myLins.SetDrawProps(SelectedDrawProps)
+        Else
+            myLins.SetDrawProps(DrawProperties)
         End If
         myLins.Draw2D(inPaper, inViewer)
     End Function
