@@ -239,11 +239,12 @@ Public Class cGrEntRSRectangular
     Private myH As Double
 
     Public Sub New()
-
+        Call Initialize()
     End Sub
 
     Sub New(ByVal inRS As sRebarShape)
         myRS = inRS
+        Call Initialize()
     End Sub
 
     Private Shadows Sub Initialize()
@@ -302,6 +303,8 @@ Public Class cGrEntRSPoint
     End Sub
 
     Sub New(ByVal inDesig As String, ByVal inDia As Double, ByVal inPt As sPoint2D)
+        myRS.Desig = inDesig
+        myRS.Dia = inDia
         Point2D = inPt
         Call Initialize()
     End Sub
