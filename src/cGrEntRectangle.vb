@@ -247,6 +247,15 @@ Public Class cGrEntRectangle
             myY0 = inRect.Y1 + inRect.Height / 2
             myW = inRect.Height
             myH = inRect.Width
+        ElseIf Math.Abs((Math.Abs(Ang) Mod 90) - 45) < 1 Then
+            ' Within 1 degree of 45 or an odd multiple of it the relations below are singular,
+            ' so a square whose rotated bounds fit the smaller side of inRect is used.
+            CosVal = Math.Abs(Math.Cos(cApp.DegToRadDouble(Ang)))
+            SinVal = Math.Abs(Math.Sin(cApp.DegToRadDouble(Ang)))
+            myW = Math.Min(inRect.Width, inRect.Height) / (CosVal + SinVal)
+            myH = myW
+            myX0 = inRect.X1 + inRect.Width / 2
+            myY0 = inRect.Y1 + inRect.Height / 2
         Else
             ' Set sin and cos values
             CosVal = Math.Cos(cApp.DegToRadDouble(Ang))
@@ -259,8 +268,8 @@ Public Class cGrEntRectangle
             myW = inRect.Height - (inRect.Width * SinVal * CosVal + inRect.Height * CosVal ^ 2) / (SinVal ^ 2 - CosVal ^ 2)
             myW = myW / SinVal
 
-            myX0 = inRect.X1
-            myY0 = inRect.Y1
+            myX0 = inRect.X1 + inRect.Width / 2
+            myY0 = inRect.Y1 + inRect.Height / 2
         End If
 
         Call Me.GenerateMesh()
