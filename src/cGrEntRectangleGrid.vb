@@ -76,9 +76,13 @@ Public Class cGrEntRectangleGrid
     Public Overrides Sub RotateZLocal(ByVal Angle As Double)
         ' Entity will be rotated from incoming angle. 
 
+        Dim Cx As Double = myRect.X0
+        Dim Cy As Double = myRect.Y0
+        ' Turns both parts about the frame centre.
+        Call Move(-Cx, -Cy, 0)
         Call MyRect.RotateZ(Angle)
-        ' Uses RotateZ on both parts, so it behaves exactly like RotateZ.
         MyBase.RotateZ(Angle)
+        Call Move(Cx, Cy, 0)
 
     End Sub
 
