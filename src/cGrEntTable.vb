@@ -266,6 +266,7 @@ Partial Public Class cGrEntTable
     Public Sub SetBorderFormat(ByVal LineColor As Color, ByVal FillColor As Color, Optional ByVal Outlined As Boolean = True, Optional ByVal LineWidth As Double = 1, Optional ByVal Filled As Boolean = False, Optional ByVal Transparency As Integer = 0)
 
         myTable.BorderFmt.Filled = Filled
+        myTable.BorderFmt.FillColor1 = FillColor
         myTable.BorderFmt.LineColor = LineColor
         myTable.BorderFmt.LineWidth = LineWidth
         myTable.BorderFmt.Outlined = Outlined
