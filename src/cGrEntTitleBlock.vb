@@ -522,7 +522,7 @@ Public Class cGrEntTitleBlock
                 x += 4 + bm
 
                 'Create for initials of user
-                myTab = myTables.AddNew(0, 0, w, 10, 1, 1, 0)
+                myTab = myTables.AddNew(0, 0, w, numCol - 2 * bm - 6 - x, 1, 1, 0)
                 With myTab
                     .BorderFormat = New sDrawProperties(Color.Black, 1)
                     .SetTransformsLocal(lm, x, 0, cw, rh)
@@ -787,18 +787,19 @@ Public Class cGrEntTitleBlock
     End Property
 
     ''' <summary>
-    ''' Cell (2, 1) of table "DrgNo". In the bottom and right drawing styles this is the drawing
+    ''' Cell (2, 1) of table "DrgNo", or cell (1, 1) in the full right-hand style. In the bottom and
+    ''' right drawing styles this is the drawing
     ''' number; in the report header and view title styles it is the page number. An absent table
     ''' reads as an empty string.
     ''' </summary>
     Public Property DrawingNo() As String
         Get
-            DrawingNo = GetCellText("DrgNo", 2, 1)
+            DrawingNo = GetCellText("DrgNo", DrgNoRow(), 1)
         End Get
         Set(ByVal inVal As String)
             'Assume that the drawing number is in fixed location based on style.... For now
-            Me.SetCellText("DrgNo", 2, 1, inVal)
-            Me.SetCellFormat("DrgNo", 2, 1, New sTextProperties(Color.Black, "Arial", 12, 0, VerAlignTypes.Mid, HorAlignTypes.Left, True, False, 20))
+            Me.SetCellText("DrgNo", DrgNoRow(), 1, inVal)
+            Me.SetCellFormat("DrgNo", DrgNoRow(), 1, New sTextProperties(Color.Black, "Arial", 12, 0, VerAlignTypes.Mid, HorAlignTypes.Left, True, False, 20))
         End Set
     End Property
 
@@ -818,7 +819,7 @@ Public Class cGrEntTitleBlock
 
             If myRevs > 0 Then
                 '1. Put the first row in
-                If cAppDet.PrefMain.Drg.Setup.TitleBlockStyle = StdTitleBlockStyles.DrawingTitleRightFull Then
+                If myStyle = StdTitleBlockStyles.DrawingTitleRightFull Then
                     topLim = 30
                     ' Three-column layout: ID, description and date, with no serial number.
                     myTab.Cell(2, 1) = inRevs(1).IDName
@@ -852,7 +853,7 @@ Public Class cGrEntTitleBlock
                 Dim i As Integer
                 For i = startRow To myRevs
                     y += 1
-                    If cAppDet.PrefMain.Drg.Setup.TitleBlockStyle = StdTitleBlockStyles.DrawingTitleRightFull Then
+                    If myStyle = StdTitleBlockStyles.DrawingTitleRightFull Then
                         myTab.Cell(y, 1) = inRevs(i).IDName
                         myTab.Cell(y, 2) = inRevs(i).Desc
                         myTab.Cell(y, 3) = inRevs(i).RevDate
@@ -873,21 +874,31 @@ Public Class cGrEntTitleBlock
     End Function
 
     ''' <summary>
-    ''' Copies names from the project settings into fixed cells. The client goes into row 2 and the
-    ''' consultant into row 4 of table "Consultant", and the project name into row 2 of "Project".
-    ''' Sign-off names go into column 3 of "DrgNo". Each write is skipped without error when its
+    ''' Copies names from the project settings into fixed cells. Outside the full right-hand style,
+    ''' the client goes into row 2 and the consultant into row 4 of table "Consultant", and the
+    ''' project name into row 2 of "Project". Sign-off names go into column 3 of "DrgNo". In the full
+    ''' right-hand style each name goes into row 2 of its own table, and the designer and checker
+    ''' into column 2 of "ProjNo". Each write is skipped without error when its
     ''' table ID is absent.
     ''' </summary>
     Public Function UpdateFromProjInfo() As FunctionResponse
         'Assuming that cellids are there
         With cAppDet.PrefMain.Proj
-            SetCellText("Consultant", 2, 1, .GetClient)
-            SetCellText("Consultant", 4, 1, .GetConsultant)
-            SetCellText("Project", 2, 1, .GetProjectName)
-            SetCellText("DrgNo", 1, 3, .GetDesignBy)
-            SetCellText("DrgNo", 2, 3, .GetDrawnBy)
-            SetCellText("DrgNo", 3, 3, .GetCheckedBy)
-            SetCellText("DrgNo", 4, 3, .GetApprovedBy)
+            If myStyle = StdTitleBlockStyles.DrawingTitleRightFull Then
+                SetCellText("Client", 2, 1, .GetClient)
+                SetCellText("Consultant", 2, 1, .GetConsultant)
+                SetCellText("Project", 2, 1, .GetProjectName)
+                SetCellText("ProjNo", 3, 2, .GetDesignBy)
+                SetCellText("ProjNo", 4, 2, .GetCheckedBy)
+            Else
+                SetCellText("Consultant", 2, 1, .GetClient)
+                SetCellText("Consultant", 4, 1, .GetConsultant)
+                SetCellText("Project", 2, 1, .GetProjectName)
+                SetCellText("DrgNo", 1, 3, .GetDesignBy)
+                SetCellText("DrgNo", 2, 3, .GetDrawnBy)
+                SetCellText("DrgNo", 3, 3, .GetCheckedBy)
+                SetCellText("DrgNo", 4, 3, .GetApprovedBy)
+            End If
         End With
     End Function
 
@@ -900,6 +911,11 @@ Public Class cGrEntTitleBlock
 #End Region
 
 #Region "Private Methods"
+
+    Private Function DrgNoRow() As Integer
+        If myStyle = StdTitleBlockStyles.DrawingTitleRightFull Then Return 1
+        Return 2
+    End Function
 
     ''' <summary>
     ''' Returns an empty string when no table has the given ID.
