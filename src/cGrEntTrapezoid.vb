@@ -171,7 +171,7 @@ Partial Public Class cGrEntTrapezoid : Inherits cGraphicEntity
         Dim myWTop As Double
         myTransGlobal.Dx = myX0
         myTransGlobal.Dy = myY0
-        myWTop = myRect.Width - (myXR + myXL)
+        myWTop = myRect.Width * (1 - (myXR + myXL))
         With inFile
             .WriteNodeStart(XMLTag, inTabs)
             .WriteValueLine("Caption", Caption, inTabs + 1)
