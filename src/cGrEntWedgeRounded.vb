@@ -49,6 +49,8 @@ Public Class cGrEntWedgeRounded : Inherits cGraphicEntity
         myLx = inLx
         myLy1 = inLy1
         myLy2 = inLy2
+        myLx1 = inR1
+        myLx2 = inR2
         ' The rectangle spans the length and the taller end. It must exist before
         ' GenerateMesh, which reads its width and centre.
         myRect = New cGrEntRectangle(myLx, (System.Math.Max(myLy1, myLy2)))
