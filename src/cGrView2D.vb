@@ -502,7 +502,7 @@ Public Class cGrView2D
         If vGrEnt IsNot Nothing Then
           vGrEnt.Moveable = False
           myView.RebarCalls.Items(ii).CallOut.Alive = False
-          myView.RebarCalls.Items(ii).CallOut.CopyCurrentToPrevious(vX, vY)
+          If Not myView.RebarCalls.Items(ii).CallOut.Edited Then myView.RebarCalls.Items(ii).CallOut.CopyCurrentToPrevious(vX, vY)
 
           myView.RebarCalls.Items(ii).CallOut.Tag = "RC" & Format(ii, "000#")
           AssignViewPropsToEntity(vGrEnt, myView.RebarCalls.Items(ii).CallOut.DisplayTag, myView.RebarCalls.Items(ii))
@@ -625,6 +625,7 @@ Public Class cGrView2D
           Case "PT" : myView.Points.Points(vNum).IsAlive = True
           Case "PL" : myView.Plines.PLines(vNum).IsAlive = True
           Case "LN" : myView.Lines.Lines(vNum).IsAlive = True
+          Case "TB" : myView.Tables.Tables(vNum).IsAlive = True
         End Select
 
       End If
@@ -641,7 +642,7 @@ Public Class cGrView2D
   ''' </summary>
   Public Overrides Sub ScaleToFitRectangle(ByVal inRect As sRectangle2D, Optional ByVal KeepAspectRatio As Boolean = True)
     myView.ComputeBounds()
-    myView.Move(-myView.Bounds.MinX, -myView.Bounds.MinY)
+    Move(-myView.Bounds.MinX, -myView.Bounds.MinY, 0)
     myView.ComputeBounds()
     Dim W As Double = myView.Bounds.Width
     Dim H As Double = myView.Bounds.Height
