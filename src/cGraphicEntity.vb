@@ -477,7 +477,7 @@ Public Class cGraphicEntity
                     ' Edges are built from consecutive vertex pairs j and j+1.
                     myLine = New sLine2D(Me.myPgs(i).Points(j), Me.myPgs(i).Points(j + 1))
                     If myLine.SelectAtPoint(inX, inY) Then
-                        Return True
+                        Me.Selected = True : Return True
                     End If
                 Next
             End If
