@@ -418,7 +418,7 @@ Public Class cRebarSet
         curArea = Area(1)
         If testSize < curArea Then Return barDesig(1)
         curArea = cApp.WorkUnits.ConvertBack(barArea(myCount), "R")
-        If testSize > curArea Then Return barDesig(myCount)
+        If testSize >= curArea Then Return barDesig(myCount)
 
         For i = 1 To myCount - 1
             curArea = cApp.WorkUnits.ConvertBack(barArea(i), "R")
@@ -736,7 +736,7 @@ L0:
         'Search from prefbarsize up
 
         barA = Area(inPrefSize)
-        nBars = inAst / barA
+        If barA > 0 Then nBars = inAst / barA
 
         barSpacing = inWid / nBars
         If barSpacing >= inMinSpacing And barSpacing <= inMaxSpacing Then
@@ -808,6 +808,8 @@ L0:
                     If ara >= mMax And ara <= tdblMinArea Then
                         k = k + 1
                         If k > MaxBarOpt Then
+                            BarListForAst = bDesig
+                            outAreas = bAra
                             Exit Function
                         End If
                         ReDim Preserve bDesig(k), bAra(k)
@@ -877,7 +879,7 @@ L0:
         Dim myList As String
 
         For i = 1 To UBound(inDesig)
-            j = Area(inDesig(i))
+            j = Index(inDesig(i))
             nBars(j) = nBars(j) + 1
         Next
         myList = ""
@@ -1071,7 +1073,7 @@ L0:
                             For j = 1 To Int(myNum1)
                                 myNK = myNK + 1
                                 ReDim Preserve outBarDesig(myNK), outBarDia(myNK)
-                                outBarDesig(myNK) = myBarCall
+                                outBarDesig(myNK) = Desig
                                 outBarDia(myNK) = myBarDia
                             Next j
                             myArea = myArea + myNum1 * Area(Desig)
@@ -1088,7 +1090,7 @@ L0:
                 For j = 1 To Int(myNum1)
                     myNK = myNK + 1
                     ReDim Preserve outBarDesig(myNK), outBarDia(myNK)
-                    outBarDesig(myNK) = myBarCall
+                    outBarDesig(myNK) = Desig
                     outBarDia(myNK) = myBarDia
                 Next j
                 myArea = myArea + myNum1 * Area(Desig)
@@ -1193,7 +1195,7 @@ L0:
         ReDim ara(1)
         bDesig(1) = "<No Choice>"
         ara(1) = 0
-        mMax = cApp.WorkUnits.ConvertBack(inArea, "R")
+        mMax = cApp.WorkUnits.ConvertTO(inArea, "R")
 
         Select Case mMax
             Case Is < 500
@@ -1432,7 +1434,7 @@ L0:
         For i = MinAvBarSize To MaxAvBarSize
             area1 = barArea(i)
             s1 = 0.98 * (area1 / inAts)
-            If s1 > MinAvSpacing Then
+            If s1 > cApp.WorkUnits.ConvertTO(MinAvSpacing, "X") Then
                 ok = True
                 Exit For
             End If
@@ -1440,9 +1442,10 @@ L0:
 
         If ok Then
             If s1 > smax Then s1 = smax
+            outAts = area1 / s1
+            s1 = cApp.WorkUnits.ConvertBack(s1, "X")
             Dim s As String = cApp.WorkUnits.UnitFormat(s1, "X", True)
             SelectAtBars = nL & "L " & barDesig(i) & "@" & s
-            outAts = area1 * nL / s1
         Else
             outAts = 0
             SelectAtBars = "<No Choice>"
@@ -1594,13 +1597,13 @@ L0:
         If GetDesigWithoutSymbol = "" Then Exit Function
 
         Dim len1 As Integer = inDesig.Length
-        If InStr(inDesig, "#", CompareMethod.Text) >= 0 Then
+        If InStr(inDesig, "#", CompareMethod.Text) > 0 Then
             Dim ind As Integer = inDesig.IndexOf("#")
             GetDesigWithoutSymbol = inDesig.Substring(ind + 1)
             Return GetDesigWithoutSymbol.Trim
         End If
 
-        If InStr(inDesig, "d", CompareMethod.Text) >= 0 Or InStr(inDesig, "D", CompareMethod.Text) >= 0 Then
+        If InStr(inDesig, "d", CompareMethod.Text) > 0 Or InStr(inDesig, "D", CompareMethod.Text) > 0 Then
             Dim ind As Integer = inDesig.ToUpper.IndexOf("D")
             If ind = 0 Then
                 GetDesigWithoutSymbol = inDesig.Substring(ind + 1)
@@ -1610,7 +1613,7 @@ L0:
             Return GetDesigWithoutSymbol.Trim
         End If
 
-        If InStr(inDesig, myChrFi, CompareMethod.Text) >= 0 Then
+        If InStr(inDesig, myChrFi, CompareMethod.Text) > 0 Then
             Dim ind As Integer = inDesig.IndexOf(myChrFi)
             If ind = 0 Then
                 GetDesigWithoutSymbol = inDesig.Substring(ind + 1)
@@ -1620,7 +1623,7 @@ L0:
             Return GetDesigWithoutSymbol.Trim
         End If
 
-        If InStr(inDesig, "T", CompareMethod.Text) >= 0 Then
+        If InStr(inDesig, "T", CompareMethod.Text) > 0 Then
             Dim ind As Integer = inDesig.IndexOf("T")
             If ind = 0 Then
                 GetDesigWithoutSymbol = inDesig.Substring(ind + 1)
@@ -1630,7 +1633,7 @@ L0:
             Return GetDesigWithoutSymbol.Trim
         End If
 
-        If InStr(inDesig, "M", CompareMethod.Text) >= 0 Then
+        If InStr(inDesig, "M", CompareMethod.Text) > 0 Then
             Dim ind As Integer = inDesig.IndexOf("M")
             If ind = 0 Then
                 GetDesigWithoutSymbol = inDesig.Substring(ind + 1)
@@ -1730,7 +1733,7 @@ L0:
             GetRebarSpRoundListIN = New String() {"None", "None", "1/4", "1/2", "1", _
              "2", "3", "4"}
         Else
-            GetRebarSpRoundListIN = New String() {"", "None", "1/4", "1/2", "1", _
+            GetRebarSpRoundListIN = New String() {"", "None", "None", "1/4", "1/2", "1", _
              "2", "3", "4"}
         End If
     End Function
