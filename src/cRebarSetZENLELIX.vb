@@ -154,6 +154,7 @@ L0:
             If myRebarSets.BarSizeTypes(n) = actualName Then
                 myPrefType = n
                 myCurrBarSet = GetSortedRebarSet(myPrefType)
+                ChangeRebarSet = True
                 Exit For
             End If
         Next n
@@ -225,7 +226,7 @@ L0:
                         Index = 1
                         Exit Property
                     End If
-                    If DoubleArea > MaxArea Then
+                    If DoubleArea >= MaxArea Then
                         Index = myCurrBarSet.NumberBarSizes
                         Exit Property
                     End If
@@ -318,7 +319,7 @@ L0:
                 If DoubleArea < MinArea Then
                     Return myCurrBarSet.BarSizes(1).Name
                 End If
-                If DoubleArea > MaxArea Then
+                If DoubleArea >= MaxArea Then
                     Return myCurrBarSet.BarSizes(myCurrBarSet.NumberBarSizes).Name
                 End If
 
@@ -361,7 +362,7 @@ L0:
             If inArea < MinArea Then
                 Return myCurrBarSet.BarSizes(1).Name
             End If
-            If inArea > MaxArea Then
+            If inArea >= MaxArea Then
                 Return myCurrBarSet.BarSizes(myCurrBarSet.NumberBarSizes).Name
             End If
 
@@ -759,7 +760,7 @@ L0:
                 comb(i) = i
             Next i
         Else
-            n = j / 2 + 1
+            n = j \ 2 + 1
             For i = 1 To n - 1
                 comb(i) = i * 2
             Next i
@@ -1043,7 +1044,7 @@ L0:
             Return New String() {"None", "None", _
                     "1/4", "1/2", "1", "2", "3", "4"}
         Else
-            Return New String() {"", "None", _
+            Return New String() {"", "None", "None", _
                 "1/4", "1/2", "1", "2", "3", "4"}
         End If
     End Function
