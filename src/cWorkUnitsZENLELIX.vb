@@ -552,6 +552,8 @@ Public Class cWorkUnitsZENLELIX
                 NumVal = cAppDet.PrefMain.Units.UnitConvertors.ModelToDrg.Length
             Case DataTypes.XSSize
                 NumVal = cAppDet.PrefMain.Units.UnitConvertors.ModelToDrg.XSSize
+            Case DataTypes.RebarDia
+                NumVal = cAppDet.PrefMain.Units.UnitConvertors.ModelToDrg.RebarDia
             Case DataTypes.RebarSpacing
                 NumVal = cAppDet.PrefMain.Units.UnitConvertors.ModelToDrg.BarSpacing
             Case DataTypes.RebarArea
@@ -1216,7 +1218,7 @@ Public Class cWorkUnitsZENLELIX
             .UnitConvertors.DrgToModel.XSSize = 1 / ComputeLengthConverionFactor(ModelUnits.XSSize, DrgUnits.XSSize)
             .UnitConvertors.DrgToModel.Length = 1 / ComputeLengthConverionFactor(ModelUnits.Length, DrgUnits.Length)
             .UnitConvertors.DrgToModel.RebarDia = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, DrgUnits.RebarDia)
-            .UnitConvertors.DrgToModel.BarSpacing = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, DrgUnits.RebarDia)
+            .UnitConvertors.DrgToModel.BarSpacing = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, DrgUnits.BarSpacing)
 
 
             .UnitConvertors.DrgToModel.AreaSteel = 1 / ComputeAreaConverionFactor(ModelUnits.AreaSteel, DrgUnits.AreaSteel)
@@ -1232,12 +1234,12 @@ Public Class cWorkUnitsZENLELIX
             .UnitConvertors.DrgToModel.BarDim = 1 / ComputeLengthConverionFactor(ModelUnits.BarDim, DrgUnits.BarDim)
             .UnitConvertors.DrgToModel.AstPerL = 1 / ComputeAstOverLConverionFactor(ModelUnits.AreaSteel, ModelUnits.BarSpacing, DrgUnits.AreaSteel, DrgUnits.BarSpacing)
 
-            .UnitConvertors.DrgToModel.Weight = 1 / ComputeForceConverionFactor(ModelUnits.Force, DrgUnits.Force)
+            .UnitConvertors.DrgToModel.Force = 1 / ComputeForceConverionFactor(ModelUnits.Force, DrgUnits.Force)
 
 
-            .UnitConvertors.DrgToModel.BOQLength = 1 / ComputeLengthConverionFactor(ModelUnits.BOQLength, DrgUnits.Length)
-            .UnitConvertors.DrgToModel.BOQArea = 1 / ComputeAreaConverionFactor(ModelUnits.BOQLength, DrgUnits.Length)
-            .UnitConvertors.DrgToModel.BOQVol = 1 / ComputeVolumeConverionFactor(ModelUnits.BOQLength, DrgUnits.Length)
+            .UnitConvertors.DrgToModel.BOQLength = 1 / ComputeLengthConverionFactor(ModelUnits.Length, DrgUnits.BOQLength)
+            .UnitConvertors.DrgToModel.BOQArea = 1 / ComputeAreaConverionFactor(ModelUnits.Length, DrgUnits.BOQLength)
+            .UnitConvertors.DrgToModel.BOQVol = 1 / ComputeVolumeConverionFactor(ModelUnits.Length, DrgUnits.BOQLength)
 
             .UnitConvertors.DrgToModel.BOQWeight = 1 / ComputeForceConverionFactor(ModelUnits.BOQWeight, DrgUnits.BOQWeight)
 
@@ -1267,7 +1269,7 @@ Public Class cWorkUnitsZENLELIX
             .UnitConvertors.FromAToB.XSSize = 1 / ComputeLengthConverionFactor(ModelUnits.XSSize, UnitsA.XSSize)
             .UnitConvertors.FromAToB.Length = 1 / ComputeLengthConverionFactor(ModelUnits.Length, UnitsA.Length)
             .UnitConvertors.FromAToB.RebarDia = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, UnitsA.RebarDia)
-            .UnitConvertors.FromAToB.BarSpacing = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, UnitsA.RebarDia)
+            .UnitConvertors.FromAToB.BarSpacing = 1 / ComputeLengthConverionFactor(ModelUnits.RebarDia, UnitsA.BarSpacing)
 
             .UnitConvertors.FromAToB.AreaSteel = 1 / ComputeAreaConverionFactor(ModelUnits.AreaSteel, UnitsA.AreaSteel)
             .UnitConvertors.FromAToB.Moment = 1 / ComputeMomentConverionFactor(ModelUnits.MomentF, ModelUnits.MomentL, UnitsA.MomentF, UnitsA.MomentL)
@@ -1283,7 +1285,7 @@ Public Class cWorkUnitsZENLELIX
             .UnitConvertors.FromAToB.BarDim = 1 / ComputeLengthConverionFactor(ModelUnits.BarDim, UnitsA.BarDim)
             .UnitConvertors.FromAToB.AstPerL = 1 / ComputeAstOverLConverionFactor(ModelUnits.AreaSteel, ModelUnits.BarSpacing, UnitsA.AreaSteel, UnitsA.BarSpacing)
 
-            .UnitConvertors.FromAToB.Weight = 1 / ComputeForceConverionFactor(ModelUnits.Force, UnitsA.Force)
+            .UnitConvertors.FromAToB.Force = 1 / ComputeForceConverionFactor(ModelUnits.Force, UnitsA.Force)
 
             .UnitConvertors.FromAToB.BOQLength = 1 / ComputeLengthConverionFactor(ModelUnits.BOQLength, UnitsA.BOQLength)
             .UnitConvertors.FromAToB.BOQArea = 1 / ComputeAreaConverionFactor(ModelUnits.BOQLength, UnitsA.BOQLength)
