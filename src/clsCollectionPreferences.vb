@@ -17,6 +17,7 @@ Public Class cDetPreferences
         If inKey = "" Then inKey = inObj.IDName
         List.Add(inObj)
         If inObj.IDName = "" Then inObj.IDName = CStr(List.Count)
+        Return inObj
     End Function
 
     ''' <summary>
@@ -116,6 +117,7 @@ Public Structure sUIControl
             End If
         End With
         inCtrls.Add(CboCtrl, "")
+        Return inCtrls
     End Function
     ''' <summary>
     ''' Unlike AddComboGroupControls, the caption is a CheckBox and the combo keeps its editable
