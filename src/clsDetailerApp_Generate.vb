@@ -188,6 +188,8 @@ Public Structure sEDModel
     Application.DoEvents()
     If cApp.UserAction = UserResponseTypes.Cancel Then
       ThisActivity.ChangeStatus(FunctionResponse.Cancelled)
+      ThisParentActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = ActivityPresentParent
       GenerateAdditionalObjets = FunctionResponse.Cancelled
       Exit Function
     Else
@@ -227,6 +229,8 @@ Public Structure sEDModel
     Application.DoEvents()
     If cApp.UserAction = UserResponseTypes.Cancel Then
       ThisActivity.ChangeStatus(FunctionResponse.Cancelled)
+      ThisParentActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = ActivityPresentParent
       GenerateAdditionalObjets = FunctionResponse.Cancelled
       Exit Function
     Else
@@ -354,21 +358,21 @@ Public Structure sEDModel
     Dim i As Integer
     Dim sKeyID As Integer
 
-    If WallGroups.Item(inID).IsMaster = True Then
-      keys = WallGroups.Item(inID).GetSimilarDetObjIDs(False)
+    If ColStacksHRS.Item(inID).IsMaster = True Then
+      keys = ColStacksHRS.Item(inID).SimilarList.Split(","c)
       UpperKey = keys.GetUpperBound(0)
-      returnval = WallGroups.Item(inID).StoryID
+      returnval = ColStacksHRS.Item(inID).LowestStoryID()
       For i = 1 To UpperKey
         ' locate next stack
         sKeyID = CInt(keys(i))
         If sKeyID <> 0 Then
-          returnval = Math.Max(returnval, WallGroups.Item(sKeyID).StoryID)
+          returnval = Math.Max(returnval, ColStacksHRS.Item(sKeyID).LowestStoryID)
         End If
       Next i
 
       Return returnval
     Else
-      Return WallGroups.Item(inID).StoryID
+      Return ColStacksHRS.Item(inID).LowestStoryID()
     End If
 
   End Function
@@ -578,6 +582,8 @@ Public Structure sEDModel
           Case GridLineDirections.X, GridLineDirections.Y
             DetectionLine = New sPolyLine2D(GridObject.GridLines(j).GetRayLine())
             GridLabel = GridObject.GridLines(j).Caption
+          Case Else
+            GridLabel = ""
         End Select
         MT1 = DetectionLine.Length()
         If MT1 > 0 And GridLabel <> "" Then
@@ -690,7 +696,7 @@ Public Structure sEDModel
 
     cnt = ColStacksHRS.Count()
     ' Room is reserved for 20 rows per stack on average. If the master stacks together hold more
-    ' columns than that, the row index runs past the array and throws.
+    ' columns than that, the array grows as rows are added.
     ReDim tBOQ.Items(cnt * 20)
     MemberCount = 0
 
@@ -728,6 +734,9 @@ Public Structure sEDModel
 
           ' add an item if there are some
           MemberCount = MemberCount + 1
+          If MemberCount > tBOQ.Items.GetUpperBound(0) Then
+            ReDim Preserve tBOQ.Items(MemberCount + cnt)
+          End If
           tBOQ.Items(MemberCount).MarkID = "CX" & Format(MemberCount, "00#")
           tBOQ.Items(MemberCount).SectID = tStkColumns(j).XSection.IDName
           tBOQ.Items(MemberCount).Length = tStkColumns(j).CLine.Length
