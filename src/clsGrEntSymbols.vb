@@ -78,7 +78,8 @@ Public Class cGRSymSectionLine
         End Set
     End Property
     Public Overrides Function Clone() As cBaseObject
-        Dim myObj As cBaseObject = New cGrEntDimLine
+        Dim myObj As cBaseObject = New cGRSymSectionLine(mySymb)
+        CType(myObj, cGRSymSectionLine).SetCutLine(myLin)
 		cApp.CloneObject(Me, myObj)
 		Return myObj
 	End Function
@@ -102,7 +103,7 @@ Public Class cGRSymSectionLine
                     myLin = aLin
                 End If
             Case Else
-                If SizingHandles(2).Selected Then
+                If mySizing <> SizingDirectionTypes.AlongY AndAlso SizingHandles(2).Selected Then
                     ' The cursor is taken into the line's own frame, with Pt1 at the origin and X
                     ' running along the line. X is pinned to half the length, and Y becomes the
                     ' depth. For example, a line from (0,0) to (10,0) with the cursor at (3,-2)
