@@ -258,6 +258,7 @@ Public Structure sSDRebarStripSegment
         A.Outline = Outline.Duplicate()
         A.Pt1 = Pt1
         A.Pt2 = Pt2
+        If SupportsDist IsNot Nothing Then A.SupportsDist = CType(SupportsDist.Clone(), Double())
         A.RebarPoints = RebarPoints.Duplicate()
         A.Tag = Tag
 
@@ -543,6 +544,16 @@ Public Structure sSDRebarStrip
                         ' at 500 becomes 3500.
                         Nkeep.Items(J).RebarPoints.Items(M + K).Dist = Nkeep.Items(J).RebarPoints.Items(M + K).Dist + L1
                     Next
+                    'Append the support distances of I, shifted by the kept length
+                    If Segments(I).SupportsDist IsNot Nothing Then
+                        Dim S1 As Integer = 0
+                        If Nkeep.Items(J).SupportsDist IsNot Nothing Then S1 = Nkeep.Items(J).SupportsDist.GetUpperBound(0)
+                        Dim S2 As Integer = Segments(I).SupportsDist.GetUpperBound(0)
+                        ReDim Preserve Nkeep.Items(J).SupportsDist(S1 + S2)
+                        For K As Integer = 1 To S2
+                            Nkeep.Items(J).SupportsDist(S1 + K) = Segments(I).SupportsDist(K) + L1
+                        Next
+                    End If
                 Else
                     J = J + 1
                     ' Nkeep was sized to N, so J never outruns it.
