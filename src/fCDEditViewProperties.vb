@@ -70,7 +70,7 @@ Public Class fCDEditViewProperties
                     Case "m"
                         myNDigit = 4
                         myUnitFactor = 100 / 2.54
-                        myApproxUnitFact = 0.025
+                        myApproxUnitFact = 40
                     Case "in"
                         myNDigit = 3
                         myUnitFactor = 1
@@ -292,7 +292,11 @@ Public Class fCDEditViewProperties
         Me.txtLineThickness.Text = FormatNumber(cAppDet.PrefMain.Drg.Setup.BasicLineTh / myUnitFactor, myNDigit, TriState.UseDefault, TriState.UseDefault, TriState.False)
 
         ' Restores the scale matching the view's current factor, not a preference default.
-        currDrgScale = cAppDet.DrgScales.GetIndex(Me.myView.ScaleFactor) - 1
+        If Me.myView.View2D.CheckOnlyHasTables Then
+            currDrgScale = Me.cboDrgScales.FindStringExact(CStr(CInt(100 / Me.myView.ScaleFactor)) & "%")
+        Else
+            currDrgScale = cAppDet.DrgScales.GetIndex(Me.myView.ScaleFactor) - 1
+        End If
 
 
         Me.cboDrgScales.SelectedIndex = currDrgScale
