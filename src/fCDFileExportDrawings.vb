@@ -209,7 +209,10 @@ Public Class fCDFileExportDrawings
 			ExportDrawings()
 		Catch ex As Exception
 
-			' In release builds the exception is dropped and the dialog stays open.
+			' The dialog is made usable again. In release builds the exception is dropped.
+			prgMain.Visible = False
+			Me.Cursor = System.Windows.Forms.Cursors.Default
+			EnableButtons(True)
 			If Not cApp.ForRelease Then
 				cApp.HandleException(ex, myClassName & ".OK", "Export Drawings", ExceptionActions.ShowMessageAndLog)
 			End If
@@ -336,6 +339,7 @@ Public Class fCDFileExportDrawings
     Else
       'Do Selected Drawings
       If UBound(mySelList) = 0 Then
+        Me.Cursor = System.Windows.Forms.Cursors.Default
         cApp.ShowMsgBox("No Drawings are selected.")
         Exit Function
       End If
