@@ -77,7 +77,7 @@ Partial Public Class fCDFileImportDrawingTitle
         dpc = New sDrawProperties(Color.Blue, 1, _
                                  Color.FromArgb(100, 220, 220, 220), True, True)
         myClinetArea.Editable = True
-        myClinetArea.Move(wid / 2 + myMargin.Left, th / 2 + myMargin.Right, 0)
+        myClinetArea.Move(wid / 2 + myMargin.Left, th / 2 + myMargin.Bottom, 0)
         myClinetArea.DrawProperties = dpc
         ' The local rectangle shadows the field, so this assignment is what GetClinetRectangle
         ' later reads.
