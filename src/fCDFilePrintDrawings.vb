@@ -160,7 +160,7 @@ Public Class fCDFilePrintDrawings
                     myApproxUnitFact = 1 / 25
                 Case "m"
                     myNDigit = 2
-                    myUnitFactor = 39.73
+                    myUnitFactor = 39.37
                     myApproxUnitFact = 1 / 40
                 Case "in"
                     myNDigit = 2
