@@ -309,7 +309,7 @@ Public Class fCDGenDataGridEditor
                                 'print to the file
                                 myMsg = ""
                                 For j = 1 To ncol
-                                    myMsg = myMsg & myData(i, j)
+                                    myMsg = myMsg & CsvField(myData(i, j))
                                     If j < ncol Then
                                         myMsg = myMsg & ","
                                     End If
@@ -318,6 +318,7 @@ Public Class fCDGenDataGridEditor
                             Next
                             FileClose(myFree)
                         Catch ex As Exception
+                            FileClose(myFree)
                             MessageBox.Show("Table could Not be saved.", "SAFE", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                         End Try
                     End If
@@ -326,6 +327,14 @@ Public Class fCDGenDataGridEditor
         End If
 
     End Sub
+
+    'quotes a value for the csv file when it holds a comma or quote character
+    Private Function CsvField(ByVal inVal As String) As String
+        If inVal IsNot Nothing AndAlso (inVal.IndexOf(","c) >= 0 OrElse inVal.IndexOf(""""c) >= 0) Then
+            Return """" & inVal.Replace("""", """""") & """"
+        End If
+        Return inVal
+    End Function
 
     '******************************************************************
     'This subroutine tells the form that the operation in canelled and hides
