@@ -110,8 +110,8 @@ Public Class fCDGenErrorMessage
 
     ''' <summary>
     ''' Writes a RunTimeErrorMessage node with MsgID and Message. The Exception text is added only
-    ''' when an exception was given. Exceptions raised while writing are caught here and not passed
-    ''' on to btnSave_Click.
+    ''' when an exception was given. Exceptions raised while writing are passed on to btnSave_Click
+    ''' after the file is closed.
     ''' </summary>
     Private Sub SaveErrorFile(ByVal inFile As String)
         Dim oXML As cXMLFile
@@ -127,9 +127,13 @@ Public Class fCDGenErrorMessage
                 End If
                 .WriteNodeEnd("RunTimeErrorMessage", 0)
             End With
-            oXML.CloseFile()
         Catch ex
-            'don't handle any errors
+            'let the caller report the error
+            Throw
+        Finally
+            If Not oXML Is Nothing Then
+                oXML.CloseFile()
+            End If
         End Try
     End Sub
 
