@@ -132,7 +132,7 @@ Public Class fCDGenRenumberObjects
         Dim i As Int32
 
         ' A case-only change to the current label matches here and is ignored.
-        If sLabel = myObjCaps(myObjIndex) Then
+        If myObjCaps.Length = 0 OrElse sLabel = myObjCaps(myObjIndex) Then
             Return
         ElseIf sLabel = "" Then
             MessageBox.Show("Blank Labels are not allowed.", "Blank Label", MessageBoxButtons.OK, MessageBoxIcon.Information)
