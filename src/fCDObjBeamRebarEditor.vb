@@ -103,7 +103,7 @@ Public Class fCDObjBeamRebarEditor
         myCalledInternal = True
         myDetObjID = 0
         InitializeBeamList()
-        myDetObj = myDetModel.DetObjects(myDetObjID)
+        myDetObj = myDetModel.DetObjects.FindByCaption(CStr(cboBeamList.Items(myDetObjID)))
         RefreshBeamObject()
         Select Case myUnits
             Case "Metric"
@@ -281,7 +281,7 @@ Public Class fCDObjBeamRebarEditor
             AreaLabel = " (in^2)"
             If myUnits = "Metric" Then
                 mySF1 = 3
-                mySF1 = 1
+                mySF2 = 1
                 ' Profiles are in inches and square inches. For example, 120 in × 0.0254 = 3.048
                 ' m, and 2 in^2 × 6.4516 = 12.9 cm^2.
                 myScaleDist = 0.0254
