@@ -69,7 +69,8 @@ Public Class fCDObjBeamSectionEditor
         ' Paints the form before the view generation below blocks the UI thread.
         Me.Refresh()
 
-        ' Any failure building the views is ignored, so the cursor and status are still reset.
+        ' Any failure building the views is reported and the form closes. The cursor and status
+        ' are still reset.
         Try
             SetStatusMessage("Generating Views")
             'Refresh Display
@@ -77,6 +78,9 @@ Public Class fCDObjBeamSectionEditor
             myVEle.ResetView(True)
             myVXS.ResetView(True)
         Catch ex As Exception
+            cApp.HandleException(ex, "A", "Unable to Generate Views.", ExceptionActions.ShowMessageAndLog)
+            myResponse = UserResponseTypes.Cancel
+            Me.Close()
         End Try
         Me.Cursor = Cursors.Default
         SetStatusMessage("")
@@ -132,7 +136,7 @@ Public Class fCDObjBeamSectionEditor
         myCalledInternal = True
         myDetObjID = 0
         InitializeBeamList()
-        myDetObj = myDetModel.DetObjects.Item(myDetObjID)
+        myDetObj = myDetModel.DetObjects.Item(myTempObIDs(myDetObjID))
         RefreshBeamObject()
         myCalledInternal = False
 
@@ -310,10 +314,10 @@ Public Class fCDObjBeamSectionEditor
                     myAnno2D.Add(myCutLine2D)
                     mSX = myEleView.ScaleX
                     mSY = myEleView.ScaleY
-                    ' Converts the view line X into plan coordinates: add MinX, add myXSDx, divide
+                    ' Converts the view line X into plan coordinates: subtract MinX, add myXSDx, divide
                     ' by ScaleX. With X = 3000, MinX = 100, myXSDx = 50 and ScaleX = 50 the line
-                    ' sits at 63.
-                    myLine2D.Move(myEleBounds.MinX, 0)
+                    ' sits at 59.
+                    myLine2D.Move(-myEleBounds.MinX, 0)
                     myLine2D.Move(myXSDx, 0)
                     myLine2D.Scale(1 / mSX, 1)
 
@@ -737,7 +741,7 @@ Public Class fCDObjBeamSectionEditor
     Private Sub frmSlabSectionEditor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Restores the option hidden in InitializeDisplay.
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString, True)
-        myTimer1.Enabled = False
+        If Not myTimer1 Is Nothing Then myTimer1.Enabled = False
         cApp.UndoList = myMainUndoList
     End Sub
 
@@ -817,7 +821,7 @@ Public Class fCDObjBeamSectionEditor
 
                     ' Uses the same X conversion as AddSectionLines. Y is kept from the current
                     ' drawn line so the cut keeps its height.
-                    bL.Move(myEleBounds.MinX, 0)
+                    bL.Move(-myEleBounds.MinX, 0)
                     bL.Move(myXSDx, 0)
                     bL.Scale(1 / mSX, 1)
 
