@@ -49,6 +49,7 @@ Public Class fCDObjSlabRebarEditor
     Private Sub frmRCDSlabPlanEditor_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         cApp.UndoList = myMainUndoList
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString(), True)
+        If myDetObj Is Nothing Then Exit Sub
         Select Case myDetObj.MemberType
             Case MemberTypes.Slab
                 cAppDet.PrefMain.Memb.Slab.ReSetRebarCallOpts()
@@ -98,7 +99,8 @@ Public Class fCDObjSlabRebarEditor
             myVPlan.ResetView(True)
             myVReg.ResetView(True)
         Catch ex As Exception
-
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Me.Close()
         End Try
         Me.Cursor = Cursors.Default
         SetStatusMessage("")
@@ -169,8 +171,9 @@ Public Class fCDObjSlabRebarEditor
         myInternal = True
         myDetObjID = 0
         InitializeSlabList()
-        ' This replaces any object given through DetailedObject with collection entry 0.
-        myDetObj = CType(myDetObjs(myDetObjID), cDetObjectSlab)
+        ' This replaces any object given through DetailedObject with the first alive object, the
+        ' one the list shows first.
+        myDetObj = CType(myDetObjs(myTempObIDs(myDetObjID)), cDetObjectSlab)
         Select Case myUnits
             Case "Metric"
                 cboSnapL.Items.AddRange(New String() {"25 mm", "50 mm", "75 mm", "100 mm", "150 mm", "200 mm", "250 mm", "300 mm"})
@@ -253,9 +256,9 @@ Public Class fCDObjSlabRebarEditor
             Me.ToolStripComboBox1.Items.Clear()
             Me.ToolStripComboBox1.Items.AddRange(myCurRegList.Values(True))
         End If
-        ' After a reload the buttons always show layer A checked.
-        miStripX.Checked = True
-        miStripY.Checked = False
+        ' After a reload the buttons show the current strip layer checked.
+        miStripX.Checked = (myCurrentStripLayer = RebarStripLayerTypes.StripA)
+        miStripY.Checked = Not miStripX.Checked
         myVPlan.ResetView(True)
         myVPlan.RefreshDisplay()
         Me.Cursor = Cursors.Default
@@ -590,7 +593,7 @@ Public Class fCDObjSlabRebarEditor
         myVReg.DrawMode = GrViewerModes.MovePan
     End Sub
     Private Sub ToolStripComboBox1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles ToolStripComboBox1.SelectedIndexChanged
-        If myInternal = False Then
+        If myInternal = False AndAlso Me.ToolStripComboBox1.SelectedIndex >= 0 Then
             ' The region list is read 1-based, so combo position 0 maps to list entry 1, and the
             ' entry's Tag holds the region ID passed to SetDetRegion.
             Dim regID As Integer = CInt(myCurRegList(Me.ToolStripComboBox1.SelectedIndex + 1).Tag)
@@ -636,8 +639,8 @@ Public Class fCDObjSlabRebarEditor
             Dim indx As Integer = dist.IndexOf("in")
             mySnapDist = CDbl(dist.Substring(0, indx - 1))
         End If
-        ' Same conversion as in the plan selection handler, but it divides by the BeamRC X scale.
-        Dim GridDist As Double = mySnapDist / cAppDet.PrefMain.Memb.BeamRC.DefScales.ScaleX
+        ' Same conversion as in the plan selection handler.
+        Dim GridDist As Double = mySnapDist / cAppDet.PrefMain.Memb.Slab.DefScales.ScaleX
         myVReg.SetPaperGrid(GridDist, GridDist, 5, 5)
 
     End Sub
