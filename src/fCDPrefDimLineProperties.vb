@@ -458,6 +458,7 @@ Public Class fCDPrefDimLineProperties
     End Sub
 
     Private Sub cboThickLine_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboThickLine.SelectedIndexChanged
+        If myCalledInternal Then Return
         ' myLThick is 1-based and the combo is 0-based, so index 0 reads Item(1), whose Tag "1"
         ' gives width 1.
         Dim myIX As Integer = cboThickLine.SelectedIndex + 1
@@ -466,6 +467,7 @@ Public Class fCDPrefDimLineProperties
     End Sub
 
     Private Sub cboTypeLine_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTypeLine.SelectedIndexChanged
+        If myCalledInternal Then Return
         myDP.LineStyle = CType(cboTypeLine.SelectedIndex, System.Drawing.Drawing2D.DashStyle)
         Call UpdateDrawing()
     End Sub
@@ -578,6 +580,7 @@ Public Class fCDPrefDimLineProperties
                 Next iDwg
             End If
         End With
+        frm.Dispose()
     End Sub
 
 End Class
