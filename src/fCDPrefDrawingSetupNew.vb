@@ -151,9 +151,9 @@ Public Class fCDPrefDrawingSetupNew
         If calledInternal Then Exit Sub
         currDrgSizesID = cboDrgTypes.SelectedIndex
         ' Clamps the kept size index to the new type's list. The largest allowed index is
-        ' GetUpperBound - 1, so an upper bound of 4 allows indexes 0 to 3.
+        ' GetUpperBound, so an upper bound of 4 allows indexes 0 to 4.
         Dim item As Integer = cAppDet.DrgSizes.Item(currDrgSizesID + 1).Captions(True).GetUpperBound(0)
-        If currDrgSize > item - 1 Then currDrgSize = item - 1
+        If currDrgSize > item Then currDrgSize = item
         UpdateCurrentDrawingSizes()
         ' Sync Drg Scale
 
@@ -358,7 +358,7 @@ Public Class fCDPrefDrawingSetupNew
                 Case "m"
                     myNDigit = 2
                     myUnitFactor = 39.37007874015748
-                    myApproxUnitFact = 0.025
+                    myApproxUnitFact = 40
                 Case "in"
                     myNDigit = 2
                     myUnitFactor = 1
@@ -501,7 +501,7 @@ Public Class fCDPrefDrawingSetupNew
         cAppDet.PrefMain.Drg.ViewPlaceOpts.ViewGapY = (CDbl(txtDy.Text) * myUnitFactor)
 
         cAppDet.DrgScales.ScalesID = cAppDet.PrefMain.Drg.Setup.DrgScalesID
-        cAppDet.DrgSizes.SizesID = cAppDet.PrefMain.Drg.Setup.DrgSizeID
+        cAppDet.DrgSizes.SizesID = cAppDet.PrefMain.Drg.Setup.DrgSizesID
 
         Dim prefO As cDetPreferance
         Dim prefC As cDetPreferance
