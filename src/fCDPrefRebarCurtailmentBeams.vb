@@ -326,6 +326,7 @@ Public Class fCDPrefRebarCurtailmentBeams
         DrawDimLine(DetGr, aPen, aXd1(2), aXd2(2), myYD1, True, False)
         DrawDimLine(DetGr, aPen, aXd1(3), aXd2(3), myYD2, True, True)
         DrawDimLine(DetGr, aPen, aXd1(4), aXd2(4), myYD2, True, False)
+        aPen.Dispose()
         '***********************************************
     End Sub
 
