@@ -384,6 +384,7 @@ Public Class fCDPrefRebarCurtailmentSlabs
         DrawDimLine(g, p, xD1(2), xD2(2), myYD1, True, False)
         DrawDimLine(g, p, xD1(3), xD2(3), myYD2, True, True)
         DrawDimLine(g, p, xD1(4), xD2(4), myYD2, True, False)
+        p.Dispose()
 
     End Sub
 
