@@ -59,8 +59,8 @@ Public Class fCDPrefTextProperties
 #Region "Private Functions and Subs"
     Private Sub InitializeLists()
         ' Stops the SelectedIndexChanged handlers from copying the default selections below into
-        ' myTP. InitializeDisplay runs after the flag is cleared, so its selections do write back,
-        ' which turns OutLeft or OutRight into Left or Right.
+        ' myTP. InitializeDisplay runs after the flag is cleared, so its font and size selections do
+        ' write back; it sets the flag again around its alignment selection.
         myCalledInternal = True
         Dim i As Integer
         With cboFont
@@ -163,7 +163,9 @@ Public Class fCDPrefTextProperties
         ' Mid row. An automatic horizontal alignment with a fixed vertical one shows the Center
         ' column. OutLeft and OutRight show as Left and Right. If VAlign matches no case, "Full
         ' Auto" is shown.
+        myCalledInternal = True
         cboTxtAlign.SelectedIndex = I
+        myCalledInternal = False
         chkBold.Checked = myTP.Bold
         chkItalic.Checked = myTP.Italic
         chkAllCap.Checked = myTP.AllCaps
