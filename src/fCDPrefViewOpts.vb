@@ -442,11 +442,11 @@ Public Class fCDPrefViewOpts
         Dim rr As Color = myDP.FillColor1
         Dim tt, kk As Byte
         kk = rr.G
-        ' Alpha is 255 minus the slider value, so a slider at 40 gives alpha 215. That alpha is
-        ' what gets stored in Transparancy.
+        ' Alpha is 255 minus the slider value, so a slider at 40 gives alpha 215. The slider
+        ' value itself is what gets stored in Transparancy.
         tt = 255 - sldTransperancy.Value
         lblClrFill.BackColor = Color.FromArgb(tt, rr.R, kk, rr.B)
-        myDP.Transparancy() = tt
+        myDP.Transparancy() = sldTransperancy.Value
     End Sub
 
     Private Sub chkTextue_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkTextue.Click
