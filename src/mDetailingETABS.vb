@@ -214,9 +214,9 @@ Module mDetailingETABS
 
             ptOdd = inPls(inI).Points(inK)
             L = inOLs(inI).GetLineIDContainingPoint(ptOdd)
-            ' L1 reads point L+2, so a containing segment past J-2, or none at all (0), leaves
-            ' the outline as is.
-            If L = 0 Or L > J - 2 Then
+            ' L2 reads point L-1 and L1 reads point L+2, so a containing segment of 1 or past
+            ' J-2, or none at all (0), leaves the outline as is.
+            If L <= 1 Or L > J - 2 Then
                 'Do Nothing;
             Else
                 LB = New sLine2D(.Points(L), .Points(L + 1))
@@ -407,7 +407,7 @@ Module mDetailingETABS
 
             'Check the Joint and IF the PLI is 1st, then add this on Other OL:
             With inOLs(inI)
-                J = inOLs(inJ).Points.Count()
+                J = inOLs(inI).Points.Count()
 
                 'Find Intersection Points:
                 Dim LP As sLine2D
@@ -418,7 +418,7 @@ Module mDetailingETABS
                 ' The joint point belongs to centre line inJ but is located on outline inI,
                 ' whose segment K gives the three edge lines.
                 K = inOLs(inI).GetLineIDContainingPoint(ptOdd)
-                If K = 0 Or K > J - 2 Then
+                If K <= 1 Or K > J - 2 Then
                     Return FR
                 End If
 
