@@ -343,7 +343,7 @@ Module mGeomModel
         Dim tVars() As String
         Dim tSplit() As Char
         tSplit = inSep.ToCharArray
-        inVal.Trim()
+        inVal = inVal.Trim()
         If inVal <> "" Then
             tVars = inVal.Split(tSplit)
             n = tVars.GetUpperBound(0)
