@@ -246,6 +246,7 @@ Public Structure sGMAreas
                 End If
             Next i1
         End If
+        gx.Dispose()
         SelectAtPoint2D = pr
     End Function
 	Public Sub ClearSelection()
@@ -598,7 +599,7 @@ Public Structure sGMPrism
     Dim Selected As Boolean
     Dim Tag As String
     ''' <summary>
-    ''' Face1, Face2 and CLine are deep-copied. The remaining fields, including Solids, come from
+    ''' Face1, Face2, CLine and Solids are deep-copied. The remaining fields come from
     ''' the assignment above as they stand.
     ''' </summary>
     Public Function Duplicate() As sGMPrism
@@ -606,6 +607,7 @@ Public Structure sGMPrism
         Duplicate.Face1 = Face1.Duplicate()
         Duplicate.Face2 = Face2.Duplicate()
         Duplicate.CLine = CLine.Duplicate()
+        Duplicate.Solids = Solids.Duplicate()
     End Function
     Public Sub Move(ByVal inDx As Double, ByVal inDy As Double, ByVal inDz As Double)
         CLine.Move(inDx, inDy, inDz)
@@ -656,6 +658,7 @@ Public Structure sGMPrism
         With inFile
             .WriteNodeStart("Prism", inTabs)
             WriteFaceToXML(Face1, "Face1", inFile, inTabs + 1)
+            WriteFaceToXML(Face2, "Face2", inFile, inTabs + 1)
             .WriteNodeStart("CLine", inTabs + 1)
             ' CLine endpoints are stored in model coordinates only.
             .WriteAttributeLine("Pt1", inTabs + 2, "X", CLine.Pt1.Model.X, "Y", CLine.Pt1.Model.Y, "Z", CLine.Pt1.Model.Z)
