@@ -1561,6 +1561,7 @@ Partial Module mMeshing
                 inQuads.TransformByMatrix(mVectors.GetMatrixForVectorToGlobalZ(pln.UnitNormal))
             End If
         End If
+        RemeshQuadsForPointsInPlane = inQuads
     End Function
 
 End Module
