@@ -542,8 +542,8 @@ Public Structure sSDBeamDesignPoints
         GetAvProfile = Nothing : GetAvProfile.Points = New sSDAstPoint(Cnt) {}
         For i As Integer = 1 To Cnt
             GetAvProfile.Points(i).Dist = Items(i).Dist
-            If Items(i).AstVT > inMinVal Then
-                GetAvProfile.Points(i).Req = Items(i).AstVT
+            If Items(i).AstV > inMinVal Then
+                GetAvProfile.Points(i).Req = Items(i).AstV
             Else
                 GetAvProfile.Points(i).Req = 0
             End If
