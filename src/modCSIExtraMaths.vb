@@ -224,6 +224,7 @@ Public Structure sCylinder
             'Transfer DataInto a TOTAL mesh
             ZPts = UBound(ReMeshArEach)
             ' UBound serves as the count because slot 0 is unused.
+            If (CurrOff + ZPts > UBound(tmpTotArea.Areas)) Then ReDim Preserve tmpTotArea.Areas(CurrOff + ZPts)
             For i = 1 To ZPts
                 CurrOff += 1
                 tmpTotArea(CurrOff) = ReMeshArEach(i)
@@ -237,7 +238,7 @@ Public Structure sCylinder
         For AreaLp = 1 To Na
             With tmpTotArea(AreaLp)
                 ' Areas outside the axis length keep their "Out" tag and are not measured.
-                If (.Tag = "Out") Then Continue For
+                If (.Tag = "Out" OrElse .Tag = "Delete") Then Continue For
             End With
             With tmpTotArea(AreaLp)
                 ZPts = .Points.Count
@@ -282,6 +283,7 @@ Public Structure sCylinder
         'On Return, the areas tagged "In" lie inside the cylinder,
         'the areas tagged "Out" lie outside.
         Dim i As Integer
+        Dim k As Integer
         Dim ptCount As Integer
         Dim InsideVertexCount As Integer
         Dim Radius1 As Double
@@ -404,20 +406,22 @@ Public Structure sCylinder
                 Case 3
                     ReDim Preserve OutArrOut(i).Points.Points(ptCount)
                     OutArrOut(i).Points(ptCount) = OutArrOut(i).Points(3)
-                ' Points 1 to 4 stay in this area. A second area is built as triangle 1-4-5, with
-                ' point 5 repeated, and keeps the same tag.
+                ' Points 1 to 4 stay in this area. Further areas are built as triangles 1-4-5,
+                ' 1-5-6 and so on, each with its last point repeated, and keep the same tag.
                 Case Is > 4
                     OutPoints = OutArrOut(i).Points.Points
                     ReDim Preserve OutArrOut(i).Points.Points(ptCount)
 
-                    TotOutAreas += 1
-                    ReDim Preserve OutArrOut(TotOutAreas)
-                    ReDim OutArrOut(TotOutAreas).Points.Points(ptCount)
-                    OutArrOut(TotOutAreas).Points(1) = OutPoints(1)
-                    OutArrOut(TotOutAreas).Points(2) = OutPoints(4)
-                    OutArrOut(TotOutAreas).Points(3) = OutPoints(5)
-                    OutArrOut(TotOutAreas).Points(4) = OutPoints(5)
-                    OutArrOut(TotOutAreas).Tag = OutArrOut(i).Tag
+                    For k = 4 To OutsideVertexCount - 1
+                        TotOutAreas += 1
+                        ReDim Preserve OutArrOut(TotOutAreas)
+                        ReDim OutArrOut(TotOutAreas).Points.Points(ptCount)
+                        OutArrOut(TotOutAreas).Points(1) = OutPoints(1)
+                        OutArrOut(TotOutAreas).Points(2) = OutPoints(k)
+                        OutArrOut(TotOutAreas).Points(3) = OutPoints(k + 1)
+                        OutArrOut(TotOutAreas).Points(4) = OutPoints(k + 1)
+                        OutArrOut(TotOutAreas).Tag = OutArrOut(i).Tag
+                    Next
             End Select
         Next
         '
