@@ -117,6 +117,23 @@ Module modGeneral
                 Next 'indx
 
                 ReDim Preserve outAr(iCur)
+            Else
+                outAr(1) = inAr(1)
+                iCur = 1
+
+                For indx = 2 To max
+                    ' Unsorted input: each value is compared with every value kept so far.
+                    Dim isDup As Boolean = False
+                    For jndx = 1 To iCur
+                        If cApp.IsEqual(outAr(jndx), inAr(indx), cApp.Tol.PointMerge) Then isDup = True
+                    Next 'jndx
+                    If Not isDup Then
+                        iCur = iCur + 1
+                        outAr(iCur) = inAr(indx)
+                    End If
+                Next 'indx
+
+                ReDim Preserve outAr(iCur)
             End If
         End If
 
