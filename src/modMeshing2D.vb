@@ -1454,7 +1454,7 @@ Module modMeshing2D
             For i = 1 To UBound(cPoints)
                 If cPoints(i) <> inLineId Then
                     'Get maximum angle between tangents:
-                    nextLine = cPoints(i)
+                    If nextLine = 0 Then maxAngleB = Double.MinValue
                     index1 = inLins(cPoints(i)).Pt1.Tag
                     index2 = inLins(cPoints(i)).Pt2.Tag
                     If index1 = connectToLine Then
@@ -2031,20 +2031,21 @@ Module modMeshing2D
                     Tag = "both"
                 End If
             Else
-                If Math.Abs(xIntercept - x1) > cApp.Tol.PointMerge And Math.Abs(xIntercept - x2) > cApp.Tol.PointMerge Then
+                If (y1 < height And height < y2) Or (y2 < height And height < y1) Then
                     Tag = "both"
-                End If
-                If y1 > y2 And Math.Abs(x1 - xIntercept) <= cApp.Tol.PointMerge Then
-                    Tag = "up"
-                End If
-                If y2 > y1 And Math.Abs(x2 - xIntercept) <= cApp.Tol.PointMerge Then
-                    Tag = "up"
-                End If
-                If y1 < y2 And Math.Abs(x1 - xIntercept) <= cApp.Tol.PointMerge Then
-                    Tag = "down"
-                End If
-                If y2 < y1 And Math.Abs(x2 - xIntercept) <= cApp.Tol.PointMerge Then
-                    Tag = "down"
+                Else
+                    If y1 > y2 And Math.Abs(x1 - xIntercept) <= cApp.Tol.PointMerge Then
+                        Tag = "up"
+                    End If
+                    If y2 > y1 And Math.Abs(x2 - xIntercept) <= cApp.Tol.PointMerge Then
+                        Tag = "up"
+                    End If
+                    If y1 < y2 And Math.Abs(x1 - xIntercept) <= cApp.Tol.PointMerge Then
+                        Tag = "down"
+                    End If
+                    If y2 < y1 And Math.Abs(x2 - xIntercept) <= cApp.Tol.PointMerge Then
+                        Tag = "down"
+                    End If
                 End If
             End If
             XInterceptAtHeight = True
