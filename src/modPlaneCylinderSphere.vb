@@ -160,8 +160,8 @@ Module modPlaneCylinderSphere
         ' Negative: the line misses the circle.
         If T1 < 0 Then Return LineLineChecks.OutofSegment
         '
-        Lambda1 = -Vector2.Dot(d, f) + Math.Sqrt(T1)
-        Lambda2 = -Vector2.Dot(d, f) - Math.Sqrt(T1)
+        Lambda1 = (-Vector2.Dot(d, f) + Math.Sqrt(T1)) / d.LengthSq
+        Lambda2 = (-Vector2.Dot(d, f) - Math.Sqrt(T1)) / d.LengthSq
         '
         ReDim outPt(Lp)
         If ((Lambda1 > 0) And (Lambda1 < 1)) Then
