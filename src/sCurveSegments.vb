@@ -126,7 +126,7 @@ Partial Public Structure sCurveSegment
             ' because the quotient is then infinite or NaN. Example: DivLength 10 and InMinLength
             ' 3 give 3.33, then 3, and the check below raises it to 4.
             TotalDiv = CInt(DivLength / InMinLength)
-            If Math.Abs(TotalDiv * DivLength - InMinLength) > 1.0E-12 Then
+            If DivLength - TotalDiv * InMinLength > 1.0E-12 Then
                 TotalDiv = TotalDiv + 1
             End If
 
@@ -166,7 +166,7 @@ Partial Public Structure sCurveSegment
                 OutY(J + I) = BSY(I)
             Next I
             J = J + TotalDiv - 1
-            OutTotalPoints = J - 1
+            OutTotalPoints = J
             Return True
         End If
 
@@ -182,15 +182,15 @@ Partial Public Structure sCurveSegment
                     Y3 = InY(1)
                     XX0 = InX(1)
                     Y0 = InY(1)
-                Case K = InTotalPoints - 1 'handles last point
+                Case InTotalPoints - 1 'handles last point
                     XX1 = InX(K - 1)
                     Y1 = InY(K - 1)
-                    XX2 = InX(K - 2)
-                    Y2 = InY(K - 2)
-                    XX3 = InX(K)
-                    Y3 = InY(K)
-                    XX0 = InX(K)
-                    Y0 = InY(K)
+                    XX2 = InX(K)
+                    Y2 = InY(K)
+                    XX3 = InX(K + 1)
+                    Y3 = InY(K + 1)
+                    XX0 = InX(K + 1)
+                    Y0 = InY(K + 1)
                 Case K = InTotalPoints - 2
                     If InTotalPoints - 1 > 2 Then
                         XX1 = InX(K - 3)
@@ -234,7 +234,7 @@ Partial Public Structure sCurveSegment
 
             'How many divisions will be needed?
             TotalDiv = CInt(DivLength / InMinLength)
-            If Math.Abs(TotalDiv * DivLength - InMinLength) > 1.0E-12 Then
+            If DivLength - TotalDiv * InMinLength > 1.0E-12 Then
                 TotalDiv = TotalDiv + 1
             End If
 
@@ -779,6 +779,7 @@ Public Structure sCurveSegments
                     ' the end tag, the array stays at its grown capacity and Count reports that
                     ' capacity instead.
                     ReDim Preserve Items(CurveSegIndex)
+                    ReadFromXML = True
                     Exit Do
             End Select
         Loop
