@@ -756,6 +756,7 @@ Partial Public Structure sDetailRegionMat
 			.WriteNodeEnd(Me.XMLTag, inTabs)
 
 		End With
+		IsOk = True
 		WriteToXML = IsOk
 
 	End Function
