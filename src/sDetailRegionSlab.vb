@@ -374,8 +374,8 @@ Public Structure sDetailRegionSlab
 
         ' The profiles are 1-based, so an upper bound of 1 means a single point. At least two
         ' points in one profile are needed to lay out bars.
-        If (iTopPts > 1) Or (iBotPts > 1) Then
-            ' Both profiles must hold a point at index 1 here, even when only one of them passes
+        If ((iTopPts > 1) Or (iBotPts > 1)) And iTopPts > 0 And iBotPts > 0 Then
+            ' Both profiles hold a point at index 1 here, even when only one of them passes
             ' the count test. Both are shifted by the mean of their first distances. For example,
             ' bottom 10 and top 14 give dDx 12, so the first points move to -2 and 2.
             dDx = (Me.BotProf.Points(1).Dist + Me.TopProf.Points(1).Dist) / 2
@@ -1339,7 +1339,7 @@ Public Structure sDetailRegionSlab
                     ' A rib's first point must lie within the outline's Y range widened by 12 on
                     ' each side.
                     If Line.Pt1.Y >= B.MinY - didiff And Line.Pt1.Y <= B.MaxY + didiff Then
-                        If Line.Pt1.X <= B.MaxX Or Line.Pt2.X >= B.MinX Then
+                        If Line.Pt1.X <= B.MaxX And Line.Pt2.X >= B.MinX Then
 
                             If Me.TopProf.Points Is Nothing = False Then
                                 jCount = Me.TopProf.Points.GetUpperBound(0)
