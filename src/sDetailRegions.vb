@@ -69,8 +69,8 @@ Public Structure sDetailRegions
         Dim i As Integer = 0
         Dim tag As String
 
-        ' Room for 100 regions, grown by 10 when full; the end tag trims the array to the
-        ' regions read.
+        ' Room for 100 regions, grown by 10 when full; the array is trimmed to the
+        ' regions read when reading stops.
         ReDim Items(n)
 
         With inFile
@@ -93,6 +93,7 @@ Public Structure sDetailRegions
                     Exit Do
                 End If
             Loop
+            ReDim Preserve Items(i)
 
         End With 'inFile
     End Function 'ReadFromXML
