@@ -191,6 +191,7 @@ Public Structure sDetailTrapezoid
 
             Xcurt = 0
             XcurtMid = 0
+            ChangedSplit = False
             ' Required area at the peak plus 10%. For example, Req 500 gives 550.
             TWidth = AstProf.Peaks.Items(i).High.Req * 1.1
 
@@ -480,12 +481,14 @@ Public Structure sDetailTrapezoid
                         Dim LenDist As Double
                         ' Keeps the supplied area between 105% and 110% of TWidth. For example, 7
                         ' × 201 = 1407 against a target of 1500 gives max(8, 7.84) = 8 bars.
-                        ' Against 1000 it gives min(7, 5.47) = 5.
+                        ' Against 1000 it gives min(7, 5.47) = 5, but never fewer than the
+                        ' count the maximum spacing set.
                         LenDist = NoBars * cApp.RebarSet.Area(SplitBars(1))
                         If LenDist < TWidth * 1.05 Then
                             NoBars = Math.Max(NoBars + 1, NoBars * (TWidth * 1.05) / LenDist)
                         ElseIf LenDist > TWidth * 1.1 Then
                             NoBars = Math.Min(NoBars, NoBars * (TWidth * 1.1) / LenDist)
+                            If AstProf.Peaks.Items(i).RuleLimits.UseTypical = False Then NoBars = Math.Max(NoBars, Math.Ceiling(DBD * 2 / MinDistBetnBars))
                         End If
 
                         ' The name reads as IDName|Asp001|Ext001. Format "00#" pads the peak index
@@ -624,11 +627,12 @@ Public Structure sDetailTrapezoid
 
                     End Select
 
-                    Ext = New sRebarExtentStrip(nmTr, rbShape, NoBars, CLine, BarLen, BarLen, LimP1x, LimP2x, BarCalls.CallX, BarCalls.BarY, BarCalls.BarDy)
+                    Ext = New sRebarExtentStrip(nmTr, rbShape, N, CLine, BarLen, BarLen, LimP1x, LimP2x, BarCalls.CallX, BarCalls.BarY, BarCalls.BarDy)
 
                     Ext.FlipX = True
 
                     Ext.Bar1Perc = Math.Min(AstProf.Peaks.Items(i).RuleLimits.PercL, AstProf.Peaks.Items(i).RuleLimits.PercR)
+                    Ext.AstLimitCheck = AstLimit
 
                     j = 1
 
@@ -761,6 +765,9 @@ Public Structure sDetailTrapezoid
             LimP1x = AstProf.Peaks.Items(i).AtStart.Dist
             LimP2x = AstProf.Peaks.Items(i).AtEnd.Dist
             LapLen = AstProf.Peaks.Items(i).High.Dist
+            Xcurt = 0
+            XcurtMid = 0
+            ChangedSplit = False
 
             ' Even-numbered peaks lift the callout Y by 0.05 so neighbouring callouts do not sit
             ' on one line.
@@ -1009,7 +1016,6 @@ Public Structure sDetailTrapezoid
 
                             End Select
                         End If
-                        ' At the end edge, Case Else takes BarBend2R for bar 1.
                         If LimP2x >= CLBounds.MaxX - Me.CoverSide Then
                             Select Case Me.ContAtEnd
                                 Case Is = DetQuadEdgeTypes.QuadSame
@@ -1031,8 +1037,8 @@ Public Structure sDetailTrapezoid
 
                                 Case Else
                                     LimP2x = CLBounds.MaxX - Me.CoverSide - EndOffset
-                                    EEnd(1) = RuleLim.BarBend2R
-                                    If RuleLim.BarBend2R = RebarEndCodes.Bend90 Then
+                                    EEnd(1) = RuleLim.BarBend1R
+                                    If RuleLim.BarBend1R = RebarEndCodes.Bend90 Then
 
                                         If rlen + Me.CoverBot > Me.SlabTEnd Then
                                             EEnd(1) = RebarEndCodes.Bend180
@@ -1080,6 +1086,7 @@ Public Structure sDetailTrapezoid
                             NoBars = Math.Max(NoBars + 1, NoBars * (TWidth * 1.05) / LenDist)
                         ElseIf LenDist > TWidth * 1.1 Then
                             NoBars = Math.Min(NoBars, NoBars * (TWidth * 1.1) / LenDist)
+                            If AstProf.Peaks.Items(i).RuleLimits.UseTypical = False Then NoBars = Math.Max(NoBars, Math.Ceiling(BarLen * 2 / MinDistBetnBars))
                         End If
 
                         Dim nmTr As String = IDName & "|Asp" & Format(i, "00#") & "|Ext001"
@@ -1119,8 +1126,8 @@ Public Structure sDetailTrapezoid
 
                                         Case Else
                                             Xcurt = CLBounds.MinX + TRecPerc * Me.CoverSide + EndOffset
-                                            SStart(2) = RuleLim.BarBend1L
-                                            If RuleLim.BarBend1L = RebarEndCodes.Bend90 Then
+                                            SStart(2) = RuleLim.BarBend2L
+                                            If RuleLim.BarBend2L = RebarEndCodes.Bend90 Then
                                                 If rlen + Me.CoverBot > Me.SlabTStart Then
                                                     SStart(2) = RebarEndCodes.Bend180
                                                 End If
@@ -1129,7 +1136,7 @@ Public Structure sDetailTrapezoid
                                     End Select
 
                                 End If
-                                If XcurtMid >= Bounds.MaxX - Me.CoverSide Then
+                                If XcurtMid >= CLBounds.MaxX - Me.CoverSide Then
                                     Select Case Me.ContAtEnd
                                         Case Is = DetQuadEdgeTypes.QuadSame
                                             XcurtMid = CLBounds.MaxX + CurtOver
@@ -1193,7 +1200,7 @@ Public Structure sDetailTrapezoid
                     rbShape.PlaceCode = RebarPlacementCodes.None
                     Ext = New sRebarExtentStrip(nmTr, rbShape, 2, CLine, BarLen, BarLen, LimP1x, LimP2x, BarCalls.CallX, BarCalls.BarY, BarCalls.BarDy)
 
-                    Ext.FlipX = True
+                    Ext.FlipX = False
                     Ext.Bar1Perc = Math.Min(AstProf.Peaks.Items(i).RuleLimits.PercL, AstProf.Peaks.Items(i).RuleLimits.PercR)
                     ' Records why no bar choice was found.
                     Ext.AstLimitCheck = AstLimit
@@ -1517,7 +1524,7 @@ Public Structure sDetailTrapezoid
                 xtPr = AstProf.Peaks(i).BarExts(j)
                 Ext = xtPr
                 BarCLine = Ext.GetPlanCLine
-                POffsetX += BarCLine.Pt1.X
+                POffsetX = -inLine.Pt1.X + BarCLine.Pt1.X
                 BarCLine.Move(-inLine.Pt1.X, -inLine.Pt1.Y)
 
                 If cApp.IsEqual(TorgAngle, 0) = False Then BarCLine.Rotate(TorgAngle)
