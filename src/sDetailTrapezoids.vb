@@ -67,7 +67,7 @@ Public Structure sDetailTrapezoids
 
         'called when leader tag xmlDetailTrapezoids is encountered
         Dim i As Integer
-        ' The array grows in steps of 10 and is trimmed to the number read at the end tag.
+        ' The array grows in steps of 10 and is trimmed to the number read once reading stops.
         Dim lCount As Integer = 10
         i = 0
         ReDim Items(lCount)
@@ -87,6 +87,7 @@ Public Structure sDetailTrapezoids
                     Exit Do
             End Select
         Loop
+        ReDim Preserve Items(i)
     End Function
 
 End Structure
