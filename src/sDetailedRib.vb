@@ -416,6 +416,8 @@ Partial Public Structure sDetailedRib
                             'no rules then avoid null errors
                             xRuleLimits.BarBend1L = xEndCode
                             xRuleLimits.BarBend2L = xEndCode
+                            xRuleLimits.BarBend1R = xEndCode
+                            xRuleLimits.BarBend2R = xEndCode
                         End If
 
                         ' The second bar's ends are kept within the main bar's span.
@@ -830,6 +832,8 @@ Partial Public Structure sDetailedRib
                         'no rules then avoid null errors
                         xRuleLimits.BarBend1L = xEndCode
                         xRuleLimits.BarBend2L = xEndCode
+                        xRuleLimits.BarBend1R = xEndCode
+                        xRuleLimits.BarBend2R = xEndCode
                     End If
 
                     ' The lap allowance is added to both bars after the rule logic. The second bar
@@ -856,7 +860,7 @@ Partial Public Structure sDetailedRib
                             End If
                             If xX2 >= xClineL - CoverSide Then
                                 xX2 = xClineL - CoverSide - 2 * xBarDia
-                                xBendCodesLR(1, 1) = xRuleLimits.BarBend2R
+                                xBendCodesLR(1, 1) = xRuleLimits.BarBend1R
                             End If
                             'First do the long bar check for merge or no merge
                             If System.Math.Abs(xX1 - xX1Temp) <= xMinOvTol Then
@@ -1362,6 +1366,10 @@ Partial Public Structure sDetailedRib
         'now generate lines for each string and apply distinguishing number
         For xI = 1 To 25
             If xStrList(xI) <> "" Then
+                xMinX = 10000
+                xMaxX = -10000
+                xMinY = 10000
+                xTxt = ""
                 'now generate the call strings
                 xPts1 = xStrList(xI).Split(xSepChar)
                 xNo = xPts1.GetUpperBound(0)
@@ -1443,6 +1451,7 @@ Partial Public Structure sDetailedRib
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim xText As String
         Dim xEndTag As String
+        Dim xProfNo As Int32
         'to read the astprofs
 
         Do Until inFile.EOF
@@ -1452,7 +1461,12 @@ Partial Public Structure sDetailedRib
                 Case "IDName"
                     Me.IDName = inFile.ValString
                 Case "SDAstProfile"
-                    Me.TopAstProf.ReadFromXML(inFile, inFile.TagTextEnd)
+                    xProfNo += 1
+                    If xProfNo = 1 Then
+                        Me.TopAstProf.ReadFromXML(inFile, inFile.TagTextEnd)
+                    Else
+                        Me.BotAstProf.ReadFromXML(inFile, inFile.TagTextEnd)
+                    End If
                 Case inEndTag
                     Exit Do
                 Case "/" & Me.XMLTag
