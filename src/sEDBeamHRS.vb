@@ -51,8 +51,8 @@ Public Structure sEDBeamHRS : Implements IComparable
     tReturn.MaxY = tZee + Me.XSection.Depth2
     tReturn.MinY = tZee - Me.XSection.Depth
     tMaxVert = -Me.XSection.BotB / 2
-    ' This keeps the smaller half width. BotB 8 and TopB 10 give Near -4 and Far 4.
-    tMaxVert = System.Math.Max((tMaxVert), (-Me.XSection.TopB / 2)) ' biggie
+    ' This keeps the larger half width. BotB 8 and TopB 10 give Near -5 and Far 5.
+    tMaxVert = System.Math.Min((tMaxVert), (-Me.XSection.TopB / 2)) ' biggie
     tMinVert = -tMaxVert
     tReturn.Far = tMinVert
     tReturn.Near = tMaxVert
