@@ -92,7 +92,6 @@ Public Structure sEDBeamsHRS
     For i = 1 To tLen
       If Not isJoined(i) Then
         tCnt += 1
-        tReturn(tCnt) = Me.Items(i)
         isJoined(i) = True
         tReturn.Items(tCnt).IsMaster = True
         Me.Items(i).IsMaster = True
@@ -102,6 +101,7 @@ Public Structure sEDBeamsHRS
         ' followed by 3.
         Me.Items(i).Caption = tPrefix & tCnt.ToString
         Me.Items(i).SimilarList = Me.Items(i).IDName
+        tReturn(tCnt) = Me.Items(i)
         ' Every index before i is already joined by now, so only later beams can join this
         ' group.
         For j = 1 To tLen
