@@ -269,7 +269,7 @@ Public Structure sEDColumnRC
         dotCallList(2) = result(4).Location
         dotCallList.Points(1).Dia = result(3).Dia
         dotCallList.Points(2).Dia = result(4).Dia
-        twoDotCallLine1 = "2-" & cBarList(1)
+        twoDotCallLine1 = "2-" & cBarList(3)
         calloutLine.MakeTwoDotCall(twoDotCallLine1, dotCallList(1), dotCallList(2), 0.0, y)    ' Above the column
         lineDotCall1 = New sLineDotCall(calloutLine, dotCallList)
         myPointCalls.Add(lineDotCall1)
