@@ -140,10 +140,10 @@ Public Structure sEDColumnStackHRS : Implements IComparable
       tReturn(tCnt).X1 = Math.Min(Me.Columns.Item(1).CLine.Pt1.Z, Me.Columns.Item(1).CLine.Pt2.Z)
       tReturn(tCnt).X2 = Math.Max(Me.Columns.Item(1).CLine.Pt1.Z, Me.Columns.Item(1).CLine.Pt2.Z)
       j = 2
-      Do While j < tLen
+      Do While j <= tLen
         For i = j To tLen
           If Me.Columns.Item(i).XSection.IDName = tReturn(tCnt).XS.IDName Then
-            tReturn(tCnt).X1 = Math.Min(Me.Columns.Item(i).CLine.Pt1.Z, Me.Columns.Item(i).CLine.Pt2.Z)
+            tReturn(tCnt).X1 = Math.Min(tReturn(tCnt).X1, Math.Min(Me.Columns.Item(i).CLine.Pt1.Z, Me.Columns.Item(i).CLine.Pt2.Z))
             tReturn(tCnt).X2 = Math.Max(Me.Columns.Item(i).CLine.Pt1.Z, Me.Columns.Item(i).CLine.Pt2.Z)
           Else
             ' A new section opens a new range, and the scan resumes after this column.
@@ -196,7 +196,7 @@ Public Structure sEDColumnStackHRS : Implements IComparable
           If Not isJoined(j) Then
             If cApp.CompareObjectsMatch(Me.Columns.Item(i), Me.Columns.Item(j), False) Then
               tReturn.Items(tCnt).SimilarList &= "," & Me.Columns.Item(j).IDName
-              tReturn.Items(tCnt).MasterID = tReturn.Items(i).MasterID
+              tReturn.Items(tCnt).MasterID = i.ToString
               isJoined(j) = True
             End If
           End If
@@ -237,7 +237,7 @@ Public Structure sEDColumnStackHRS : Implements IComparable
       tTol = cApp.Tol.PointMerge
       If cApp.IsEqual(Me.CLine.Length, tFromObj.CLine.Length) Then
         '--- check the xsection
-        tBool = False
+        tBool = (tFromObj.Columns.Count <> Me.Columns.Count)
         If tFromObj.Columns.Count = Me.Columns.Count Then
           For i As Integer = 1 To Me.Columns.Count
             If Not cApp.CompareObjectsMatch(Me.Columns.Item(i), tFromObj.Columns.Item(i), False) Then
