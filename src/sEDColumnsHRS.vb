@@ -127,6 +127,7 @@ Public Structure sEDColumnsHRS
           Items(tInitCnt).ReadFromXML(inFile, inFile.TagTextEnd)
         Case inEndTag
           ReDim Preserve Items(tInitCnt)
+          ReadFromXML = True
           Exit Do
         Case Else
           '--- ignore all other data that does not belong in this structure
