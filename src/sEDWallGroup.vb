@@ -59,7 +59,7 @@ Public Structure sEDWallGroup
                     l = -1
                 End If
                 ReDim tIDsSimi(k - l)
-                s = 0 - l
+                s = -1 - l
                 For j = 0 To k
                     ' Empty entries, from ",," or a trailing comma, and this group's own ID
                     ' are dropped. Option Compare Text makes the ID test ignore case, but
@@ -88,9 +88,9 @@ Public Structure sEDWallGroup
         Dim wp As sEDWallPanel
 
         jc = inCols.Count
-        ' Columns is rebuilt from scratch: it is sized to the candidate count, then trimmed to
-        ' the matches.
-        ReDim Columns.Items(jc)
+        ' Columns is rebuilt from scratch: it is sized for every candidate and panel pair, then
+        ' trimmed to the matches.
+        ReDim Columns.Items(jc * Panels.Count)
         jj = 0
         For ic = 1 To jc
             c = inCols(ic)
@@ -161,6 +161,9 @@ Public Structure sEDWallGroup
             Else
                 collines.AssignDispTag(RCDetViewItems.WallOL.ToString)
                 GeneratePlanView.Lines.Add(collines)
+                pls = outlines.GetPolylinePaths(False, False, False)
+                pls.AssignDispTag(RCDetViewItems.WallOL.ToString)
+                GeneratePlanView.Plines.Add(pls)
             End If
         Else
             pls = outlines.GetPolylinePaths(False, False, False)
@@ -443,7 +446,7 @@ Public Structure sEDWallGroup
         lid = tol.GetLineIDContainingPoint(mpt)
         ' A value of 0 means mpt lies on no outline segment. A lid above n-2 would leave no
         ' lid+2 vertex for ls2.
-        If lid = 0 Or lid > n - 2 Then
+        If lid < 2 Or lid > n - 2 Then
             Exit Function
         End If
         ns = New sLine2D(tol.Points(lid), tol.Points(lid + 1))
@@ -588,12 +591,12 @@ Public Structure sEDWallGroup
         n = jol.Points.Count
 
         tol = inOLs(inI)
-        lc = jol.Points.Count
+        lc = tol.Points.Count
 
         pl = inPls(inJ)
         mpt = pl.Points(inK)
         lidm = tol.GetLineIDContainingPoint(mpt)
-        If lidm = 0 Or lidm > lc - 2 Then
+        If lidm < 2 Or lidm > lc - 2 Then
             Exit Function
         End If
         ns = New sLine2D(tol.Points(lidm), tol.Points(lidm + 1))
