@@ -50,6 +50,7 @@ Public Structure sEDWallPiers
 
             Case inEndTag
                 ReDim Preserve Items(AllocRecs)
+                ReadFromXML = True
                 Exit While
 
             End Select
