@@ -53,6 +53,7 @@ Public Structure sEDWallSpands
 
             Case inEndTag
                 ReDim Preserve Items(AllocRecs)
+                ReadFromXML = True
                 Exit While
 
             End Select
