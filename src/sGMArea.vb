@@ -62,6 +62,7 @@ Public Structure sGMArea
         For ICount = 1 To n
             Points.Points(ICount).TransformByMatrix(inMat)
         Next ICount
+        TransformByMatrix = True
     End Function
     Public Sub Scale(ByVal inDX As Double, ByVal inDy As Double, ByVal inDz As Double)
         Dim ICount As Integer
@@ -258,8 +259,8 @@ Public Structure sGMArea
                 ptt(i - 1) = Points(i).Device
             Next i
             If Not DrawInvisible Then
-                If DrawProps.Filled Then inPaper.FillPolygon(BR, ptt)
-                If DrawProps.Outlined Then inPaper.DrawPolygon(p, ptt)
+                If DrawProps.Filled AndAlso BR IsNot Nothing Then inPaper.FillPolygon(BR, ptt)
+                If DrawProps.Outlined AndAlso p IsNot Nothing Then inPaper.DrawPolygon(p, ptt)
             End If
         End If
     End Function
@@ -412,7 +413,7 @@ p60:
         Dim Pts As sGMPoints = IntersectionPointsOnXZPlane()
         ' After sorting by X, consecutive points are paired into segments. For example, crossings
         ' at x = 1, 4, 6 and 9 give the segments 1–4 and 6–9.
-        Dim N As Integer = CInt(Pts.Count / 2)
+        Dim N As Integer = Pts.Count \ 2
         IntersectionLinesOnXZPlane = New sGMLines(N)
         Dim n1 As Integer
         Dim n2 As Integer
@@ -439,8 +440,9 @@ p60:
         Dim y0 As Double = 0
         'get the points on model
         nPointz = Points.Count
-        ' This appends a closing point to the area's own array, so the area keeps one extra point
-        ' after the call.
+        Dim OrigPts() As sGMPoint = Points.Points
+        ' This appends a closing point to the area's own array for the loop. The original array
+        ' is put back before returning.
         If Points.Points(1).DistanceFromPoint(Points.Points(nPointz)) > cApp.Tol.PointMerge Then
             'first and last point are different so add a dup point
             nPointz = nPointz + 1
@@ -476,6 +478,7 @@ p60:
         Next ICount
         'remove duplicate points
         outIntPts.RemoveDuplicates(cApp.Tol.PointMerge)
+        Points.Points = OrigPts
         Return outIntPts
     End Function
     Public Function ClipByPlane(ByVal inPlane As sPlane, ByVal outAreas As sGMAreas, Optional ByVal inGetUpper As Boolean = True) As Boolean
