@@ -219,8 +219,8 @@ Partial Public Structure sGMCLPath
     End Sub
 
     ''' <summary>
-    ''' This path must already have an array. The first point of inPath is skipped so the joint is
-    ''' not listed twice, which relies on inPath starting where this path ends. For example, 4
+    ''' This path must already have an array. Unless this path is empty, the first point of inPath is
+    ''' skipped so the joint is not listed twice, which relies on inPath starting where this path ends. For example, 4
     ''' points plus a 3-point path give 6 points.
     ''' </summary>
     Public Sub AddPath(ByVal inPath As sGMCLPath)
@@ -229,9 +229,11 @@ Partial Public Structure sGMCLPath
         Dim I As Integer
         N0 = UBound(CLPoints)
         Np = UBound(inPath.CLPoints)
-        ReDim Preserve CLPoints(N0 + Np - 1)
-        For I = 1 To Np - 1
-            CLPoints(N0 + I) = inPath.CLPoints(I + 1)
+        If Np = 0 Then Exit Sub
+        Dim S As Integer = If(N0 = 0, 0, 1)
+        ReDim Preserve CLPoints(N0 + Np - S)
+        For I = 1 To Np - S
+            CLPoints(N0 + I) = inPath.CLPoints(I + S)
         Next I
     End Sub
 End Structure
