@@ -25,10 +25,11 @@ Public Structure sGMCallOut
         Return Temp
     End Function
     ''' <summary>
-    ''' MarkPt always moves. Points moves only when MovePoints is set.
+    ''' MarkPt and the text anchor always move. Points moves only when MovePoints is set.
     ''' </summary>
     Public Sub Move(ByVal inDX As Double, ByVal inDy As Double, ByVal inDz As Double)
         MarkPt.Move(inDX, inDy, inDz)
+        TextPt.Point.Move(inDX, inDy, inDz)
         If MovePoints Then Points.Move(inDX, inDy, inDz) 'MovePoints ADDED 7/3/07
     End Sub
     ''' <summary>
