@@ -38,7 +38,7 @@ Public Structure sGMCallOuts
             If Index > 0 And Index <= Count() Then
                 Callouts(Index) = Value
             ElseIf Index >= 0 Then
-                ReDim Preserve Callouts(Index)
+                If Callouts Is Nothing OrElse Index > Count() Then ReDim Preserve Callouts(Index)
                 Callouts(Index) = Value
             End If
         End Set
