@@ -297,6 +297,7 @@ Public Structure sGMLines
         Dim NewlinesCount As Int32
         Dim NewLines() As sGMLine
 
+        If Lines Is Nothing Then Exit Sub
         HighCount = Lines.GetUpperBound(0)
 
         NewlinesCount = 0
@@ -366,6 +367,8 @@ Public Structure sGMLines
         Dim Points() As sGMPoint
         Dim tol As Double
 
+        If Lines Is Nothing Then Exit Function
+
         If inFixDirection Then
             ' Sets every line's direction before any points are matched, so Pt1 and Pt2 follow
             ' inIsCw.
@@ -374,6 +377,7 @@ Public Structure sGMLines
             Next i
         End If
 
+        ReDim NewLines(OutCount)
         Do
             Loop1 += 1
 
@@ -589,9 +593,9 @@ Public Structure sGMLines
         RemoveSmallLines(cApp.Tol.PointMerge)
 
         LineCount = Me.Count()
-        ' Sized at three divide points per line for each line i, allowing one crossing and two
-        ' touching endpoints. NewLines allows twelve pieces per divide point slot.
-        OutPointsCount = LineCount * 3
+        ' Sized at four divide points per line for each line i, allowing two overlap points and
+        ' two touching endpoints. NewLines allows twelve pieces per divide point slot.
+        OutPointsCount = LineCount * 4
         ReDim PointDivides(OutPointsCount)
         ReDim NewLines(OutPointsCount * 12)
 
