@@ -110,7 +110,7 @@ Public Structure sGMPline
         Dim SegLen As Double
         ' Segment length is measured in plan only, so a sloped segment counts by its horizontal
         ' run.
-        For ii = inN1Flat + 1 To N - inN2Flat
+        For ii = inN1Flat + 1 To N - inN2Flat - 1
             SegLen = Math.Sqrt((Points.Points(ii + 1).X - Points.Points(ii).X) ^ 2 + _
               (Points.Points(ii + 1).Y - Points.Points(ii).Y) ^ 2)
             TotLen += SegLen
@@ -124,15 +124,15 @@ Public Structure sGMPline
             TotOff = (inTotDz) / TotLen
             Dim CumLen As Double
             CumLen = 0
-            For ii = inN1Flat + 1 To N - inN2Flat
+            For ii = inN1Flat + 1 To N - inN2Flat - 1
+                Points.Points(ii).Model.Z = (CumLen) * TotOff
                 SegLen = Math.Sqrt((Points.Points(ii + 1).X - Points.Points(ii).X) ^ 2 + _
                           (Points.Points(ii + 1).Y - Points.Points(ii).Y) ^ 2)
                 CumLen = CumLen + SegLen
-                Points.Points(ii).Model.Z = (CumLen) * TotOff
             Next
             'give remaining part of the line correct ZPS value
             For ii = N - inN2Flat To N
-                ' This loop starts at N - inN2Flat, so that point's ramp value is overwritten with
+                ' This loop starts at N - inN2Flat, so that point, the end of the ramp, takes
                 ' the full offset.
                 Points.Points(ii).Model.Z = inTotDz
             Next
