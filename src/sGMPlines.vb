@@ -234,6 +234,7 @@ Public Structure sGMPlines
                     End If
                 End If
             Next
+            GPpath.Dispose()
         End If
         Return OutSel
     End Function
@@ -256,7 +257,7 @@ Public Structure sGMPlines
     Public Function WriteToXML(ByVal inFileNo As Integer, _
                                 ByVal inIndent As String) As Boolean
         Dim newindent As String = inIndent & ControlChars.Tab
-        Dim numAreas As Integer = UBound(Plines)
+        Dim numAreas As Integer = Count()
         PrintLine(inFileNo, inIndent & "<Areas>")
         PrintLine(inFileNo, inIndent & ControlChars.Tab & "<AreaCount>" & numAreas & "</AreaCount>")
         For i As Integer = 1 To numAreas
