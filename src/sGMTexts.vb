@@ -23,6 +23,9 @@ Public Structure sGMText
         Angle = inLine.GetAngleAboutZ()
         Point = inLine.GetMidPoint()
         VAlign = inVAlign
+        Text = inText
+        DispTag = inDispTag
+        Alive = True
     End Sub
     ''' <summary>
     ''' Returns a member-wise copy of this structure.
