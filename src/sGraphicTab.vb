@@ -776,12 +776,12 @@ Public Structure sLineDotCalls
         iInvalid = 0
         iCnt = Me.Count
         '
-        'Pass 1, assume all are valid
+        'Pass 1, count the calls already deleted
         '
         For I = 1 To iCnt
-            ' Resetting Alive first means calls killed earlier are judged again, and the first of
-            ' each matching group is always kept.
-            Me.Items(I).Alive = True
+            ' Calls deleted earlier stay deleted and are counted with the ones to drop; the first
+            ' live call of each matching group is always kept.
+            If Not Me.Items(I).Alive Then iInvalid = iInvalid + 1
         Next I
         '
         'Loop and test and set any duplicates to invalid
@@ -794,7 +794,7 @@ Public Structure sLineDotCalls
                     ' note that the use of only Partly Match here causes the loss of duplicate 
                     ' calls that are at nearly the same location
 
-                    If cApp.CompareObjectsMatch(Me.Items(I), Me.Items(ii), False) Then
+                    If Me.Items(ii).Alive AndAlso cApp.CompareObjectsMatch(Me.Items(I), Me.Items(ii), False) Then
                         '
                         ' set the duplicate as invalid
                         '
@@ -981,7 +981,7 @@ Public Structure sLineDotCalls
         '
         '
         For I = 1 To Me.Count
-            Call Me.Items(I).WriteToGraphicFile(inGRF)
+            If Me.Items(I).Alive Then Call Me.Items(I).WriteToGraphicFile(inGRF)
         Next I
         '
 
