@@ -72,7 +72,7 @@ Partial Public Structure sGridSystem2D
                 GetPlanGridLinesInBounds.Add(myGLs(lCount))
             End If
         Next lCount
-        If GetPlanGridLinesInBounds.Count = 1 Then ReDim GetPlanGridLinesInBounds.GridLines(0)
+        If GetPlanGridLinesInBounds.Count = 0 Then ReDim GetPlanGridLinesInBounds.GridLines(0)
 
     End Function
 
