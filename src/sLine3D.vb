@@ -75,7 +75,7 @@ Public Structure sLines3D
             If (Index > 0 And Index <= Count()) Then
                 Lines(Index) = Value
             ElseIf Index >= 0 Then
-                ReDim Preserve Lines(Index)
+                If Lines Is Nothing OrElse Index > Count() Then ReDim Preserve Lines(Index)
                 Lines(Index) = Value
             End If
         End Set
