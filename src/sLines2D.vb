@@ -58,6 +58,7 @@ Partial Public Structure sLines2D
 				Lines(Index) = Value
 			ElseIf Index >= 0 Then
 				ReDim Preserve Lines(Index)
+				Lines(Index) = Value
 			End If
 		End Set
 	End Property
@@ -241,7 +242,26 @@ Partial Public Structure sLines2D
                 Next
         End Select
         aTot = aOrds.GetUpperBound(0)
-        Array.Sort(aOrds, 1, aTot)
+        If isSort Then
+            Array.Sort(aOrds, 1, aTot)
+        End If
+        Dim aCount As Integer = 0
+        Dim isDup As Boolean
+        For I = 1 To aTot
+            aOrd = aOrds(I)
+            isDup = False
+            For J = 1 To aCount
+                If Math.Abs(aOrds(J) - aOrd) <= inTol Then
+                    isDup = True
+                    Exit For
+                End If
+            Next
+            If Not isDup Then
+                aCount = aCount + 1
+                aOrds(aCount) = aOrd
+            End If
+        Next
+        ReDim Preserve aOrds(aCount)
         Return aOrds
     End Function
     ''' <summary>Returns a unique array of sPoint2D of all endpoints</summary>
@@ -475,7 +495,7 @@ Partial Public Structure sLines2D
             If aAllLinesList.GetUpperBound(0) < 200 Then
                 For I = 1 To UBound(aAllLinesList)
                     If aAllLinesList(I) <> inLineId Then
-                        aMaxInd = aAllLinesList(I)
+                        If aMaxInd = 0 Then aMaxInd = aAllLinesList(I)
                         aLnSt = CShort(inLins(aAllLinesList(I)).Pt1.Tag)
                         aLnEn = CShort(inLins(aAllLinesList(I)).Pt2.Tag)
                         ' Each candidate is oriented to leave the new point, so its angle can be
@@ -592,7 +612,7 @@ Partial Public Structure sLines2D
         ' This collection always ends up holding the kept lines. Their endpoint tags index into
         ' the returned points array.
         Lines = aLines.Duplicate.Lines
-        For I = 1 To UBound(Lines)
+        For I = 1 To Count()
             Lines(I).Pt1.Tag = Lines(I).Pt1.Tag
         Next
         ' Returned points are 1-based. Each Tag lists the indices of the kept lines touching that
@@ -1106,9 +1126,9 @@ ExitFunction:
         Dim aTotLines As Integer = Me.Count
         Dim aLnCount As Integer
         Dim aDone(aTotLines) As Boolean
-        ' Output is pre-sized to offsets times lines and trimmed at the end to the pieces actually
-        ' produced.
-        Dim aRes As New sLines2D(aTotY * aTotLines)
+        ' Output is pre-sized to one more than the offsets, times lines, and trimmed at the end to
+        ' the pieces actually produced.
+        Dim aRes As New sLines2D((aTotY + 1) * aTotLines)
         Dim aLn1 As New sLine2D
         Dim aLn2 As New sLine2D
         Dim aLn As New sLine2D
