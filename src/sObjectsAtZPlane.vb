@@ -269,8 +269,9 @@ Public Structure sObjectsAtZPlanes
         Set(ByVal Value As sObjectsAtZPlane)
             If Index > 0 And Index <= Count() Then
                 Items(Index) = Value
-            ElseIf Index >= 0 Then
+            ElseIf Index > Count() Then
                 ReDim Preserve Items(Index)
+                Items(Index) = Value
             End If
         End Set
     End Property
