@@ -210,7 +210,7 @@ Public Structure sPoint2D
                     DrawProperties = New sDrawProperties(inFile.AttributesString(","))         ' string of chars for line type scale size color thickness 
                 Case Is = inEndTag
                     Exit While
-                ' WriteToXML always closes the node with Point2DFull, even when XMLTag names a
+                ' Older files may close the node with Point2DFull even when XMLTag names a
                 ' different start tag, so reading also stops here when inEndTag is that custom
                 ' tag.
                 Case Is = "/Point2DFull"
@@ -235,7 +235,7 @@ Public Structure sPoint2D
             .WriteValueLine("Dia", DblToStr(Dia), inTabs + 1)
             If DispTag <> "" Then .WriteValueLine("DispTag", DispTag, inTabs + 1)
             If Tag <> "" Then .WriteValueLine("Tag", Tag, inTabs + 1)
-            .WriteNodeEnd("Point2DFull", inTabs)
+            .WriteNodeEnd(XMLTag, inTabs)
         End With
     End Function
     Public Function WriteAttributesToXML(ByRef inFile As SelteVo.cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
