@@ -225,7 +225,7 @@ Public Structure sPolygons2D
         aCount = Count()
 
         For M As Integer = 1 To aCount 'Even Polygons
-            Pts = Polygons(M).Points.GetUniqueOrdinates(cApp.Tol.PointMerge, "Y", True)
+            Pts = Polygons(M).Points.GetUniqueOrdinates(cApp.Tol.PointMerge, inOrdinate, isSort)
             aPts = AddArrays(aPts, Pts)
         Next M
 
@@ -708,6 +708,7 @@ Public Structure sPolygons2D
         MergePolygonsByBounds(Me, PGs2)
 
         Polygons = PGs2.Polygons
+        Return True
     End Function
     ''' <summary>
     ''' Takes the first live polygon, gathers every live polygon whose box overlaps its box, merges
@@ -783,6 +784,10 @@ Public Structure sPolygons2D
                     ColPgs.Add(NewPgs)
             End Select
         Loop
+
+        For I = 1 To aCount1
+            If dumPgs(I).Alive Then ColPgs.Add(dumPgs(I).Duplicate)
+        Next I
 
         aCount2 = ColPgs.Count
         ' Example: 5 polygons forming 3 groups recurse with 3; if those 3 stay 3 groups, they
@@ -1215,10 +1220,10 @@ Public Structure sPolygons2D
                     'is a vertical divider
                     dX1 = Math.Abs(Polygons(i1).Points(4).X - Polygons(i1).Points(1).X)
                     dX2 = Math.Abs(Polygons(i1).Points(3).X - Polygons(i1).Points(2).X)
-                    ' Only strips whose two constant-Y edges differ in length by more than
+                    ' Only strips whose two constant-Y edges differ in length by at most
                     ' inXTol/10 are considered, and the width test below also needs them within
-                    ' inXTol. Example: inXTol 0.01 accepts a difference between 0.001 and 0.01.
-                    If Math.Abs(dX1 - dX2) > inXTol / 10.0 Then
+                    ' inXTol. Example: inXTol 0.01 accepts a difference up to 0.001.
+                    If Math.Abs(dX1 - dX2) <= inXTol / 10.0 Then
                         For i2 = 1 To aCount
                             If (Not i2 = i1) And Polygons(i2).Alive And (Not Polygons(i2).ShapeType = BasicShapeTypes.QuadTriangle) Then
 
@@ -1232,7 +1237,7 @@ Public Structure sPolygons2D
                                         'is a vertical divider
                                         dX1 = Math.Abs(Polygons(i2).Points(4).X - Polygons(i2).Points(1).X)
                                         dX2 = Math.Abs(Polygons(i2).Points(3).X - Polygons(i2).Points(2).X)
-                                        If Math.Abs(dX1 - dX2) > inXTol / 10.0 Then
+                                        If Math.Abs(dX1 - dX2) <= inXTol / 10.0 Then
                                             'Check to increase P2 on the right P1
                                             If cApp.IsEqual(Polygons(i1).Points(2).Y, Polygons(i2).Points(1).Y) Then
                                                 'OK P2 on P1 Right; Now compare the Yh Ordinates
@@ -1625,7 +1630,7 @@ Public Structure sPolygons2D
                     End If
                     Polygons(M).ReadFromXML(inFile, "/Polygon2D")
 
-                Case inEndTag, "/Polygongs2D"
+                Case inEndTag, "/Polygons2D"
                     If M >= aCount Then
                         Exit While
                     Else
