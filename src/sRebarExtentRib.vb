@@ -41,13 +41,13 @@ Public Structure sRebarExtentRib
         myOrigin.Point.X = inX0
         myOrigin.Point.Y = inY0
         myOrigin.Point.Z = inAng
-        myType = "RebarExtentSingle"
+        myType = "RebarExtentRib"
     End Sub
 
     Public Property ExtType() As String Implements iRebarExtent.ExtType
         Get
             ' Only a default-built value leaves myType unset. The constructor sets
-            ' "RebarExtentSingle", and an unset string compares equal to "".
+            ' "RebarExtentRib", and an unset string compares equal to "".
             If myType = "" Then myType = "RebarExtentRib"
             Return myType
         End Get
@@ -418,6 +418,7 @@ Public Structure sRebarExtentRib
         ' The schedule is updated for inNos bars, and the mark it returns replaces the current
         ' one.
         Rebar.Mark = inDetObj.UpdateRebarSchedule(Rebar, aStripNos)
+        Return Rebar.Mark
     End Function
 
     Public Property Tag() As String Implements iRebarExtent.Tag
