@@ -358,6 +358,7 @@ Public Structure sRebarExtentSingle
         '
         Nos = inNos * 1
         Rebar.Mark = inDetObj.UpdateRebarSchedule(Rebar, Nos)
+        Return Rebar.Mark
 
     End Function
 
