@@ -695,9 +695,9 @@ Public Structure sRebarExtentStrip
     Dim lBarsTot As Integer
     Dim lBars1 As Integer
     Dim lBars2 As Integer
-    If Rebar2.Desig <> "" Then
-      ' Bar1Perc is applied here even when zero, so a zero percentage with a second designation
-      ' puts every bar on Rebar2. Example: YLeft 600, YRight 400, NumbBarsTot 10, inNos 3 gives 30
+    If Rebar2.Desig <> "" And Bar1Perc > 0 Then
+      ' A zero or negative percentage skips this branch and puts every bar on Rebar1, as NumbBars1
+      ' does. Example: YLeft 600, YRight 400, NumbBarsTot 10, inNos 3 gives 30
       ' bars; Bar1Perc 40 gives 12 and 18.
       lBarsTot = inNos * CInt((YLeft + YRight) / Spacing())
       lBars1 = Bar1Perc * lBarsTot / 100
