@@ -19,6 +19,7 @@ Public Structure sRebarPline3D
         ' same id array.
         Duplicate.ModelMembID = ModelMembID
         Duplicate.RebarLocation = RebarLocation
+        Duplicate.ModelMembIDCount = ModelMembIDCount
     End Function
 #End Region
 
