@@ -94,13 +94,14 @@ Partial Public Structure sRebarSchedule
         Case "801, T16-01..."
           ' An empty Desig would throw here.
           Dim Str As String = inBS.Desig.Substring(0, 1).ToUpper
+          Dim MarkDesig As String = inBS.Desig
           Select Case Str
             Case "T", "M"
             Case Else
-              cApp.RebarSet.GetDesigWithoutSymbol(inBS.Desig)
+              MarkDesig = cApp.RebarSet.GetDesigWithoutSymbol(inBS.Desig)
           End Select
           ' "0#" pads to two digits, so 5 becomes "05" and 123 stays "123".
-          AssignBarMark = inBS.Desig & Sep & Format(NewIndex, "0#")
+          AssignBarMark = MarkDesig & Sep & Format(NewIndex, "0#")
         Case "A, B, AB..."
           AssignBarMark = cApp.IntegerToAlpabet(NewIndex)
         Case Else
