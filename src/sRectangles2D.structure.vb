@@ -96,8 +96,8 @@ Public Structure sRectangle2D
             Width = Width * (1.0# + inDx)
             Height = Height * (1.0# + inDy)
         Else
-            X1 = X1 - inDx / 2.0#
-            Y1 = Y1 - inDy / 2.0#
+            X1 = X1 - inDx
+            Y1 = Y1 - inDy
             Width = Width + 2.0# * inDx
             Height = Height + 2.0# * inDy
         End If
@@ -302,9 +302,9 @@ Public Structure sRectangles2D
         Set(ByVal value As sRectangle2D)
             If Index > 0 And Index <= Count() Then
                 Items(Index) = value
-            ElseIf Index >= 0 Then
+            ElseIf Index > Count() Then
                 ' An index past Count grows the array to that index, and skipped slots hold empty
-                ' rectangles. Negative indices are ignored.
+                ' rectangles. Index 0 and negative indices are ignored.
                 ReDim Preserve Items(Index)
                 Items(Index) = value
             Else
@@ -471,6 +471,7 @@ Public Structure sRectangles2D
         Dim MyY As Double = 0.0#
         Dim MyRows() As sRectangles2D
         Dim MaxWidth As Double
+        Dim ColWidth As Double = 0.0#
 
         Nrows = 1
         ReDim MyRows(Nrows)
@@ -490,6 +491,7 @@ Public Structure sRectangles2D
                     Items(i).Y1 = MyY
                     MyRows(Nrows).Add(Items(i))
                     MyY += Items(i).Height + inDy
+                    ColWidth = Items(i).Width
                 Else
                     Nrows += 1
                     ReDim Preserve MyRows(Nrows)
@@ -503,18 +505,20 @@ Public Structure sRectangles2D
                 ' 0.
                 If MyY + Items(i).Height + inDy >= MaxHeight Then
                     MyY = 0.0#
-                    If (MyWidth + Items(i).Width) <= inMaxWidth Then
-                        MyWidth += Items(i).Width + inDx
+                    If (MyWidth + ColWidth + inDx + Items(i).Width) <= inMaxWidth Then
+                        MyWidth += ColWidth + inDx
                         Items(i).X1 = MyWidth
                         Items(i).Y1 = MyY
                         MyRows(Nrows).Add(Items(i))
+                        MyY += Items(i).Height + inDy
+                        ColWidth = Items(i).Width
                     Else
                         Nrows += 1
                         ReDim Preserve MyRows(Nrows)
                         Items(i).X1 = 0.0#
                         Items(i).Y1 = 0.0#
                         MyRows(Nrows).Add(Items(i))
-                        MyWidth = 0.0#
+                        MyWidth = Items(i).Width + inDx
                         MaxHeight = Item(i).Height
                     End If
                 ElseIf (MyWidth + Items(i).Width) <= inMaxWidth Then
@@ -522,6 +526,7 @@ Public Structure sRectangles2D
                     Items(i).Y1 = MyY
                     MyRows(Nrows).Add(Items(i))
                     MyY += Items(i).Height + inDy
+                    ColWidth = System.Math.Max(ColWidth, Items(i).Width)
                 Else
                     Nrows += 1
                     ReDim Preserve MyRows(Nrows)
