@@ -280,6 +280,7 @@ Public Structure sSDBeamXS
                     If BotB = 0 Then
                         BotB = TopB
                     End If
+                    ReadFromXML = True
                     Exit While
             End Select
         End While
