@@ -589,8 +589,8 @@ Partial Public Structure sSDModel
         lRet = New sSDSlabOutlines
         For lI = 1 To lSCount
             With Me.Slabs(lI)
-                If .GroupID = inGrpID Then
-                    ' Adds every slab in the group, whatever its section type.
+                If .GroupID = inGrpID AndAlso .SectionType = ADISlabSectionTypes.Footing Then
+                    ' Adds every footing in the group.
                     lRet.Add(Me.Slabs(lI))
                 End If
             End With
@@ -645,8 +645,8 @@ Partial Public Structure sSDModel
         lRet = New sSDSlabOutlines
         For lI = 1 To lSCount
             With Me.Slabs(lI)
-                If .GroupID = inGrpID Then
-                    ' Every slab in the group is returned, whatever its section type.
+                If .GroupID = inGrpID AndAlso .SectionType = ADISlabSectionTypes.Mat Then
+                    ' Every mat in the group is returned.
                     lRet.Add(Me.Slabs(lI))
                 End If
             End With
