@@ -490,7 +490,7 @@ Partial Public Structure sSDRCContBeam
 
         ' The beam must overlap the view line along X, between 0 and the view line's length, in
         ' the view frame.
-        If aILine.Pt1.X < aLnL And aILine.Pt2.X > 0.0# OrElse aILine.Pt1.X <= 0.0# And aILine.Pt2.X > 0.0# Then
+        If System.Math.Min(aILine.Pt1.X, aILine.Pt2.X) < aLnL And System.Math.Max(aILine.Pt1.X, aILine.Pt2.X) > 0.0# OrElse aILine.Pt1.X <= 0.0# And aILine.Pt2.X > 0.0# Then
             'then in the domain
             If aILine.Pt1.Y > aSBt And aILine.Pt1.Y < inViewDepth OrElse aILine.Pt2.Y > aSBt And aILine.Pt2.Y < inViewDepth Then
                 aPolys = Me.GetPolygonsInPlan(New sSDSlabOutlines(0))
@@ -878,6 +878,8 @@ Partial Public Structure sSDRCContBeam
                             Exit For
                         End If
                     Next   'i
+                Else
+                    aNoMatch = True
                 End If
                 If aNoMatch Then aCompareType = ObjectCompareResults.NoMatch Else aCompareType = ObjectCompareResults.PartailMatch
             End If
