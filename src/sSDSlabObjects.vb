@@ -88,6 +88,7 @@ Public Structure sSDSlabObjects
                 End If
             End If
         Next j
+        Return True
     End Function
 
 End Structure
