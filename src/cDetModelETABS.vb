@@ -623,9 +623,9 @@ Public Class cDetModelETABS
                 .SimilarList = mySimList
             End With
             For myCnt = 2 To myTot
-                ' Each non-master beam's design points are passed through UpdateMaxValues together
-                ' with the master's. The steel version has no such step.
-                mySDBeams.Items(myCnt).DesignPts.UpdateMaxValues(mySDBeams.Items(myMstIndx).DesignPts)
+                ' The master's design points take the maxima of each non-master beam's through
+                ' UpdateMaxValues. The steel version has no such step.
+                mySDBeams.Items(myMstIndx).DesignPts.UpdateMaxValues(mySDBeams.Items(myCnt).DesignPts)
                 mySDBeams.Items(myCnt).MasterID = mySDBeams(myMstIndx).IDName
             Next
             '******************************************************************************
