@@ -104,6 +104,7 @@ Public Class cDetModelETABS
         System.Windows.Forms.Application.DoEvents()
         If cApp.UserAction = UserResponseTypes.Cancel Then
             mySourceReadAct.ChangeStatus(cZentaTiaApp.FunctionResponse.Cancelled)
+            cApp.ActivityLog.CurrentActivity = myPrevAct
             IsGenerated = False
             Return cZentaTiaApp.FunctionResponse.Cancelled
         End If
