@@ -386,6 +386,23 @@ Public Class DetailingTests
     End Sub
 
     <Fact>
+    Public Sub TopBarsOverAnInteriorSupportRunPastBothFacesByTheRuleOfTheLongerAdjacentSpan()
+        ' The example beam with its second span cut to 200 (column and end at 500): the support at
+        ' 300 has clear spans 282 and 182 on either side.
+        Dim tXml As String = ExampleXml().Replace("X=""600"" Y=""0""", "X=""500"" Y=""0""") _
+            .Replace("X=""500"" Y=""0"" AstB=""0.45"" AstT=""1"" AstV=""0.022"" Dist=""300""", "X=""500"" Y=""0"" AstB=""0.45"" AstT=""1"" AstV=""0.022"" Dist=""200""") _
+            .Replace("X=""375"" Y=""0"" AstB=""0.85"" AstT=""0.54"" AstV=""0.013"" Dist=""75""", "X=""350"" Y=""0"" AstB=""0.85"" AstT=""0.54"" AstV=""0.013"" Dist=""50""") _
+            .Replace("X=""450"" Y=""0"" AstB=""1.25"" AstT=""0"" AstV=""0.008"" Dist=""150""", "X=""400"" Y=""0"" AstB=""1.25"" AstT=""0"" AstV=""0.008"" Dist=""100""") _
+            .Replace("X=""525"" Y=""0"" AstB=""0.85"" AstT=""0.3"" AstV=""0.013"" Dist=""225""", "X=""450"" Y=""0"" AstB=""0.85"" AstT=""0.3"" AstV=""0.013"" Dist=""150""")
+        Dim tBeam As cDetObjBeamRC = Detail(ReadModel(tXml))(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Assert.Equal(500.0, tBeam.SDBeamObject.CLine.Length, 6)
+        Dim tTop As sDOBarCurtailRule = cAppDet.PrefMain.Memb.BeamRC.BarCurtail.TopBars.Int1
+        Dim tOver As List(Of sRebarExtentSingle) = BarsOf(tBeam.GetTopAstProf).Where(Function(b) b.X1 < 300 And b.X2 > 300).ToList()
+        Assert.NotEmpty(tOver)
+        Assert.All(tOver, Sub(b) Assert.True(b.X1 <= 291 - tTop.FracLen2 * myLn + 0.01 And b.X2 >= 309 + tTop.FracLen2 * myLn - 0.01, b.X1 & " " & b.X2))
+    End Sub
+
+    <Fact>
     Public Sub StirrupsRunOverEachSpanAndTightenWhereTheShearSteelAskedRises()
         ' The example with more shear steel asked toward the supports (0.03 at the quarter points,
         ' 0.05 at the columns) than the largest spacing gives.
