@@ -403,6 +403,24 @@ Public Class DetailingTests
     End Sub
 
     <Fact>
+    Public Sub BeamsGroupedUnderOneMarkGiveTheMasterTheTopSteelTheMembersAsk()
+        ' The y = 0 beam asks 3.6 over its interior support; the beams from B3 on are deeper, so
+        ' the y = 480 beam (1.8 there) is detailed on its own until the two are grouped under it.
+        Dim tXml As String = ExampleXml()
+        Dim tAt As Integer = tXml.IndexOf("<Caption>B3</Caption>")
+        tXml = tXml.Substring(0, tAt).Replace("AstT=""1.8""", "AstT=""3.6""") & tXml.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>")
+        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+        Dim tCB As sSDRCContBeams = CType(tDet.GetSDModel(), sSDModel).ContBeams
+        Dim tIDs As List(Of Integer) = Enumerable.Range(1, tCB.Count).Where(Function(k) tCB(k).CLine.Pt1.Y = tCB(k).CLine.Pt2.Y).OrderByDescending(Function(k) tCB(k).CLine.Pt1.Y).ToList()
+        tDet.GenerateNewGroup(DetModelTypes.BeamsRC, "G1", New String() {"", tIDs(0).ToString, tIDs(1).ToString})
+        Dim tBeams As cDetailedObjects = tDet(DetModelTypes.BeamsRC).DetObjects
+        Dim tMaster As cDetObjBeamRC = Enumerable.Range(0, tBeams.Count).Select(Function(k) tBeams(k)).OfType(Of cDetObjBeamRC).First(Function(b) b.SequenceID = tCB(tIDs(0)).IDName)
+        Assert.True(tMaster.IsMaster)
+        Dim tOver As List(Of sRebarExtentSingle) = BarsOf(tMaster.GetTopAstProf).Where(Function(b) b.X1 < 300 And b.X2 > 300).ToList()
+        Assert.True(tOver.Sum(Function(b) cApp.RebarSet.Area(b.BarDesig)) >= 3.6)
+    End Sub
+
+    <Fact>
     Public Sub StirrupsRunOverEachSpanAndTightenWhereTheShearSteelAskedRises()
         ' The example with more shear steel asked toward the supports (0.03 at the quarter points,
         ' 0.05 at the columns) than the largest spacing gives.
