@@ -115,7 +115,7 @@ Partial Public Class cDetObjColumnStackRC
         k = mySDObj.Columns.Count
         i = 1
         Dim strSectionIDTag As String = CStr(i)
-        myCaption = Me.Caption & ":" & cAppDet.PrefMain.Memb.ColumnHRS.DefScales.GetSectionCaption(i)
+        myCaption = Me.Caption & ":" & cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionCaption(i)
 
         ' Only one section view is made, for column 1. Its IDTag is the column index that
         ' GenerateSectionView reads back.
@@ -350,7 +350,7 @@ Partial Public Class cDetObjColumnStackRC
                             End If
                         Next StoryIDAt
                         TLine2D = New sLine2D(X1, Y1, X2, Y2)
-                        DetSectionName = cAppDet.PrefMain.Memb.BeamRC.DefScales.GetSectionName(1)
+                        DetSectionName = cAppDet.PrefMain.Memb.ColumnRC.DefScales.GetSectionName(1)
                         SectionCut2D = New sSectionCut2D(DetSectionName, DetModelTypes.ColumnsRC, myViewSectionName, TLine2D)
                         SectionCut2D.DisplayTag = RCDetViewItems.SectionMarkCol.ToString
                         View2D.Annotations.Add(SectionCut2D)
