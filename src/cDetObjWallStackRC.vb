@@ -80,7 +80,7 @@ Partial Public Class cDetObjWallStackRC
 					aViewName = Caption & ":Elevation-" & (aViewIndex + 2).ToString
 					AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), _
 						aViewName, MemberDetViewTypes.Elevation, aScaleX, aScaleY, aViewBounds, aObjLine, aObjLocali, "")
-					aHeight = 0
+					aHeight = mySDObj.Panels(aPanelIndex).Height / aScaleY
 					aViewIndex = aViewIndex + 1
 					BaseViews(aViewIndex).Tag = aPanelIndex.ToString
 				End If
@@ -99,7 +99,7 @@ Partial Public Class cDetObjWallStackRC
 					aViewName = Caption & ":Elevation-" & (aViewIndex + 2).ToString
 					AddNewBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), _
 						aViewName, MemberDetViewTypes.ElevationAllBars, aScaleX, aScaleY, aViewBounds, aObjLine, aObjLocali, "")
-					aHeight = 0
+					aHeight = mySDObj.Panels(aPanelIndex).Height / aScaleY
 					aViewIndex = aViewIndex + 1
 					BaseViews(aViewIndex).Tag = aPanelIndex.ToString
 				End If
