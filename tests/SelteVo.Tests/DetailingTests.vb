@@ -242,6 +242,12 @@ Public Class DetailingTests
             Dim tProv As sSlabProvidedReinf = tFtg.GetProvidedReinforcement(600, 0)
             Assert.True(If(tLayer = 1, tProv.B1, tProv.B2) >= 2.4 / 80)
         Next
+
+        ' The mats sub-model holds no object (the mat is detailed with the slabs), yet its layout
+        ' plan opens, empty.
+        Dim tMats As cDetailedSubModel = tDet(DetModelTypes.Mats)
+        Dim tPlan As cDetBaseView = Enumerable.Range(0, tMats.BaseViews.Count).Select(Function(i) tMats.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Framing)
+        Assert.Equal(0, tMats.GetNewViewCopy(tPlan.IDName, "Mat").View2D.Areas.Count)
     End Sub
 
     ' A re-run started anew (the start makes the design code) on the model file, synchronized with
