@@ -557,6 +557,17 @@ Public Class DetailingTests
         Dim tFirst As Double() = tYs()
         tStack.GenerateNewView(tBV)
         Assert.Equal(tFirst, tYs())
+
+        ' The layout of the stack's base story shows the stack, which runs up through the stories
+        ' above (numbered down from the top), with its name below its outline.
+        Dim tSub As cDetailedSubModel = tDet(DetModelTypes.WallStack)
+        Dim tLay As cDetBaseView = Enumerable.Range(0, tSub.BaseViews.Count).Select(Function(i) tSub.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Framing)
+        Assert.True(tStack.SDWallObject.TopStoryID < tStack.SDWallObject.BaseStoryID)
+        tSub.GenerateNewView(tLay)
+        Dim tOL As New sBounds2D(0)
+        tLay.View2D.Areas.UpdateBounds(tOL)
+        Assert.True(tLay.View2D.Areas.Count > 0)
+        Assert.True(CType(tLay.View2D.Annotations.Item(1), sTextBox).RefPoint.Y < tOL.MinY)
     End Sub
 
     ''' <summary>
