@@ -168,6 +168,7 @@ Public Structure sEDModel
     If cApp.UserAction = UserResponseTypes.Cancel Then
       ThisActivity.ChangeStatus(FunctionResponse.Cancelled)
       ThisParentActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = ActivityPresentParent
       GenerateAdditionalObjets = FunctionResponse.Cancelled
       Exit Function
     Else
@@ -181,6 +182,7 @@ Public Structure sEDModel
     If MeshWallPanelsForDetailing() = FunctionResponse.Cancelled Then
       ThisActivity.ChangeStatus(FunctionResponse.Cancelled)
       ThisParentActivity.ChangeStatus(FunctionResponse.Cancelled)
+      cApp.ActivityLog.CurrentActivity = ActivityPresentParent
       GenerateAdditionalObjets = FunctionResponse.Cancelled
       Exit Function
     End If
