@@ -115,6 +115,27 @@ Public Class DrawingFileTests
         Directory.Delete(tDir, True)
     End Sub
 
+    ' Each record has its own handle (group 5), the view-option layers past the eleventh
+    ' included, and a decimal comma in the user's culture leaves the file as it is.
+    <Fact>
+    Public Sub PageWrittenToDXFHasUniqueHandlesInAnyCulture()
+        StartWithViewOptions()
+        Dim tDir As String = NewFolder()
+        MakePage("Plan 1").SavetoDXF(Path.Combine(tDir, "A.dxf"), 25.4)
+        Dim tLines As String() = File.ReadAllLines(Path.Combine(tDir, "A.dxf"))
+        Dim tHandles = Enumerable.Range(0, tLines.Length \ 2).Where(Function(k) tLines(2 * k).Trim = "5").Select(Function(k) tLines(2 * k + 1))
+        Assert.Empty(tHandles.GroupBy(Function(h) h).Where(Function(g) g.Count > 1).Select(Function(g) g.Key))
+        Dim tCulture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
+        Try
+            MakePage("Plan 1").SavetoDXF(Path.Combine(tDir, "B.dxf"), 25.4)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = tCulture
+        End Try
+        Assert.Equal(tLines, File.ReadAllLines(Path.Combine(tDir, "B.dxf")))
+        Directory.Delete(tDir, True)
+    End Sub
+
     ' A title block's MTEXT keeps its height (group 40) and the place of its point on it (group
     ' 71; 9 is bottom right, so the text ends at the point and stands on it).
     <Fact>
