@@ -14,6 +14,9 @@ Public Class PreferenceTests
                                                           ByVal inBotSp As Double, ByVal inBeamTop As String, ByVal inMaxSp As Double)
         StartApp("SAFE")
         cApp.RebarSet.ChangeRebarSet(inSet)
+        ' The set's largest bar matches itself.
+        Dim tLargest As String = cApp.RebarSet.Designations().Last
+        Assert.Equal(tLargest, cApp.RebarSet.FindMatchingDesig(tLargest))
         cAppDet.PrefSets.InitializeMembPrefFromSystemFiles(inStd)
         Assert.Equal(inBotBar, SlabPrefs.ValueS("BotBarXDirSize"))
         Assert.Equal(inBotSp, SlabPrefs.ValueD("BotBarXDirSp"))
