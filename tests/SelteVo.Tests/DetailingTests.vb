@@ -472,6 +472,11 @@ Public Class DetailingTests
         Assert.True(tStack.IsRebarGenerated)
         Dim tCols As sEDColumnsRC = tStack.SDColumnObject.Columns
         Assert.Equal(2, tCols.Count)
+        ' A stack as long and turned alike but with fewer columns is not similar.
+        Dim tOther As sEDColumnStack = tStack.SDColumnObject
+        tOther.Columns = New sEDColumnsRC
+        tOther.Columns.Add(tCols(1))
+        Assert.False(cApp.CompareObjectsMatch(tStack.SDColumnObject, tOther, False))
         Dim tPref As sDOPrefColumn = cAppDet.PrefMain.Memb.ColumnRC
         For i As Integer = 1 To tCols.Count
             Dim tCol As sEDColumnRC = tCols(i)
