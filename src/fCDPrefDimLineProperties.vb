@@ -43,7 +43,7 @@ Public Class fCDPrefDimLineProperties
     ''' <summary>
     ''' Set while InitializeLists fills the combos so the handlers that test it do not write the
     ''' initial SelectedIndex = 0 choices into myProps. It is clear again during InitializeDisplay,
-    ''' so handlers fire there and write back the values being shown.
+    ''' so handlers fire there and write back the values being shown, except the text alignment.
     ''' </summary>
     Dim myCalledInternal As Boolean
 
@@ -343,7 +343,9 @@ Public Class fCDPrefDimLineProperties
                         idAlign = 9
                 End Select
         End Select
+        myCalledInternal = True
         Me.cboTxtAlign.SelectedIndex = idAlign
+        myCalledInternal = False
         chkBold.Checked = myTP.Bold
         chkItalic.Checked = myTP.Italic
         chkAllCap.Checked = myTP.AllCaps
