@@ -144,8 +144,8 @@ Public Class fCDObjSlabSectionEditor
         myDetObjID = 0
 
         InitializeSlabList()
-        ' myDetObjID is 0 here. It is used directly as an index into myDetObjs.
-        myDetObj = myDetObjs.Item(myDetObjID)
+        ' myTempObIDs maps the first list entry, myDetObjID 0, to its index in myDetObjs.
+        myDetObj = myDetObjs.Item(myTempObIDs(myDetObjID))
         RefreshSlabObject()
         myInternal = False
     End Function
