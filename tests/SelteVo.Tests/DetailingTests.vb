@@ -271,7 +271,7 @@ Public Class DetailingTests
     <Fact>
     Public Sub TendonGetsItsProfileAndAnchors()
         Dim tModel As sSDModel = ReadModel(ExampleXml())
-        Dim tT As New sSDTendon With {.IDName = "T1", .Caption = "T1", .StartType = DetTendonEndTypes.Anchor, .EndType = DetTendonEndTypes.Jack}
+        Dim tT As New sSDTendon With {.ModelID = "7", .IDName = "T1", .Caption = "T1", .StartType = DetTendonEndTypes.Anchor, .EndType = DetTendonEndTypes.Jack, .IsMaster = True, .MasterID = "1"}
         ' In plan along grid 2 with a bend at grid B; draped low in the spans, high over column B2.
         tT.CLPlan = New sPolyLine2D({New sPoint2D, New sPoint2D(0, 240), New sPoint2D(300, 240), New sPoint2D(300, 480)})
         tT.Curve3D.Points = New sGMPoints(0)
@@ -317,6 +317,10 @@ Public Class DetailingTests
         Dim tPlan As sView2D = tProj.DetModel(DetModelTypes.Tendons).GetViews(DetMaterialTypes.RC, MemberDetViewTypes.PlanAllTendons)(0).View2D
         Assert.Equal({"", "T1", "1"}, {tSlab.SDSlabObject.Caption, tSlab.SDSlabObject.Tendons(1).IDName,
                                        If(tPlan.Plines.PLines, {}).Count(Function(p) p.DisplayTag = RCDetViewItems.TendonCLine.ToString).ToString})
+        ' It keeps its model ID and its place in its group of similar tendons.
+        With tSlab.SDSlabObject.Tendons(1)
+            Assert.Equal({"7", "True", "1"}, {.ModelID, .IsMaster.ToString, .MasterID})
+        End With
     End Sub
 
 #End Region
