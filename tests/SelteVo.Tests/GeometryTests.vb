@@ -192,4 +192,17 @@ Public Class GeometryTests
         Assert.Equal(New Double() {tB1.MinX, tB1.MaxY}, New Double() {tB2.MinX, tB2.MaxY})
     End Sub
 
+    <Fact>
+    Public Sub BSplineOfFourPointsIsMeshed()
+        ' A B-spline through four base points, as a curved wall's centre line is cut into chords.
+        Dim tSeg As New sCurveSegment(New sPoint2D() {New sPoint2D(0, 0), New sPoint2D(0, 0), New sPoint2D(10, 5),
+                                                      New sPoint2D(20, 5), New sPoint2D(30, 0)}, CurveTypes.BSpline)
+        Dim tPts As sPoints2D = tSeg.GetGeneratedPoints(2)
+        Assert.True(tPts.Count > 10)
+        For i As Integer = 2 To tPts.Count
+            Assert.True(tPts.Points(i).X > tPts.Points(i - 1).X)
+        Next
+        Assert.True(tPts.Points(1).X < 5 And tPts.Points(tPts.Count).X > 25)
+    End Sub
+
 End Class
