@@ -38,7 +38,7 @@ Public Class ModelTests
         With tBack.Beams(4)
             Assert.Equal({300.0, 480.0, 600.0, 480.0}, {.CLine.Pt1.X, .CLine.Pt1.Y, .CLine.Pt2.X, .CLine.Pt2.Y})
             Assert.Equal({24.0, 12.0}, {.XSection.Depth, .XSection.BotB})
-            Assert.Equal({4.0, 1.5}, {.MatProps.ConcFc, .MatProps.CoverB})
+            Assert.Equal({4.0, 1.5, 60.0}, {.MatProps.ConcFc, .MatProps.CoverB, .MatProps.RebarFy})
             Assert.Equal(5, .DesignPts.Count)
             Assert.Equal({1.8, 225.0}, {.DesignPts(1).AstT, .DesignPts(4).Dist})
         End With
