@@ -536,6 +536,27 @@ Public Class DetailingTests
         Assert.All(tVer.Lines.PLines.Skip(1), Sub(p) Assert.Equal(144, Math.Abs(p.Points(p.Points.Count).Y - p.Points(1).Y) * tBV.ScaleY, 3))
         Dim tHor As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.StartsWith("#4 @ ") And c.Lines.Count > 0)
         Assert.Equal(cApp.RebarSet.Area("#4") / (0.003 * 12 / 2), Val(tHor.CallOut.TextPt.Text.Substring(5)), 0)
+
+        ' A column at the panel's end: the quick plan shows the wall's outline beside the column's.
+        Dim tColXS As New sSDBeamXS With {.SectionType = ADIBeamSectionTypes.Rectangular, .TopB = 18, .BotB = 18, .Depth = 18}
+        Dim tCols As New sSDRCColumns(0)
+        tCols.Add(New sSDRCColumn With {.Center = tPanel.CLine.Pt2, .XSection = tColXS})
+        Dim tGroup As sEDWallGroup = tWall.SDWallObject
+        tGroup.FindAndAddColumns(tCols, 0.01)
+        Assert.Equal(1, tGroup.Columns.Count)
+        cAppDet.Detailer.UseQuickDetailing = True
+        Try
+            Assert.True(tGroup.GeneratePlanView().Plines.Count > 0)
+        Finally
+            cAppDet.Detailer.UseQuickDetailing = False
+        End Try
+        ' With a second panel turning off that end, as in an L, the column is found on both panels.
+        Dim tTurn As sEDWallPanel = tPanel
+        tTurn.CLine = New sLine2D(tPanel.CLine.Pt2, New sPoint2D(tPanel.CLine.Pt2.X + 240, tPanel.CLine.Pt2.Y))
+        tGroup.Panels.Add(tTurn)
+        tGroup.FindAndAddColumns(tCols, 0.01)
+        Assert.Equal(2, tGroup.Columns.Count)
+        Assert.All(tGroup.Columns.Items.Skip(1), Sub(c) Assert.Equal(tColXS.TopB, c.XSection.TopB))
     End Sub
 
     <Fact>
