@@ -537,6 +537,13 @@ Public Class DetailingTests
         Dim tHor As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.StartsWith("#4 @ ") And c.Lines.Count > 0)
         Assert.Equal(cApp.RebarSet.Area("#4") / (0.003 * 12 / 2), Val(tHor.CallOut.TextPt.Text.Substring(5)), 0)
 
+        ' In plan the vertical bars along the panel are dots at one spacing, as far from one end
+        ' of the panel as from the other.
+        Dim tDots() As Double = tPanel.DetQuadsVer(1).GenerateRebarCallsInPlan().Calls(1).Dots.Points.Skip(1).Select(Function(p) p.X).ToArray()
+        Assert.True(tDots.Length >= 2)
+        Assert.Equal(tDots(0), 240 - tDots.Last, 6)
+        Assert.All(Enumerable.Range(1, tDots.Length - 1), Sub(i) Assert.Equal(tDots(1) - tDots(0), tDots(i) - tDots(i - 1), 6))
+
         ' A column at the panel's end: the quick plan shows the wall's outline beside the column's.
         Dim tColXS As New sSDBeamXS With {.SectionType = ADIBeamSectionTypes.Rectangular, .TopB = 18, .BotB = 18, .Depth = 18}
         Dim tCols As New sSDRCColumns(0)
