@@ -147,6 +147,15 @@ Public Class DetailingTests
         Dim T1(1), T2(1), B1(1), B2(1), a1(1), a2(1), a3(1), a4(1), c1(1), c2(1), c3(1), c4(1) As Double
         Assert.False(tDet.GetProvidedReinforcementSlab(1, x, y, T1, T2, B1, B2, a1, a2, a3, a4, c1, c2, c3, c4))
         Assert.Equal(0.0, T1(1) + T2(1) + B1(1) + B2(1))
+
+        ' A strip that gives its second bar no share of the bars draws them all as its first bar,
+        ' and the schedule counts them there too.
+        Dim tExt As New sRebarExtentStrip("S", New sRebarShape("#4", 0.5), 10, New sLine2D(0, 0, 120, 0), 60, 40, 0, 120, 0.5, 0.5, 0)
+        tExt.Rebar2 = New sRebarShape("#5", 0.625)
+        tExt.Bar1Perc = 0
+        Dim tObj As New cDetailedObject
+        tExt.AssignBarMark(tObj, 1)
+        Assert.Equal({"#4x" & tExt.NumbBars1()}, tObj.GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Desig & "x" & r.Numbers).ToArray())
     End Sub
 
     ' The Slab Rebar Editor on a saved detailing read back: each layer lists its own strips, and
