@@ -104,6 +104,7 @@ Public Class cDetModelETABS
         System.Windows.Forms.Application.DoEvents()
         If cApp.UserAction = UserResponseTypes.Cancel Then
             mySourceReadAct.ChangeStatus(cZentaTiaApp.FunctionResponse.Cancelled)
+            cApp.ActivityLog.CurrentActivity = myPrevAct
             IsGenerated = False
             Return cZentaTiaApp.FunctionResponse.Cancelled
         End If
@@ -602,9 +603,9 @@ Public Class cDetModelETABS
                 ' Implicit conversion, so a non-numeric entry throws InvalidCastException. The
                 ' number indexes ContBeamsRC.
                 Dim myInt As Integer = inObjList(myCnt)
-                mySDBeams.Items(myCnt) = mySDModel.ContBeamsRC(myInt)
-                mySDBeams.Items(myCnt).IsMaster = False
-                mySDBeams.Items(myCnt).SimilarList = ""
+                mySDBeams.Items(myTot) = mySDModel.ContBeamsRC(myInt)
+                mySDBeams.Items(myTot).IsMaster = False
+                mySDBeams.Items(myTot).SimilarList = ""
             End If
         Next
         ReDim Preserve mySDBeams.Items(myTot)
@@ -623,9 +624,9 @@ Public Class cDetModelETABS
                 .SimilarList = mySimList
             End With
             For myCnt = 2 To myTot
-                ' Each non-master beam's design points are passed through UpdateMaxValues together
-                ' with the master's. The steel version has no such step.
-                mySDBeams.Items(myCnt).DesignPts.UpdateMaxValues(mySDBeams.Items(myMstIndx).DesignPts)
+                ' The master's design points take the maxima of each non-master beam's through
+                ' UpdateMaxValues. The steel version has no such step.
+                mySDBeams.Items(myMstIndx).DesignPts.UpdateMaxValues(mySDBeams.Items(myCnt).DesignPts)
                 mySDBeams.Items(myCnt).MasterID = mySDBeams(myMstIndx).IDName
             Next
             '******************************************************************************
@@ -672,9 +673,9 @@ Public Class cDetModelETABS
             If inObjList(myCnt) <> "" Then
                 myTot += 1
                 Dim myInt As Integer = inObjList(myCnt)
-                mySDBeams.Items(myCnt) = mySDModel.BeamsHRS(myInt)
-                mySDBeams.Items(myCnt).IsMaster = False
-                mySDBeams.Items(myCnt).SimilarList = ""
+                mySDBeams.Items(myTot) = mySDModel.BeamsHRS(myInt)
+                mySDBeams.Items(myTot).IsMaster = False
+                mySDBeams.Items(myTot).SimilarList = ""
             End If
         Next
         ReDim Preserve mySDBeams.Items(myTot)

@@ -43,7 +43,7 @@ Public Class fCDPrefDimLineProperties
     ''' <summary>
     ''' Set while InitializeLists fills the combos so the handlers that test it do not write the
     ''' initial SelectedIndex = 0 choices into myProps. It is clear again during InitializeDisplay,
-    ''' so handlers fire there and write back the values being shown.
+    ''' so handlers fire there and write back the values being shown, except the text alignment.
     ''' </summary>
     Dim myCalledInternal As Boolean
 
@@ -343,7 +343,9 @@ Public Class fCDPrefDimLineProperties
                         idAlign = 9
                 End Select
         End Select
+        myCalledInternal = True
         Me.cboTxtAlign.SelectedIndex = idAlign
+        myCalledInternal = False
         chkBold.Checked = myTP.Bold
         chkItalic.Checked = myTP.Italic
         chkAllCap.Checked = myTP.AllCaps
@@ -458,6 +460,7 @@ Public Class fCDPrefDimLineProperties
     End Sub
 
     Private Sub cboThickLine_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboThickLine.SelectedIndexChanged
+        If myCalledInternal Then Return
         ' myLThick is 1-based and the combo is 0-based, so index 0 reads Item(1), whose Tag "1"
         ' gives width 1.
         Dim myIX As Integer = cboThickLine.SelectedIndex + 1
@@ -466,6 +469,7 @@ Public Class fCDPrefDimLineProperties
     End Sub
 
     Private Sub cboTypeLine_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboTypeLine.SelectedIndexChanged
+        If myCalledInternal Then Return
         myDP.LineStyle = CType(cboTypeLine.SelectedIndex, System.Drawing.Drawing2D.DashStyle)
         Call UpdateDrawing()
     End Sub
@@ -578,6 +582,7 @@ Public Class fCDPrefDimLineProperties
                 Next iDwg
             End If
         End With
+        frm.Dispose()
     End Sub
 
 End Class

@@ -147,6 +147,15 @@ Public Class DetailingTests
         Dim T1(1), T2(1), B1(1), B2(1), a1(1), a2(1), a3(1), a4(1), c1(1), c2(1), c3(1), c4(1) As Double
         Assert.False(tDet.GetProvidedReinforcementSlab(1, x, y, T1, T2, B1, B2, a1, a2, a3, a4, c1, c2, c3, c4))
         Assert.Equal(0.0, T1(1) + T2(1) + B1(1) + B2(1))
+
+        ' A strip that gives its second bar no share of the bars draws them all as its first bar,
+        ' and the schedule counts them there too.
+        Dim tExt As New sRebarExtentStrip("S", New sRebarShape("#4", 0.5), 10, New sLine2D(0, 0, 120, 0), 60, 40, 0, 120, 0.5, 0.5, 0)
+        tExt.Rebar2 = New sRebarShape("#5", 0.625)
+        tExt.Bar1Perc = 0
+        Dim tObj As New cDetailedObject
+        tExt.AssignBarMark(tObj, 1)
+        Assert.Equal({"#4x" & tExt.NumbBars1()}, tObj.GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Desig & "x" & r.Numbers).ToArray())
     End Sub
 
     ' The Slab Rebar Editor on a saved detailing read back: each layer lists its own strips, and
@@ -242,6 +251,12 @@ Public Class DetailingTests
             Dim tProv As sSlabProvidedReinf = tFtg.GetProvidedReinforcement(600, 0)
             Assert.True(If(tLayer = 1, tProv.B1, tProv.B2) >= 2.4 / 80)
         Next
+
+        ' The mats sub-model holds no object (the mat is detailed with the slabs), yet its layout
+        ' plan opens, empty.
+        Dim tMats As cDetailedSubModel = tDet(DetModelTypes.Mats)
+        Dim tPlan As cDetBaseView = Enumerable.Range(0, tMats.BaseViews.Count).Select(Function(i) tMats.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Framing)
+        Assert.Equal(0, tMats.GetNewViewCopy(tPlan.IDName, "Mat").View2D.Areas.Count)
     End Sub
 
     ' A re-run started anew (the start makes the design code) on the model file, synchronized with
@@ -265,7 +280,7 @@ Public Class DetailingTests
     <Fact>
     Public Sub TendonGetsItsProfileAndAnchors()
         Dim tModel As sSDModel = ReadModel(ExampleXml())
-        Dim tT As New sSDTendon With {.IDName = "T1", .Caption = "T1", .StartType = DetTendonEndTypes.Anchor, .EndType = DetTendonEndTypes.Jack}
+        Dim tT As New sSDTendon With {.ModelID = "7", .IDName = "T1", .Caption = "T1", .StartType = DetTendonEndTypes.Anchor, .EndType = DetTendonEndTypes.Jack, .IsMaster = True, .MasterID = "1"}
         ' In plan along grid 2 with a bend at grid B; draped low in the spans, high over column B2.
         tT.CLPlan = New sPolyLine2D({New sPoint2D, New sPoint2D(0, 240), New sPoint2D(300, 240), New sPoint2D(300, 480)})
         tT.Curve3D.Points = New sGMPoints(0)
@@ -311,6 +326,10 @@ Public Class DetailingTests
         Dim tPlan As sView2D = tProj.DetModel(DetModelTypes.Tendons).GetViews(DetMaterialTypes.RC, MemberDetViewTypes.PlanAllTendons)(0).View2D
         Assert.Equal({"", "T1", "1"}, {tSlab.SDSlabObject.Caption, tSlab.SDSlabObject.Tendons(1).IDName,
                                        If(tPlan.Plines.PLines, {}).Count(Function(p) p.DisplayTag = RCDetViewItems.TendonCLine.ToString).ToString})
+        ' It keeps its model ID and its place in its group of similar tendons.
+        With tSlab.SDSlabObject.Tendons(1)
+            Assert.Equal({"7", "True", "1"}, {.ModelID, .IsMaster.ToString, .MasterID})
+        End With
     End Sub
 
 #End Region
@@ -386,6 +405,41 @@ Public Class DetailingTests
     End Sub
 
     <Fact>
+    Public Sub TopBarsOverAnInteriorSupportRunPastBothFacesByTheRuleOfTheLongerAdjacentSpan()
+        ' The example beam with its second span cut to 200 (column and end at 500): the support at
+        ' 300 has clear spans 282 and 182 on either side.
+        Dim tXml As String = ExampleXml().Replace("X=""600"" Y=""0""", "X=""500"" Y=""0""") _
+            .Replace("X=""500"" Y=""0"" AstB=""0.45"" AstT=""1"" AstV=""0.022"" Dist=""300""", "X=""500"" Y=""0"" AstB=""0.45"" AstT=""1"" AstV=""0.022"" Dist=""200""") _
+            .Replace("X=""375"" Y=""0"" AstB=""0.85"" AstT=""0.54"" AstV=""0.013"" Dist=""75""", "X=""350"" Y=""0"" AstB=""0.85"" AstT=""0.54"" AstV=""0.013"" Dist=""50""") _
+            .Replace("X=""450"" Y=""0"" AstB=""1.25"" AstT=""0"" AstV=""0.008"" Dist=""150""", "X=""400"" Y=""0"" AstB=""1.25"" AstT=""0"" AstV=""0.008"" Dist=""100""") _
+            .Replace("X=""525"" Y=""0"" AstB=""0.85"" AstT=""0.3"" AstV=""0.013"" Dist=""225""", "X=""450"" Y=""0"" AstB=""0.85"" AstT=""0.3"" AstV=""0.013"" Dist=""150""")
+        Dim tBeam As cDetObjBeamRC = Detail(ReadModel(tXml))(DetModelTypes.BeamsRC).DetObjects.Item(0)
+        Assert.Equal(500.0, tBeam.SDBeamObject.CLine.Length, 6)
+        Dim tTop As sDOBarCurtailRule = cAppDet.PrefMain.Memb.BeamRC.BarCurtail.TopBars.Int1
+        Dim tOver As List(Of sRebarExtentSingle) = BarsOf(tBeam.GetTopAstProf).Where(Function(b) b.X1 < 300 And b.X2 > 300).ToList()
+        Assert.NotEmpty(tOver)
+        Assert.All(tOver, Sub(b) Assert.True(b.X1 <= 291 - tTop.FracLen2 * myLn + 0.01 And b.X2 >= 309 + tTop.FracLen2 * myLn - 0.01, b.X1 & " " & b.X2))
+    End Sub
+
+    <Fact>
+    Public Sub BeamsGroupedUnderOneMarkGiveTheMasterTheTopSteelTheMembersAsk()
+        ' The y = 0 beam asks 3.6 over its interior support; the beams from B3 on are deeper, so
+        ' the y = 480 beam (1.8 there) is detailed on its own until the two are grouped under it.
+        Dim tXml As String = ExampleXml()
+        Dim tAt As Integer = tXml.IndexOf("<Caption>B3</Caption>")
+        tXml = tXml.Substring(0, tAt).Replace("AstT=""1.8""", "AstT=""3.6""") & tXml.Substring(tAt).Replace("<Depth>24</Depth>", "<Depth>30</Depth>")
+        Dim tDet As cDetailedModel = Detail(ReadModel(tXml))
+        Dim tCB As sSDRCContBeams = CType(tDet.GetSDModel(), sSDModel).ContBeams
+        Dim tIDs As List(Of Integer) = Enumerable.Range(1, tCB.Count).Where(Function(k) tCB(k).CLine.Pt1.Y = tCB(k).CLine.Pt2.Y).OrderByDescending(Function(k) tCB(k).CLine.Pt1.Y).ToList()
+        tDet.GenerateNewGroup(DetModelTypes.BeamsRC, "G1", New String() {"", tIDs(0).ToString, tIDs(1).ToString})
+        Dim tBeams As cDetailedObjects = tDet(DetModelTypes.BeamsRC).DetObjects
+        Dim tMaster As cDetObjBeamRC = Enumerable.Range(0, tBeams.Count).Select(Function(k) tBeams(k)).OfType(Of cDetObjBeamRC).First(Function(b) b.SequenceID = tCB(tIDs(0)).IDName)
+        Assert.True(tMaster.IsMaster)
+        Dim tOver As List(Of sRebarExtentSingle) = BarsOf(tMaster.GetTopAstProf).Where(Function(b) b.X1 < 300 And b.X2 > 300).ToList()
+        Assert.True(tOver.Sum(Function(b) cApp.RebarSet.Area(b.BarDesig)) >= 3.6)
+    End Sub
+
+    <Fact>
     Public Sub StirrupsRunOverEachSpanAndTightenWhereTheShearSteelAskedRises()
         ' The example with more shear steel asked toward the supports (0.03 at the quarter points,
         ' 0.05 at the columns) than the largest spacing gives.
@@ -431,6 +485,11 @@ Public Class DetailingTests
         Assert.True(tStack.IsRebarGenerated)
         Dim tCols As sEDColumnsRC = tStack.SDColumnObject.Columns
         Assert.Equal(2, tCols.Count)
+        ' A stack as long and turned alike but with fewer columns is not similar.
+        Dim tOther As sEDColumnStack = tStack.SDColumnObject
+        tOther.Columns = New sEDColumnsRC
+        tOther.Columns.Add(tCols(1))
+        Assert.False(cApp.CompareObjectsMatch(tStack.SDColumnObject, tOther, False))
         Dim tPref As sDOPrefColumn = cAppDet.PrefMain.Memb.ColumnRC
         For i As Integer = 1 To tCols.Count
             Dim tCol As sEDColumnRC = tCols(i)
@@ -486,6 +545,34 @@ Public Class DetailingTests
         Assert.All(tVer.Lines.PLines.Skip(1), Sub(p) Assert.Equal(144, Math.Abs(p.Points(p.Points.Count).Y - p.Points(1).Y) * tBV.ScaleY, 3))
         Dim tHor As sLineDotCall = tV.RebarCalls.Items.Skip(1).First(Function(c) c.CallOut.TextPt.Text.StartsWith("#4 @ ") And c.Lines.Count > 0)
         Assert.Equal(cApp.RebarSet.Area("#4") / (0.003 * 12 / 2), Val(tHor.CallOut.TextPt.Text.Substring(5)), 0)
+
+        ' In plan the vertical bars along the panel are dots at one spacing, as far from one end
+        ' of the panel as from the other.
+        Dim tDots() As Double = tPanel.DetQuadsVer(1).GenerateRebarCallsInPlan().Calls(1).Dots.Points.Skip(1).Select(Function(p) p.X).ToArray()
+        Assert.True(tDots.Length >= 2)
+        Assert.Equal(tDots(0), 240 - tDots.Last, 6)
+        Assert.All(Enumerable.Range(1, tDots.Length - 1), Sub(i) Assert.Equal(tDots(1) - tDots(0), tDots(i) - tDots(i - 1), 6))
+
+        ' A column at the panel's end: the quick plan shows the wall's outline beside the column's.
+        Dim tColXS As New sSDBeamXS With {.SectionType = ADIBeamSectionTypes.Rectangular, .TopB = 18, .BotB = 18, .Depth = 18}
+        Dim tCols As New sSDRCColumns(0)
+        tCols.Add(New sSDRCColumn With {.Center = tPanel.CLine.Pt2, .XSection = tColXS})
+        Dim tGroup As sEDWallGroup = tWall.SDWallObject
+        tGroup.FindAndAddColumns(tCols, 0.01)
+        Assert.Equal(1, tGroup.Columns.Count)
+        cAppDet.Detailer.UseQuickDetailing = True
+        Try
+            Assert.True(tGroup.GeneratePlanView().Plines.Count > 0)
+        Finally
+            cAppDet.Detailer.UseQuickDetailing = False
+        End Try
+        ' With a second panel turning off that end, as in an L, the column is found on both panels.
+        Dim tTurn As sEDWallPanel = tPanel
+        tTurn.CLine = New sLine2D(tPanel.CLine.Pt2, New sPoint2D(tPanel.CLine.Pt2.X + 240, tPanel.CLine.Pt2.Y))
+        tGroup.Panels.Add(tTurn)
+        tGroup.FindAndAddColumns(tCols, 0.01)
+        Assert.Equal(2, tGroup.Columns.Count)
+        Assert.All(tGroup.Columns.Items.Skip(1), Sub(c) Assert.Equal(tColXS.TopB, c.XSection.TopB))
     End Sub
 
     <Fact>
@@ -516,6 +603,17 @@ Public Class DetailingTests
         Dim tFirst As Double() = tYs()
         tStack.GenerateNewView(tBV)
         Assert.Equal(tFirst, tYs())
+
+        ' The layout of the stack's base story shows the stack, which runs up through the stories
+        ' above (numbered down from the top), with its name below its outline.
+        Dim tSub As cDetailedSubModel = tDet(DetModelTypes.WallStack)
+        Dim tLay As cDetBaseView = Enumerable.Range(0, tSub.BaseViews.Count).Select(Function(i) tSub.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.Framing)
+        Assert.True(tStack.SDWallObject.TopStoryID < tStack.SDWallObject.BaseStoryID)
+        tSub.GenerateNewView(tLay)
+        Dim tOL As New sBounds2D(0)
+        tLay.View2D.Areas.UpdateBounds(tOL)
+        Assert.True(tLay.View2D.Areas.Count > 0)
+        Assert.True(CType(tLay.View2D.Annotations.Item(1), sTextBox).RefPoint.Y < tOL.MinY)
     End Sub
 
     ''' <summary>
