@@ -417,13 +417,8 @@ Public Class cDWGWriter
                         Else
                             lineIndex = lineIndex + 1
                             ReDim Preserve myText(lineIndex)
-                            If len > temp Then
-                                myText(lineIndex) = myVals(colIndex)
-                                temp = len
-                            Else
-                                myText(lineIndex) = myVals(colIndex)
-                                temp = len
-                            End If
+                            myText(lineIndex) = myVals(colIndex)
+                            temp = len
                             ' Wrapping stops once more than five lines exist, and the remaining
                             ' words are ignored in the scale.
                             If lineIndex > 5 Then Exit For

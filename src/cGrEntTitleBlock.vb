@@ -788,9 +788,8 @@ Public Class cGrEntTitleBlock
 
     ''' <summary>
     ''' Cell (2, 1) of table "DrgNo", or cell (1, 1) in the full right-hand style. In the bottom and
-    ''' right drawing styles this is the drawing
-    ''' number; in the report header and view title styles it is the page number. An absent table
-    ''' reads as an empty string.
+    ''' right drawing styles this is the drawing number; in the report header and view title styles
+    ''' it is the page number. An absent table reads as an empty string.
     ''' </summary>
     Public Property DrawingNo() As String
         Get

@@ -219,9 +219,9 @@ Partial Public Structure sGMCLPath
     End Sub
 
     ''' <summary>
-    ''' This path must already have an array. Unless this path is empty, the first point of inPath is
-    ''' skipped so the joint is not listed twice, which relies on inPath starting where this path ends. For example, 4
-    ''' points plus a 3-point path give 6 points.
+    ''' This path must already have an array. Unless this path is empty, the first point of inPath
+    ''' is skipped so the joint is not listed twice, which relies on inPath starting where this path
+    ''' ends. For example, 4 points plus a 3-point path give 6 points.
     ''' </summary>
     Public Sub AddPath(ByVal inPath As sGMCLPath)
         Dim N0 As Integer
