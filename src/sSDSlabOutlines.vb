@@ -69,6 +69,7 @@ Public Structure sSDSlabOutlines
                     Exit Do
             End Select
         Loop
+        ReDim Preserve Items(i)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
@@ -262,11 +263,16 @@ Public Structure sSDSlabOutlines
                 Dim hasMatchingLine As Boolean = False
                 For k As Integer = 1 To chkCount
                     Dim lng As Double = chkLines.Lines(k).Length
+                    Dim matchCount As Integer = 0
                     For j As Integer = 1 To lineCount
                         If IsEqual(lng, allPoints.Points(j).W) Then
                             If allPoints.Points(j).CheckOnPoint(chkLines.Lines(k).GetMidPoint) Then
-                                hasMatchingLine = True
-                                Exit For
+                                ' The piece's own edge is also in the pool, so a neighbour needs a second match.
+                                matchCount = matchCount + 1
+                                If matchCount > 1 Then
+                                    hasMatchingLine = True
+                                    Exit For
+                                End If
                             End If
                         End If
                     Next

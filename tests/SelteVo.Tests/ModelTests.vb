@@ -49,6 +49,11 @@ Public Class ModelTests
         Dim tB As New sBounds2D(0)
         tFirst.Walls.GetCombinedOutlinesInPlan(WallColLocationTypes.Below).UpdateBounds(tB)
         Assert.Equal({594.0, 606.0, 240.0, 480.0}, {tB.MinX, tB.MaxX, tB.MinY, tB.MaxY})
+        ' A file cut off before a list's closing tag keeps just the items read.
+        Dim tLines() As String = File.ReadAllLines(RepoPath("examples/safe/model.xml"))
+        File.WriteAllLines(tName, tLines.Take(235))
+        Assert.Equal(2, ReadSDModel(tName, "SAFEDetailingModel").Slabs.Count)
+        File.Delete(tName)
     End Sub
 
     <Fact>
