@@ -102,7 +102,7 @@ Public Structure sSelectableList
             If (Index > 0 And Index <= Count()) Then
                 Items(Index) = Value
             ElseIf Index >= 0 Then
-                ReDim Preserve Items(Index)
+                If Items Is Nothing OrElse Index > Count() Then ReDim Preserve Items(Index)
                 Items(Index) = Value
             End If
         End Set
