@@ -139,6 +139,7 @@ Partial Public Structure sSymbol2D
       TempBr.Dispose()
 
       inPaper.ResetTransform()
+      TempMatrix.Dispose()
     End If
   End Function
 
@@ -176,6 +177,7 @@ Partial Public Structure sSymbol2D
       aBrush.Dispose()
 
       inPaper.ResetTransform()
+      TempMatrix.Dispose()
     End If
   End Function
 
@@ -401,7 +403,9 @@ Partial Public Structure sSymbol2D
     ' edge sits on the triangle base at y = -A.
     Y2 = CSng(-tmPA(nL).Pt1.Y - aSig.Height)
     aPT = New PointF(X2, Y2)
-    inPaper.DrawString(Caption, inFont, inBr, aPT)
+    Dim sCap As String = Caption
+    If TextProps.AllCaps = True Then sCap = sCap.ToUpper
+    inPaper.DrawString(sCap, inFont, inBr, aPT)
   End Function
 
   Public Property DrawProperties() As sDrawProperties Implements iGraphicEntity2D.DrawProperties
@@ -647,15 +651,15 @@ Partial Public Structure sSymbol2D
     Next i
     If inType = SectionMarkTypes.CircTriLine Then
       Dim x1, y1 As Single
-      x1 = CSng(tmPA.Item(nL - 1).Pt1.X - aL1)
-      y1 = CSng(tmPA.Item(nL - 1).Pt1.Y - aL1)
+      x1 = CSng(tmPA.Item(nL - 1).Pt1.X)
+      y1 = CSng(tmPA.Item(nL - 1).Pt1.Y)
       pt = New sPoint2D(x1, y1)
       Call inGRF.WriteCircle2D(pt, aL1, DrawProps)
     End If
     '=============================================
     Dim X2, Y2 As Single
     X2 = CSng(tmPA(nL).Pt1.X)
-    Y2 = CSng(-tmPA(nL).Pt1.Y - zW)
+    Y2 = CSng(inLine.Pt1.Y - A - tf)
     pt = New sPoint2D(X2, Y2)
     tb = New sTextBox(Caption, pt, slicE)
     Call inGRF.WriteTextBox2D(tb)
