@@ -910,6 +910,7 @@ Partial Public Structure sView2D
                     End If
                     If (sSBT <> "") Then
                         If (VCSBTP.AllCaps = True) Then sSBT = sSBT.ToUpper
+                        xF.Dispose()
                         xF = VCSBTP.GetFont
                         sz = inPaper.MeasureString(sSBT, xF)
                         vcHt = vcHt + sz.Height * 1.25
