@@ -662,6 +662,7 @@ Partial Public Structure sSymbol2D
     Y2 = CSng(inLine.Pt1.Y - A - tf)
     pt = New sPoint2D(X2, Y2)
     tb = New sTextBox(Caption, pt, slicE)
+    If TextProps.AllCaps = True Then tb.Text = tb.Text.ToUpper
     Call inGRF.WriteTextBox2D(tb)
   End Function
 
