@@ -289,7 +289,9 @@ Public Structure sSectionCut2D
         Dim y1 As Single = -ls(nl).Pt1.Y - TextSize.Height
 
         Dim pt As PointF = New PointF(x1, y1)
-        inPaper.DrawString(Me.Caption, inFont, inBr, pt)
+        Dim txt As String = Me.Caption
+        If TextProps.AllCaps Then txt = txt.ToUpper
+        inPaper.DrawString(txt, inFont, inBr, pt)
 
         'Draw callout  ref tag over circle
         If inType = SectionMarkTypes.CircTriLine Then
