@@ -209,6 +209,7 @@ Public Structure sSectionCut2D
                 linePen.Dispose()
                 Br.Dispose()
                 inPaper.ResetTransform()
+                mat.Dispose()
             End If
         End With
 
