@@ -805,8 +805,7 @@ Public Structure sSDWaffleOutlines
     Public Function ReadFromXML(ByRef inFile As cXMLFile, _
                                 ByVal inEndTag As String) As Boolean
         ' Starts with 10 slots and grows by 10 past the needed index. The array is trimmed to the
-        ' items read only when inEndTag is met. If the file ends first, Count includes the unused
-        ' spare slots.
+        ' items read.
         Dim ii As Integer = 10
 
         ReDim Items(ii)
@@ -831,6 +830,7 @@ Public Structure sSDWaffleOutlines
             End Select
 
         End While
+        ReDim Preserve Items(i)
     End Function
 
     Public Function WriteToXML(ByRef inFile As cXMLFile, _

@@ -423,8 +423,7 @@ Public Structure sSDRCWalls
 
         aCount = 10
         ' Reading discards any existing items. Slots grow ten at a time and are trimmed to the
-        ' read count only when inEndTag is met; if the file ends first, Count includes the
-        ' unfilled spare slots.
+        ' read count.
         ReDim Items(aCount)
         aCount = 0
         With inFile
@@ -445,6 +444,7 @@ Public Structure sSDRCWalls
                 End If
             Loop
         End With
+        ReDim Preserve Items(aCount)
     End Function
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         Dim i As Integer
@@ -760,6 +760,7 @@ Public Structure sSDRCColumns
                 End If
             Loop
         End With
+        ReDim Preserve Items(aCount)
     End Function
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         Dim i As Integer

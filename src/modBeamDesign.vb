@@ -118,8 +118,7 @@ Public Structure sSDOpeningOutlines
             Select Case inFile.TagText
                 Case "OpeningOutline"
                     i += 1
-                    ' Grows in steps of 10 to avoid a ReDim per outline. If the file ends before
-                    ' inEndTag, the spare slots are not trimmed and Count includes empty outlines.
+                    ' Grows in steps of 10 to avoid a ReDim per outline.
                     If i > Items.GetUpperBound(0) Then ReDim Preserve Items(i + 10)
                     Items(i).ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag
@@ -127,6 +126,7 @@ Public Structure sSDOpeningOutlines
                     ReDim Preserve Items(i) : Exit Do
             End Select
         Loop
+        ReDim Preserve Items(i)
     End Function
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer, ByVal inTag As String) As Boolean
         With inFile

@@ -542,11 +542,10 @@ Public Structure sSDRCBeams
                     End If
                     Items(aCnt).ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag
-                    ' The padding is trimmed only when the end tag is reached. If the file ends
-                    ' first, Count also includes the unused default slots.
                     ReDim Preserve Items(aCnt)
                     Exit While
             End Select
         End While
+        ReDim Preserve Items(aCnt)
     End Function
 End Structure

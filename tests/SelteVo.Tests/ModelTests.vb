@@ -53,6 +53,8 @@ Public Class ModelTests
         Dim tLines() As String = File.ReadAllLines(RepoPath("examples/safe/model.xml"))
         File.WriteAllLines(tName, tLines.Take(235))
         Assert.Equal(2, ReadSDModel(tName, "SAFEDetailingModel").Slabs.Count)
+        File.WriteAllLines(tName, tLines.Take(501))
+        Assert.Equal(6, ReadSDModel(tName, "SAFEDetailingModel").Beams.Count)
         File.Delete(tName)
     End Sub
 
