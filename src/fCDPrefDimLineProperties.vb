@@ -213,19 +213,19 @@ Public Class fCDPrefDimLineProperties
         ' Arrow Sizing
         With cboArrowSizeStart.Items ' Symbol Tags
             cboArrowSizeStart.Items.Clear()
-            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, CDbl(0.5), "Small", 0)
-            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, CDbl(1.0), "Normal", 0)
-            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, CDbl(1.5), "Large", 0)
-            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, CDbl(2.0), "Extra Large", 0)
+            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, 0.5, "Small", 0)
+            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, 1.0, "Normal", 0)
+            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, 1.5, "Large", 0)
+            Call AddToCBox(cboArrowSizeStart, myDatArSizeStart, 2.0, "Extra Large", 0)
         End With
         cboArrowSizeStart.SelectedIndex = 0
 
         ' End Arrow Sizing
         cboArrowSizeEnd.Items.Clear()
-        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, CDbl(0.5), "Small", 0)
-        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, CDbl(1.0), "Normal", 0)
-        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, CDbl(1.5), "Large", 0)
-        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, CDbl(2.0), "Extra Large", 0)
+        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, 0.5, "Small", 0)
+        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, 1.0, "Normal", 0)
+        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, 1.5, "Large", 0)
+        Call AddToCBox(cboArrowSizeEnd, myDatArSizeEnd, 2.0, "Extra Large", 0)
         cboArrowSizeEnd.SelectedIndex = 0
         ' Exit
         myCalledInternal = False
