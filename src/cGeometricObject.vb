@@ -729,12 +729,12 @@ Partial Public Class cGeometricObject
                         Else
                             cApp.HandleException(Nothing, "cGeometricObject.NotValid", .Label & " is not a valid value " & inText, _
                              ExceptionActions.AddToLog, ExceptionLevels.Serious)
-                            Return CType(.Value, String)
+                            Return .Value
                         End If
                     Catch ex As Exception
                         cApp.HandleException(Nothing, "cGeometricObject.NotValid", .Label & " is not a valid value " & inText, _
                          ExceptionActions.AddToLog, ExceptionLevels.Serious)
-                        Return CType(.Value, String)
+                        Return .Value
                     End Try
 
                 Case Else
