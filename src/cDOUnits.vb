@@ -375,7 +375,7 @@ Partial Public Structure sDODrawingSetup
     ''' </summary>
     Public Sub InitializeForUnits(ByVal inUnitCode As Integer)
         Select Case inUnitCode
-            Case 1, 2, 3, 4
+            Case eDataBaseUnits.Eng_lb_in, eDataBaseUnits.Eng_lb_ft, eDataBaseUnits.Eng_Kip_in, eDataBaseUnits.Eng_Kip_ft
                 DrgUnits = "in"
                 DrgSizeUnits = "in"
                 DrgSizesID = 3 'ANSI Engineering
