@@ -799,8 +799,7 @@ Public Structure sEDWallGroup
         Dim matchFailed As Boolean
 
         Try
-            Dim castObj As Object = obj
-            tw = CType(castObj, sEDWallGroup)
+            tw = CType(obj, sEDWallGroup)
 
             'Set temptolerances
             tol = cApp.Tol.PointMerge
