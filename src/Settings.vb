@@ -607,7 +607,7 @@ Public Structure sArrowHead
          Try
             Me.HeadType = CInt(System.Enum.Parse(GetType(ArrowHeadTypes), inVars(1)))
          Catch ex2 As Exception
-            Me.HeadType = 0
+            Me.HeadType = ArrowHeadTypes.None
          End Try
       End Try
       If itest > 1 Then
@@ -632,7 +632,7 @@ Public Structure sArrowHead
          ' Unrecognised names fall back to 0.
          Me.HeadType = CInt([Enum].Parse(GetType(ArrowHeadTypes), str))
       Catch
-         Me.HeadType = 0
+         Me.HeadType = ArrowHeadTypes.None
       End Try
       ' Filled defaults to False here, though both scale constructors set it True.
       Me.Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
