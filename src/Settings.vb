@@ -740,8 +740,7 @@ Public Structure sObjParam
       With Me
          ' Assigning a structure copies every field. The fields are strings and value types, so
          ' the copy is independent.
-         Dim arg As sObjParam = Me
-         Return arg
+         Return Me
       End With
    End Function
    'convert units of this parameter...
