@@ -793,8 +793,8 @@ Partial Public Class cGeometricObject
                 'for now assume not and operator to proceed
                 VarLen = inVarIDs(ind).Length
 
-                ' InStr finds only the first occurrence, and each of the two passes replaces one
-                ' occurrence per name. A name used a third time stays as text.
+                ' FindWholeName finds only the first occurrence, and each of the two passes replaces
+                ' one occurrence per name. A name used a third time stays as text.
                 Pos = FindWholeName(inExp, inVarIDs(ind))
                 If Pos > 0 Then
                     'replace name with value
