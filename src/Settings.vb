@@ -607,7 +607,7 @@ Public Structure sArrowHead
          Try
             Me.HeadType = CInt(System.Enum.Parse(GetType(ArrowHeadTypes), inVars(1)))
          Catch ex2 As Exception
-            Me.HeadType = 0
+            Me.HeadType = ArrowHeadTypes.None
          End Try
       End Try
       If itest > 1 Then
@@ -632,7 +632,7 @@ Public Structure sArrowHead
          ' Unrecognised names fall back to 0.
          Me.HeadType = CInt([Enum].Parse(GetType(ArrowHeadTypes), str))
       Catch
-         Me.HeadType = 0
+         Me.HeadType = ArrowHeadTypes.None
       End Try
       ' Filled defaults to False here, though both scale constructors set it True.
       Me.Filled = cXMLFile.FindBoolAttrFromPairList(inList, "Filled", False)
@@ -740,8 +740,7 @@ Public Structure sObjParam
       With Me
          ' Assigning a structure copies every field. The fields are strings and value types, so
          ' the copy is independent.
-         Dim arg As sObjParam = Me
-         Return arg
+         Return Me
       End With
    End Function
    'convert units of this parameter...
