@@ -450,7 +450,6 @@ Partial Public Class cDetObjBeamRC
         'create BackGround from Cline
         Dim cbnd3D As New sBounds3D(-1.0!, bound.MinY - 1.0! * db, -1.0!, pt13.Length() + 2 * myTol.SuppDistTol / 2, bound.MaxY + 1.0! * db, 100.0!)
         Dim offsetD As Double = bound.Near
-        Dim ok As Boolean
         pt13 = pt13.GetOffsetLine(offsetD)
         ' The line grows by half the support tolerance at each end so the end supports fall
         ' inside the view. The move at the end of this function takes that half tolerance back
@@ -597,7 +596,6 @@ Partial Public Class cDetObjBeamRC
         'create BackGround from Cline
         Dim cbnd3D As New sBounds3D(-1.0!, bound.MinY - 1.0! * db, -1.0!, pt13.Length() + 2 * myTol.SuppDistTol / 2, bound.MaxY + 1.0! * db, 100.0!)
         Dim offsetD As Double = bound.Near
-        Dim ok As Boolean
         pt13 = pt13.GetOffsetLine(offsetD)
         pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
         Dim cL As New sLine3D(pt13)
