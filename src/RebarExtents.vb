@@ -540,7 +540,6 @@ Public Structure sRebarExtents
         Dim lact As Integer
         Dim lans As New sLineDotCalls(lCount)
         Dim lp As Integer, lp2 As Integer
-        Dim lDist As Double
         Dim lchkd(lCount) As Boolean
         lact = 0
         For lp = 1 To lCount
