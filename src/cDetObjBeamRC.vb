@@ -3465,7 +3465,6 @@ Partial Public Class cDetObjBeamRC
             Return FunctionResponse.OK
         Catch ex As System.Exception
             ' A read failure is reported to the caller and the schedule is left as it was.
-            Dim oo As Boolean = cApp.ForRelease
             Return FunctionResponse.NotOK
         End Try
     End Function
