@@ -58,7 +58,7 @@ Public Class fCDPrefDrawingSetupNew
 
     Private Sub Form_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         myInternal = True
-        cApp.ConfromFormToZENLELIXStandards(CType(Me, Form))
+        cApp.ConfromFormToZENLELIXStandards(Me)
         myViewer = New cGrViewerDrawing(picDrawing)
         With myViewer
             .ShowGrid = False
