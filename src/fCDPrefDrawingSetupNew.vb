@@ -648,22 +648,22 @@ Public Class fCDPrefDrawingSetupNew
     ''' </summary>
     Private Sub cboSclBeamEle_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSclBeamEle.SelectedIndexChanged
         If myInternal Then Exit Sub
-        mySclIDBeamEle = cAppDet.DrgScales.GetFactor(CInt(cboSclBeamEle.SelectedIndex + 1))
+        mySclIDBeamEle = cAppDet.DrgScales.GetFactor(cboSclBeamEle.SelectedIndex + 1)
     End Sub
 
     Private Sub cboSclBeamXS_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSclBeamXS.SelectedIndexChanged
         If myInternal Then Exit Sub
-        mySclIDBeamXs = cAppDet.DrgScales.GetFactor(CInt(cboSclBeamXS.SelectedIndex + 1))
+        mySclIDBeamXs = cAppDet.DrgScales.GetFactor(cboSclBeamXS.SelectedIndex + 1)
     End Sub
 
     Private Sub cboSclSlabPlan_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSclSlabPlan.SelectedIndexChanged
         If myInternal Then Exit Sub
-        mySclIDSlabPlan = cAppDet.DrgScales.GetFactor(CInt(cboSclSlabPlan.SelectedIndex + 1))
+        mySclIDSlabPlan = cAppDet.DrgScales.GetFactor(cboSclSlabPlan.SelectedIndex + 1)
     End Sub
 
     Private Sub cboSclSlabXS_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboSclSlabXS.SelectedIndexChanged
         If myInternal Then Exit Sub
-        mySclIDSlabXS = cAppDet.DrgScales.GetFactor(CType(cboSclSlabXS.SelectedIndex + 1, Integer))
+        mySclIDSlabXS = cAppDet.DrgScales.GetFactor(cboSclSlabXS.SelectedIndex + 1)
     End Sub
 
     ''' <summary>
