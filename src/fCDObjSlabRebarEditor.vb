@@ -430,7 +430,7 @@ Public Class fCDObjSlabRebarEditor
 
                     .SetColumnCaps(New String() {"Distance" & LUnit, "Min. Ast" & AstUnit, "Req. Ast" & AstUnit, "Prov. Ast" & AstUnit, "Difference" & AstUnit, "Diff. %"})
                     .SetColWidths(New Integer() {75, 75, 75, 75, 75, 60})
-                    CType(.flxMain, DataGridView).ColumnHeadersHeight = 36
+                    .flxMain.ColumnHeadersHeight = 36
                     .Text = "Strip Reinforcement: " & myDR.Caption
                     .GridData = ITab
                     .MainFileName = cAppDet.SafeModelFileName
