@@ -850,13 +850,11 @@ Public Structure sRebarShape
     End Function
     Private Function GetBendLip(ByVal inCode As RebarEndCodes) As Double
         Dim a As Double = AngleForEndCode(inCode)
-        Dim retVal As Double = cApp.DesignCodeRC.RebarBendExtension(Dia, a, UsedFor)
-        Return retVal
+        Return cApp.DesignCodeRC.RebarBendExtension(Dia, a, UsedFor)
     End Function
     Private Function GetBendRad(ByVal inCode As RebarEndCodes) As Double
         Dim a As Double = AngleForEndCode(inCode)
-        Dim retVal As Double = cApp.DesignCodeRC.RebarBendRadius(Dia, a)
-        Return retVal
+        Return cApp.DesignCodeRC.RebarBendRadius(Dia, a)
     End Function
     ''' <summary>
     ''' The lip run grows with the diameter, while GetCurtailLipY is a fixed 2 whatever the
