@@ -2535,8 +2535,7 @@ Partial Public Class cDetObjBeamRC
             ' MinAstT is a percentage of web width times depth. For example, 0.5 with web 12
             ' and depth 24 gives 0.5 × 12 × 24 / 100 = 1.44. Without EnforceMinAst the result
             ' is 0, so callers keep their own value.
-            Dim minAst As Double = myDetPref.BarSelect.MinAstT * xsp.WebT * xsp.Depth / 100
-            Return minAst
+            Return myDetPref.BarSelect.MinAstT * xsp.WebT * xsp.Depth / 100
         End If
         Return 0
     End Function
