@@ -110,8 +110,7 @@ Public Class cDetSubModelWallStacks
 
         Dim newView As New sView2D("Test")
         Dim nObjs As Integer = DetObjects.Count
-        Dim cloudThk As Double = cAppDet.PrefMain.Drg.Setup.TextGapInModelUnits
-        cloudSetBack = cloudThk
+        cloudSetBack = cAppDet.PrefMain.Drg.Setup.TextGapInModelUnits
 
         Dim detWallStack As cDetObjWallStackRC
         Dim ol As sPolygons2D
