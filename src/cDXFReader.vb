@@ -69,8 +69,7 @@ Public Class cDXFReader
         ''' Z is dropped; only the plan position is used.
         ''' </summary>
         Public Function ToCircle2D() As sCircle2D
-            Dim aCircle As New sCircle2D(Rad, Center.X, Center.Y)
-            Return aCircle
+            Return New sCircle2D(Rad, Center.X, Center.Y)
         End Function
         ''' <summary>
         ''' Approximates the circle by inPtCount points, giving an outline with no fill.
