@@ -340,8 +340,7 @@ Partial Public Class cDetObjBeamRC
     '
     Public Overrides Function Bounds() As sBounds3D
         With mySDObj.CLine
-            Dim bound As New sBounds3D(.Pt1.X, .Pt1.Y, .LevelZ, .Pt2.X, .Pt2.Y, .LevelZ)
-            Return bound
+            Return New sBounds3D(.Pt1.X, .Pt1.Y, .LevelZ, .Pt2.X, .Pt2.Y, .LevelZ)
         End With
     End Function
     '
