@@ -82,8 +82,7 @@ Public Structure sRectangle2D
     End Function
 
     Public Function GetMidPoint() As sPoint2D
-        Dim MidPt As New sPoint2D(GetMidX(), GetMidY())
-        Return MidPt
+        Return New sPoint2D(GetMidX(), GetMidY())
     End Function
 
     Public Sub Inflate(ByVal inDx As Double, ByVal inDy As Double, Optional ByVal IsRelative As Boolean = True)
