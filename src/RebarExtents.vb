@@ -67,8 +67,7 @@ Public Structure sRebarExtentStirrup
         End Set
     End Property
     Public Function GetCalloutInPlan(ByVal inCallX As Double, ByVal inBarY As Double, ByVal inDy As Double, ByVal inLocation As SurfaceLocations, ByVal inLayerID As RebarStripLayerTypes) As sLineDotCall Implements iRebarExtent.GetCalloutInPlan
-        Dim lldc As sLineDotCall
-        Return lldc
+        Return Nothing
     End Function
     ''' <summary>
     ''' The run in elevation: the first and last stirrups of the run as lines the height of the
