@@ -539,14 +539,13 @@ Public Structure sEDColumnStack
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements System.IComparable.CompareTo
-        Dim toObj As Object = CObj(obj)
         ' The result is an ObjectCompareResults level, not a sort order. It stays None when
         ' the centreline lengths or base angles differ, or when obj is not a sEDColumnStack,
         ' since the cast exception is swallowed.
         Dim _return As Integer = ObjectCompareResults.None
         Try
             Dim toObject As sEDColumnStack
-            toObject = CType(toObj, sEDColumnStack)
+            toObject = CType(obj, sEDColumnStack)
             Dim inTol As Double = Tol.PointMerge
             If IsEqual(CLine.Length, toObject.CLine.Length) And _
                IsEqual(GetBaseAngle, toObject.GetBaseAngle) Then
