@@ -546,7 +546,6 @@ Public Structure sEDColumnStack
         Try
             Dim toObject As sEDColumnStack
             toObject = CType(obj, sEDColumnStack)
-            Dim inTol As Double = Tol.PointMerge
             If IsEqual(CLine.Length, toObject.CLine.Length) And _
                IsEqual(GetBaseAngle, toObject.GetBaseAngle) Then
                 Dim bNoMatch As Boolean = (Me.Columns.Count <> toObject.Columns.Count)
