@@ -169,16 +169,12 @@ Public Structure sEDBeamHRS : Implements IComparable
     ' Only None or PartailMatch is returned. PartailMatch needs lengths equal per cApp.IsEqual
     ' and matching sections.
     Dim tRtnVal As ObjectCompareResults = ObjectCompareResults.None
-    Dim tTol As Double
     Dim tFromObj As sEDBeamHRS
-    Dim tBool As Boolean
     Try
       ' A boxed object of another type throws here, and the result stays None.
       tFromObj = CType(obj, sEDBeamHRS)
-      tTol = cApp.Tol.PointMerge
       If cApp.IsEqual(Me.CLine.Length, tFromObj.CLine.Length) Then
         '--- check the xsection
-        tBool = False
         If cApp.CompareObjectsMatch(Me.XSection, tFromObj.XSection, False) Then
           tRtnVal = ObjectCompareResults.PartailMatch ' length and xsection
         End If
