@@ -229,12 +229,10 @@ Public Structure sEDColumnStackHRS : Implements IComparable
     ' Returns None when lengths differ. Otherwise columns are compared by position: any mismatch
     ' gives NoMatch, else PartailMatch.
     Dim tRtnVal As ObjectCompareResults = ObjectCompareResults.None
-    Dim tTol As Double
     Dim tFromObj As sEDColumnStackHRS
     Dim tBool As Boolean
     Try
       tFromObj = CType(obj, sEDColumnStackHRS)
-      tTol = cApp.Tol.PointMerge
       If cApp.IsEqual(Me.CLine.Length, tFromObj.CLine.Length) Then
         '--- check the xsection
         tBool = (tFromObj.Columns.Count <> Me.Columns.Count)
