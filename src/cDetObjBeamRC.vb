@@ -904,13 +904,7 @@ Partial Public Class cDetObjBeamRC
     End Function
     Private Function GenerateRebarElevationView(ByVal inX1 As Double, ByVal inX2 As Double) As sView2D
         Dim outView As New sView2D("Temp")
-        Dim callX0 As Double
-        Dim callDx1 As Double
-        Dim callDy1 As Double
         cAppDet.CurrentDetObj = Me
-        callX0 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits
-        callDx1 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits
-        callDy1 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits * 1.5
 
         Return outView
     End Function
