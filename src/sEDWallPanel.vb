@@ -777,7 +777,6 @@ Partial Public Structure sEDWallPanel 'RC Wall Panel (Pier, Sprandel, Beams)
   ''' </summary>
   Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
     'Compare the two structures to see if they are the same
-    Dim toler As Double
     Dim res As ObjectCompareResults
     Dim oth As sEDWallPanel, flagMatch, dQMismatch As Boolean
     Dim i, iMax As Integer
@@ -785,7 +784,6 @@ Partial Public Structure sEDWallPanel 'RC Wall Panel (Pier, Sprandel, Beams)
     Try
       res = ObjectCompareResults.None
       oth = CType(obj, sEDWallPanel)
-      toler = cApp.Tol.PointMerge
 
       'Check general plan lines
       If cApp.IsEqual(Me.CLine.Length(), oth.CLine.Length()) And _
