@@ -262,7 +262,6 @@ Partial Public Class cDetailerMain
         Dim lSecBoundsPaper As sBounds2D
         Dim lSectionBoundsModel As mStructModels.sBounds3D
         Dim lSectionDetailView As cDetBaseView
-        Dim lXOffset As Double
         Dim lSectionView As sView2D
         Dim lLine As sLine3D
         Dim lRefPoint3D As New sPoint3D
@@ -280,8 +279,6 @@ Partial Public Class cDetailerMain
 
             lSecBoundsPaper = New sBounds2D(0, -36, lXline.Length, 36)
             ''allocate enough space so that labelling doesnt take place too often
-
-            lXOffset = inDx1
 
             'define a view in paper coordinates that matches a cut at Xline
 
