@@ -340,8 +340,7 @@ Partial Public Class cDetObjBeamRC
     '
     Public Overrides Function Bounds() As sBounds3D
         With mySDObj.CLine
-            Dim bound As New sBounds3D(.Pt1.X, .Pt1.Y, .LevelZ, .Pt2.X, .Pt2.Y, .LevelZ)
-            Return bound
+            Return New sBounds3D(.Pt1.X, .Pt1.Y, .LevelZ, .Pt2.X, .Pt2.Y, .LevelZ)
         End With
     End Function
     '
@@ -450,7 +449,6 @@ Partial Public Class cDetObjBeamRC
         'create BackGround from Cline
         Dim cbnd3D As New sBounds3D(-1.0!, bound.MinY - 1.0! * db, -1.0!, pt13.Length() + 2 * myTol.SuppDistTol / 2, bound.MaxY + 1.0! * db, 100.0!)
         Dim offsetD As Double = bound.Near
-        Dim ok As Boolean
         pt13 = pt13.GetOffsetLine(offsetD)
         ' The line grows by half the support tolerance at each end so the end supports fall
         ' inside the view. The move at the end of this function takes that half tolerance back
@@ -597,7 +595,6 @@ Partial Public Class cDetObjBeamRC
         'create BackGround from Cline
         Dim cbnd3D As New sBounds3D(-1.0!, bound.MinY - 1.0! * db, -1.0!, pt13.Length() + 2 * myTol.SuppDistTol / 2, bound.MaxY + 1.0! * db, 100.0!)
         Dim offsetD As Double = bound.Near
-        Dim ok As Boolean
         pt13 = pt13.GetOffsetLine(offsetD)
         pt13.ExpandShrink(myTol.SuppDistTol / 2.0!, myTol.SuppDistTol / 2.0!, False)
         Dim cL As New sLine3D(pt13)
@@ -907,13 +904,7 @@ Partial Public Class cDetObjBeamRC
     End Function
     Private Function GenerateRebarElevationView(ByVal inX1 As Double, ByVal inX2 As Double) As sView2D
         Dim outView As New sView2D("Temp")
-        Dim callX0 As Double
-        Dim callDx1 As Double
-        Dim callDy1 As Double
         cAppDet.CurrentDetObj = Me
-        callX0 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits
-        callDx1 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits
-        callDy1 = cAppDet.PrefMain.Drg.Setup.CallOutSizeInModelUnits * 1.5
 
         Return outView
     End Function
@@ -2537,8 +2528,7 @@ Partial Public Class cDetObjBeamRC
             ' MinAstT is a percentage of web width times depth. For example, 0.5 with web 12
             ' and depth 24 gives 0.5 × 12 × 24 / 100 = 1.44. Without EnforceMinAst the result
             ' is 0, so callers keep their own value.
-            Dim minAst As Double = myDetPref.BarSelect.MinAstT * xsp.WebT * xsp.Depth / 100
-            Return minAst
+            Return myDetPref.BarSelect.MinAstT * xsp.WebT * xsp.Depth / 100
         End If
         Return 0
     End Function
@@ -3467,7 +3457,6 @@ Partial Public Class cDetObjBeamRC
             Return FunctionResponse.OK
         Catch ex As System.Exception
             ' A read failure is reported to the caller and the schedule is left as it was.
-            Dim oo As Boolean = cApp.ForRelease
             Return FunctionResponse.NotOK
         End Try
     End Function
