@@ -514,8 +514,7 @@ Public Structure sTextTable
         For r As Integer = 1 To tNR
             For c As Integer = 1 To tNC
                 If Text(r, c).Text <> "" Then
-                    Dim tTB As sTextBox = GetCellTextBox(r, c)
-                    tTB.Draw2D(inPaper, inViewer)
+                    GetCellTextBox(r, c).Draw2D(inPaper, inViewer)
                 End If
             Next
         Next
@@ -682,8 +681,7 @@ Public Structure sTextTable
 
     Public Sub UpdateBounds(ByRef inBound As sBounds2D) Implements iGraphicEntity2D.UpdateBounds
         If Not Alive Then Exit Sub
-        Dim tR As sRectangle2D = DrawingBorder()
-        tR.UpdateBounds(inBound)
+        DrawingBorder().UpdateBounds(inBound)
     End Sub
 
     Public Function SelectAtPoint(ByVal inX As Double, ByVal inY As Double) As Boolean Implements iGraphicEntity2D.SelectAtPoint
@@ -791,13 +789,11 @@ Public Structure sTextTable
     End Sub
 
     Public Sub Clip(ByVal inPg As sPolygon2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
-        Dim tR As sRectangle2D = DrawingBorder()
-        If Not ClipKeeps(inPg.CheckPointInside(tR.GetMidPoint), inRetain) Then Alive = False
+        If Not ClipKeeps(inPg.CheckPointInside(DrawingBorder().GetMidPoint), inRetain) Then Alive = False
     End Sub
 
     Public Sub Clip(ByVal inRect As sRectangle2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
-        Dim tR As sRectangle2D = DrawingBorder()
-        If Not ClipKeeps(inRect.CheckPointInside(tR.GetMidPoint), inRetain) Then Alive = False
+        If Not ClipKeeps(inRect.CheckPointInside(DrawingBorder().GetMidPoint), inRetain) Then Alive = False
     End Sub
 #End Region
 
