@@ -1147,8 +1147,7 @@ Public Structure sFraction
   ' <returns>The absolute value of the fraction</returns>
   Public Function Abs() As sFraction
     ' Math is qualified because this structure's own Abs hides the imported System.Math.Abs.
-    Dim ret As New sFraction(Math.Abs(num), den)
-    Return ret
+    Return New sFraction(Math.Abs(num), den)
   End Function
 #End Region
 
