@@ -317,12 +317,10 @@ Public Class cDetailedObject
 	End Function
 
 	Public Overridable Function GetRebarCage() As sRebarPlines3D
-		Dim rPLines As New sRebarPlines3D(0)
-		Return rPLines
+		Return New sRebarPlines3D(0)
 	End Function
 	Public Overridable Function GetConcreteSurfaces() As sGMAreas
-		Dim aList As New sGMAreas(0)
-		Return aList
+		Return New sGMAreas(0)
 	End Function
 	''' <summary>
 	''' The base class supports no rebar editing and always reports NotOK.
