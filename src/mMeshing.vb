@@ -1027,7 +1027,6 @@ Partial Module mMeshing
         Dim path2() As sGMPoint
         Dim path3() As sGMPoint
         Dim path4() As sGMPoint
-        Dim Area2() As sGMArea
         Dim AreasFin(,) As sGMPoint
         ' Quarter counts round down: inNTheta = 22 gives 5 per quarter and 20 around. A value
         ' below 4 gives 0.
@@ -1043,8 +1042,7 @@ Partial Module mMeshing
         path4 = PathFromArcUsingUnitInterval(inR, inR, 0, 90, divC)
         AreasFin = GenPointsInRegionFromBoundary(path1, path2, path3, _
                                         path4, divC, divC)
-        Area2 = GenerateMeshFromPointArray(AreasFin, True, inDispTag)
-        Return Area2
+        Return GenerateMeshFromPointArray(AreasFin, True, inDispTag)
     End Function
     Function MeshCircleStraightSegment(inR1 As Double, inR2 As Double, _
                                inT1 As Double, inT2 As Double, _
@@ -1239,7 +1237,6 @@ Partial Module mMeshing
         Dim PathH2() As sGMPoint 'Counter Clockwise
         Dim PathV1() As sGMPoint 'Clockwise
         Dim PathV2() As sGMPoint  'Clockwise
-        Dim AreaQ() As sGMArea
         Dim CL1(,) As sGMPoint
         Dim Bnd As sGMLine
         divX = GenerateRegularInterval(0, 1, inDivX)
@@ -1257,8 +1254,7 @@ Partial Module mMeshing
         PathV2 = PathFromLineUsingUnitInterval(inLine2, divY)
 
         CL1 = GenPointsInRegionFromBoundary(PathH1, PathH2, PathV1, PathV2, divX, divY)
-        AreaQ = GenerateMeshFromPointArray(CL1, True, "")
-        Return AreaQ
+        Return GenerateMeshFromPointArray(CL1, True, "")
     End Function
     Function MeshSurfaceFromLineToArc(inHy As Double, _
                                       ByVal inZ0 As Double, _
@@ -1318,7 +1314,6 @@ Partial Module mMeshing
         Dim PathL2 As sGMPoints
         Dim PathA1 As sGMPoints
         Dim PathA2 As sGMPoints
-        Dim Area1() As sGMArea
         Dim UBound2 As Long
         Dim AreasPoints(,) As sGMPoint  'Clockwise
         Dim Bnd As sGMLine
@@ -1344,8 +1339,7 @@ Partial Module mMeshing
                                         PathA2.Points, _
                                         PathL2.Points, _
                                         divX, divT)
-        Area1 = GenerateMeshFromPointArray(AreasPoints, True, inDispTag)
-        Return Area1
+        Return GenerateMeshFromPointArray(AreasPoints, True, inDispTag)
     End Function
     Function WrapMeshOnCylinder(inMesh() As sGMArea, inR As Double, _
                        inT1 As Double, inT2 As Double, _
