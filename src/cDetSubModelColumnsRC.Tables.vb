@@ -46,7 +46,7 @@ Partial Public Class cDetSubModelColumnsRC
         For c As Integer = 1 To stacks.Length
             Dim sectViews As sViews2D = stacks(c - 1).GenerateSectionViewsForTable()
             For k As Integer = 1 To sectViews.Count
-                Dim storyIDs() As String = CStr(sectViews.Items(k).Tag).Split(",".ToCharArray)
+                Dim storyIDs() As String = sectViews.Items(k).Tag.Split(",".ToCharArray)
                 Dim story1 As Integer = CInt(storyIDs(0))
                 Dim story2 As Integer = CInt(storyIDs(1))
                 If story1 >= 1 And story2 <= nStorys Then
