@@ -473,7 +473,6 @@ Partial Public Structure sCurveSegment
     ''' Reads back what WriteToXML(inFile, inTabs, inTag) writes, up to inEndTag.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
-        Dim tCount As Integer = 0
         Dim tInd As Integer = 0
         Dim tList() As String
         Tension = 0
@@ -486,8 +485,7 @@ Partial Public Structure sCurveSegment
                 Case "Tension" : Tension = inFile.ValDouble
                 Case "Offset" : Offset = inFile.ValDouble
                 Case "Count"
-                    tCount = inFile.ValInteger
-                    myPoints = New sPoints2D(tCount)
+                    myPoints = New sPoints2D(inFile.ValInteger)
                 Case "Point"
                     tInd += 1
                     tList = inFile.AttributesPairString(",")
