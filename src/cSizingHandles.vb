@@ -109,7 +109,7 @@ Public Class cSizingHandle
         If Not myVisible Then Return False
         Dim tSize As Double = mySize
         If tSize <= 0 Then tSize = cApp.SizingHandleSize
-        Dim tW As Single = CSng(inViewer.ProjectedToDeviceW(tSize))
+        Dim tW As Single = inViewer.ProjectedToDeviceW(tSize)
         If tW < 3 Then tW = 3
         Dim tC As PointF = inViewer.ProjectedToDevice(myX0, myY0)
         Dim tRect As New RectangleF(tC.X - tW / 2, tC.Y - tW / 2, tW, tW)
