@@ -364,7 +364,7 @@ Partial Public Class cDetPreferance
 
     Function UpdateGridView(ByVal inGr As CSINAControls.ZENLELIXGridEditor, ByRef inRow As Integer, ByVal inCol As Integer, ByVal inLevel As Integer) As FunctionResponse
         ' Add this preference to the gridview
-        Dim maxrow As Integer = CType(inGr, DataGridView).Rows.Count - 1
+        Dim maxrow As Integer = inGr.Rows.Count - 1
 
 
     End Function
