@@ -201,8 +201,7 @@ Public Class fCDEditorText
     ''' Returns a clone of myView. Call it after OK, since UpdateView runs only from miOK.
     ''' </summary>
     Public Function GetUpdatedView() As cGrView2D
-        Dim vw As cGrView2D = CType(myView.Clone, cGrView2D)
-        Return vw
+        Return CType(myView.Clone, cGrView2D)
     End Function
 
     Private Sub picMain_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles picMain.MouseDown
