@@ -114,8 +114,7 @@ Public Structure sSDTendon
   Public Function GetCLine2D() As sLine2D
     Dim PC As Integer
     PC = CLPlan.Points.Count
-    Dim outLine As sLine2D = New sLine2D(CLPlan.Points(1), CLPlan.Points(PC))
-    Return outLine
+    Return New sLine2D(CLPlan.Points(1), CLPlan.Points(PC))
   End Function
   ''' <summary>
   ''' Unrolls the 3D curve: X is the running plan (XY) distance, and Y is Z. Points (0,0,10) and
