@@ -125,9 +125,7 @@ Public Structure sSDRCBeam
     ''' Duplicate this beam
     ''' </summary>
     Public Function Duplicate() As sSDRCBeam
-        Dim aBeam As sSDRCBeam
-        aBeam = Me
-        Return aBeam
+        Return Me
     End Function
     Public Function GetPolygonsInPlan() As sPolygons2D
         Dim aExt As Double
