@@ -337,8 +337,8 @@ Partial Public Structure sCurveSegment
 
             ' Tension and Offset are written only when nonzero, so a reader has to treat a missing
             ' value as 0.
-            If Me.Tension <> 0 Then .WriteValueLine("Tension", cApp.DblToStr(CDbl(Me.Tension)), inTabs + 1)
-            If Me.Offset <> 0 Then .WriteValueLine("Offset", cApp.DblToStr(CDbl(Me.Offset)), inTabs + 1)
+            If Me.Tension <> 0 Then .WriteValueLine("Tension", cApp.DblToStr(Me.Tension), inTabs + 1)
+            If Me.Offset <> 0 Then .WriteValueLine("Offset", cApp.DblToStr(Me.Offset), inTabs + 1)
 
                 'Write the base points
                 Dim I As Integer
