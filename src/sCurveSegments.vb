@@ -337,8 +337,8 @@ Partial Public Structure sCurveSegment
 
             ' Tension and Offset are written only when nonzero, so a reader has to treat a missing
             ' value as 0.
-            If Me.Tension <> 0 Then .WriteValueLine("Tension", cApp.DblToStr(CDbl(Me.Tension)), inTabs + 1)
-            If Me.Offset <> 0 Then .WriteValueLine("Offset", cApp.DblToStr(CDbl(Me.Offset)), inTabs + 1)
+            If Me.Tension <> 0 Then .WriteValueLine("Tension", cApp.DblToStr(Me.Tension), inTabs + 1)
+            If Me.Offset <> 0 Then .WriteValueLine("Offset", cApp.DblToStr(Me.Offset), inTabs + 1)
 
                 'Write the base points
                 Dim I As Integer
@@ -473,7 +473,6 @@ Partial Public Structure sCurveSegment
     ''' Reads back what WriteToXML(inFile, inTabs, inTag) writes, up to inEndTag.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
-        Dim tCount As Integer = 0
         Dim tInd As Integer = 0
         Dim tList() As String
         Tension = 0
@@ -486,8 +485,7 @@ Partial Public Structure sCurveSegment
                 Case "Tension" : Tension = inFile.ValDouble
                 Case "Offset" : Offset = inFile.ValDouble
                 Case "Count"
-                    tCount = inFile.ValInteger
-                    myPoints = New sPoints2D(tCount)
+                    myPoints = New sPoints2D(inFile.ValInteger)
                 Case "Point"
                     tInd += 1
                     tList = inFile.AttributesPairString(",")
