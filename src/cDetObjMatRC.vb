@@ -141,8 +141,7 @@ Partial Public Class cDetObjMatRC
     Public Overrides Function Bounds() As sBounds3D
         Dim aBound2D As sBounds2D = mySDObj.ComputeBounds
         ' The slab bounds are flat: both Z limits are 0.
-        Dim aBound3D As New sBounds3D(aBound2D.MinX, aBound2D.MinY, 0, aBound2D.MaxX, aBound2D.MaxY, 0)
-        Return aBound3D
+        Return New sBounds3D(aBound2D.MinX, aBound2D.MinY, 0, aBound2D.MaxX, aBound2D.MaxY, 0)
     End Function
     Public Overrides Function PlaneBounds() As sBounds2D
         Return mySDObj.ComputeBounds
@@ -583,8 +582,7 @@ Partial Public Class cDetObjMatRC
             Return mySDObj.Slabs(aBigOLID).MidPlane.Duplicate
         Else
             myBigOLID = 0
-            Dim aNullPg As New sPolygon2D
-            Return aNullPg
+            Return New sPolygon2D
         End If
 
     End Function
@@ -1315,8 +1313,7 @@ Partial Public Class cDetObjMatRC
         Next
         aPgs.Move(-inCL.Pt1.X, -inCL.Pt1.Y)
         If inCL.AngleDeg <> 0 Then aPgs.Rotate(inCL.AngleDeg)
-        Dim aPlanes As New sObjectsAtZPlanes(aPgs)
-        Return aPlanes.Items
+        Return New sObjectsAtZPlanes(aPgs).Items
     End Function
     ''' <summary>
     ''' The index of the strip holding inSeg and of inSeg within it; both stay 0 when it is not
