@@ -199,8 +199,7 @@ Public Structure sRevisions
     ''' cApp.IntegerToAlpabet receives 2.
     ''' </summary>
     Public Function GenerateNewID() As String
-        Dim ID As Integer = Me.Count()
-        Return cApp.IntegerToAlpabet(ID)
+        Return cApp.IntegerToAlpabet(Me.Count())
     End Function
     Public Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
         Dim iCount As Integer = Me.Count()
