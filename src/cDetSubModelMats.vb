@@ -86,7 +86,7 @@ Public Class cDetSubModelMats
         Dim cl As New sLine3D
         'lets generate a plan view with no rebars
 
-        matPlanView = New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, scaleX, scaleY, baseBnds, CType(Me, cDetailedObject), cl, New sPoint3D, "")
+        matPlanView = New cDetBaseView("ID", "Layout Plan", MemberDetViewTypes.PlanNoBars, scaleX, scaleY, baseBnds, Me, cl, New sPoint3D, "")
 
         If DetObjects.Count = 0 Then
             inView.View2D = New sView2D("Test")
