@@ -137,7 +137,7 @@ Public Structure sEDBeamsHRS
         tCnt += 1
         Me.Items(i).Caption = tPrefix & tCnt.ToString
         For j = 1 To tLen
-          If CBool(Me.Items(j).MasterID = Me.Items(i).MasterID) Then
+          If Me.Items(j).MasterID = Me.Items(i).MasterID Then
             Me.Items(j).Caption = tPrefix & tCnt.ToString
           End If
         Next j
