@@ -817,13 +817,11 @@ Public Class cDetBaseView
   End Property
 
   Public Overridable Function UpdateEditorGrid() As FunctionResponse
-    Dim Resp As FunctionResponse
-    Return Resp
+    Return FunctionResponse.OK
   End Function
 
   Public Overridable Function UpdateFromEditorGrid() As FunctionResponse
-    Dim Resp As FunctionResponse
-    Return Resp
+    Return FunctionResponse.OK
   End Function
 
   Public Overrides Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
