@@ -1919,10 +1919,7 @@ Module modMeshing2D
 
     Public Function DotProduct(ByRef a() As Double, ByRef b() As Double) As Double
 
-        Dim DP As Double
-
-        DP = a(1) * b(1) + a(2) * b(2) + a(3) * b(3)
-        Return DP
+        Return a(1) * b(1) + a(2) * b(2) + a(3) * b(3)
     End Function
     Public Function PointOnLineGM(ByRef inLine As sGMLine, ByRef InPoint As sGMPoint) As Boolean
         Dim XFirst As Double
