@@ -20,9 +20,7 @@ Public Structure sGMCallOut
     Dim Tag As String
 
     Public Function Duplicate() As sGMCallOut
-        Dim Temp As New sGMCallOut
-        Temp = Me
-        Return Temp
+        Return Me
     End Function
     ''' <summary>
     ''' MarkPt and the text anchor always move. Points moves only when MovePoints is set.
