@@ -247,8 +247,7 @@ Public Class fCDPrefViewOpts
     ''' GDIPlus or Printer, myDP and myTP keep their previous values.
     ''' </summary>
     Private Function UpdateOptDisplay() As FunctionResponse
-        Dim temp As String = myOpts.Item(myOptID).Caption
-        grpMain.Text = " " & temp & " "
+        grpMain.Text = " " & myOpts.Item(myOptID).Caption & " "
         Select Case myDevice
             Case OutputDevices.GDIPlus
                 myDP = myOpts.Item(myOptID).DrawProps
@@ -428,24 +427,22 @@ Public Class fCDPrefViewOpts
         If dlgColor.ShowDialog = Windows.Forms.DialogResult.OK Then
             CType(sender, Label).BackColor = dlgColor.Color
             Dim rr As Color = dlgColor.Color()
-            Dim tt, kk As Byte
+            Dim tt As Byte
             sldTransperancy.Value = myDP.Transparancy()
-            kk = rr.G
             tt = 255 - sldTransperancy.Value
             ' Only the preview label gets the alpha. FillColor1 keeps the colour exactly as
             ' picked.
-            lblClrFill.BackColor = Color.FromArgb(tt, rr.R, kk, rr.B)
+            lblClrFill.BackColor = Color.FromArgb(tt, rr.R, rr.G, rr.B)
             myDP.FillColor1() = rr
         End If
     End Sub
     Private Sub sldTransperancy_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles sldTransperancy.ValueChanged
         Dim rr As Color = myDP.FillColor1
-        Dim tt, kk As Byte
-        kk = rr.G
+        Dim tt As Byte
         ' Alpha is 255 minus the slider value, so a slider at 40 gives alpha 215. The slider
         ' value itself is what gets stored in Transparancy.
         tt = 255 - sldTransperancy.Value
-        lblClrFill.BackColor = Color.FromArgb(tt, rr.R, kk, rr.B)
+        lblClrFill.BackColor = Color.FromArgb(tt, rr.R, rr.G, rr.B)
         myDP.Transparancy() = sldTransperancy.Value
     End Sub
 
