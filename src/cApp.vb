@@ -36,7 +36,7 @@ Public Class cApp
 
         ' 4 * Atan(1) is pi, so PI180 is about 57.2958. DegToRadDouble(90) = 90 / 57.2958 =
         ' 1.5708.
-        PI180 = 180 / CDbl((4.0 * Math.Atan(1.0)))
+        PI180 = 180 / (4.0 * Math.Atan(1.0))
 
         ' i is still 0 here, so both arrays get a single slot 0. Slot 0 is never used, because
         ' counters and view options are 1-based. Every new cApp resets these shared counters and
