@@ -85,17 +85,14 @@ Public Class cDesignCodeConc
     ''' 12 times the smallest bar diameter.
     ''' </summary>
     Public Overridable Function MaxBeamStirrupSpacingSeismic(ByVal inDepth As Double, ByVal inBw As Double, ByVal inCover As Double, ByVal inDbSmall As Double, ByVal inDbStirrup As Double, ByVal inDistX As Double, ByVal inSpanL As Double) As Double
-        Dim s As Double
-        s = inDbSmall * 12
-        Return s
+        Return inDbSmall * 12
     End Function
     ''' <summary>
     ''' 40 bar diameters; spacing is ignored.
     ''' </summary>
     Public Overridable Function DevelopmentLengthInTensionBasic( _
                 ByVal inDb As Double, ByVal inSpacing As Double) As Double
-        Dim dB_tension As Double = inDb * 40
-        Return dB_tension
+        Return inDb * 40
     End Function
     Public Overridable Function DevLengthInTensionMidfier( _
                 ByVal inDb As Double, ByVal inCover As Double, _
@@ -398,8 +395,7 @@ Public Class cDsnCodeConcRC_ACI_05
     ''' A flat 12, whatever the bar diameter.
     ''' </summary>
     Public Overrides Function MinLapLength(ByVal inDb As Double) As Double
-        Dim lcLap As Double = 12
-        Return lcLap
+        Return 12
     End Function
     ''' <summary>
     ''' Slabs take min(3·depth, 24) and walls min(3·depth, 18); other member types keep the base 18.
@@ -582,13 +578,10 @@ Public Class cDsnCodeConcRC_BS_97
     ''' Returns the depth unchanged.
     ''' </summary>
     Public Overrides Function MaxBeamStirrupSpacingSeismic(ByVal inDepth As Double, ByVal inBw As Double, ByVal inCover As Double, ByVal inDbSmall As Double, ByVal inDbStirrup As Double, ByVal inDistX As Double, ByVal inSpanL As Double) As Double
-        Dim s As Double = inDepth
-        Return s
+        Return inDepth
     End Function
     Public Overrides Function DevelopmentLengthInTensionBasic(ByVal inDb As Double, ByVal inSpacing As Double) As Double
-        Dim mLd As Double
-        mLd = Me.BasicTensionAnchorageLength(inDb)
-        Return mLd
+        Return Me.BasicTensionAnchorageLength(inDb)
     End Function
     Public Overrides Function DevLengthInTensionMidfier(ByVal inDb As Double, ByVal inCover As Double, ByVal inSpacing As Double, ByVal inLoc As RebarLocations, ByVal inCoating As RebarCoatingForLd, ByVal isLightWeight As Boolean) As Double
         ' Note : the modifier is applied once for both straight bars and bends
@@ -611,8 +604,7 @@ Public Class cDsnCodeConcRC_BS_97
     ''' Always 18, whatever the section or shear steel.
     ''' </summary>
     Public Overrides Function MaxBeamStirrupSpacing(ByVal inDepth As Double, ByVal inBw As Double, ByVal inCover As Double, ByVal inAv As Double, ByVal inAvt As Double) As Double
-        Dim lcResult As Double = 18
-        Return lcResult
+        Return 18
     End Function
     Public Overrides Function RebarBendExtension(ByVal inDb As Double, ByVal inAngle As Double, ByVal inType As RebarUsageTypes) As Double
         ' refer to BS 8110.1997 Table 3.1 Minimum Bend Diameters
@@ -892,8 +884,7 @@ Public Class cDsnCodeConcRC_BS_97
         Return lcResult
     End Function
     Public Overrides Function MinBarSpacing(ByVal inMembType As RCMemberTypes, ByVal inDb As Double, ByVal inDepth As Double, ByVal inLocation As RebarLocations) As Double
-        Dim lcResult As Double = MyBase.MinBarSpacing(inMembType, inDb, inDepth, inLocation)
-        Return lcResult
+        Return MyBase.MinBarSpacing(inMembType, inDb, inDepth, inLocation)
     End Function
     Public Overrides Function MaxBarSpacing(ByVal inMembType As RCMemberTypes, ByVal inDb As Double, ByVal inDepth As Double, ByVal inLocation As RebarLocations) As Double
         Dim lcResult As Double = MyBase.MaxBarSpacing(inMembType, inDb, inDepth, inLocation)
@@ -985,9 +976,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
     ''' Tension and compression both use this same basic length.
     ''' </summary>
     Public Overrides Function DevelopmentLengthInTensionBasic(ByVal inDb As Double, ByVal inSpacing As Double) As Double
-        Dim mLd As Double
-        mLd = Me.BasicAnchorageLength(inDb)
-        Return mLd
+        Return Me.BasicAnchorageLength(inDb)
     End Function
     ''' <summary>
     ''' Deformed1 bars have a 60 % higher bond stress, so their length is divided by 1.6; every
@@ -1007,8 +996,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
     ''' Always 12, whatever the section.
     ''' </summary>
     Public Overrides Function MaxBeamStirrupSpacing(ByVal inDepth As Double, ByVal inBw As Double, ByVal inCover As Double, ByVal inAv As Double, ByVal inAvt As Double) As Double
-        Dim lcResult As Double = 12
-        Return lcResult
+        Return 12
     End Function
     Public Overrides Function RebarBendExtension(ByVal inDb As Double, ByVal inAngle As Double, ByVal inType As RebarUsageTypes) As Double
         Dim dDia As Double
@@ -1094,9 +1082,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
         Return inVal * lcMult
     End Function
     Public Overrides Function DevelopmentLengthInCompBasic(ByVal inDb As Double, ByVal inSpacing As Double) As Double
-        Dim mLd As Double
-        mLd = Me.BasicAnchorageLength(inDb)
-        Return mLd
+        Return Me.BasicAnchorageLength(inDb)
     End Function
     ''' <summary>
     ''' Same rule as the BS code: the larger of 15 bar diameters and 300 mm.
@@ -1167,8 +1153,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
         Return lcResult
     End Function
     Public Overrides Function MinBarSpacing(ByVal inMembType As RCMemberTypes, ByVal inDb As Double, ByVal inDepth As Double, ByVal inLocation As RebarLocations) As Double
-        Dim lcResult As Double = MyBase.MinBarSpacing(inMembType, inDb, inDepth, inLocation)
-        Return lcResult
+        Return MyBase.MinBarSpacing(inMembType, inDb, inDepth, inLocation)
     End Function
     ''' <summary>
     ''' Same slab rule as the BS code: three times the depth, capped at 75 mm. Other member types
