@@ -1191,7 +1191,6 @@ Public Class cApp
 
     Public Shared Function GetCursorFromResources(ByVal inType As GrCursorTypes) As Cursor
 
-        Dim Curr As Cursor
         Dim inBytes As Byte()
 
         Select Case inType
@@ -1240,8 +1239,7 @@ Public Class cApp
         ' Every call builds a new Cursor from the resource bytes. Built-in cursors are returned
         ' directly.
         Dim Outstr As New System.IO.MemoryStream(inBytes)
-        Curr = New Cursor(Outstr)
-        Return Curr
+        Return New Cursor(Outstr)
 
     End Function
 
