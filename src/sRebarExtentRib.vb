@@ -126,7 +126,6 @@ Public Structure sRebarExtentRib
                                 ByVal inDy As Double) As sLineDotCall Implements iRebarExtent.GetCalloutInSection
         Dim vCallOut As sCallOut2D
         Dim vPline As sPoints2D
-        Dim rDotCall As sLineDotCall
         Dim DX As Double = myOrigin.Point.Z
         Dim DY As Double = myOrigin.Point.Y
         ' The section shows one dot at the bar position, sized by the bar diameter and
@@ -135,8 +134,7 @@ Public Structure sRebarExtentRib
         vPline = New sPoints2D(1)
         vPline.Item(1) = New sPoint2D(DX, DY)
         vPline.Points(1).Dia = Rebar.Dia
-        rDotCall = New sLineDotCall(vCallOut, vPline)
-        Return rDotCall
+        Return New sLineDotCall(vCallOut, vPline)
     End Function
 
     ''' <summary>
