@@ -111,8 +111,7 @@ Partial Public Class cDetObjWallStackRC
 #End Region
 	Public Overrides Function PlaneBounds() As sBounds2D
 		' This always returns zero bounds, whatever the panels hold.
-		Dim aBounds As sBounds2D = New sBounds2D(0.0)
-		Return aBounds
+		Return New sBounds2D(0.0)
 	End Function
 	Public Overrides Function GenerateNewView(ByRef inView As cDetBaseView) As FunctionResponse
 		Select Case inView.ViewType
