@@ -544,7 +544,6 @@ Public Class cWorkUnitsZENLELIX
     ''' listed types.
     ''' </summary>
     Public Overrides Function ConvertUnitFromDetToModel(ByVal inVal As Double, ByVal inItemType As DataTypes) As Double
-        Dim OutVal As Double
         Dim NumVal As Double
         ' Convert to Eng..
         Select Case inItemType
@@ -581,8 +580,7 @@ Public Class cWorkUnitsZENLELIX
             Case Else
                 NumVal = 1.0
         End Select
-        OutVal = inVal / NumVal
-        Return OutVal
+        Return inVal / NumVal
     End Function
     ''' <summary>
     ''' This multiplies by the same cached factor that ConvertUnitAndFormatNumber uses, but returns
