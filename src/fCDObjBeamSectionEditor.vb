@@ -738,7 +738,7 @@ Public Class fCDObjBeamSectionEditor
         myMouseMove = True
     End Sub
 
-    Private Sub frmSlabSectionEditor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub frmBeamSectionEditor_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Restores the option hidden in InitializeDisplay.
         cApp.SetViewOptionVisible(RCDetViewItems.SectionMarkBeam.ToString, True)
         If Not myTimer1 Is Nothing Then myTimer1.Enabled = False
