@@ -36,7 +36,7 @@ Public Class cApp
 
         ' 4 * Atan(1) is pi, so PI180 is about 57.2958. DegToRadDouble(90) = 90 / 57.2958 =
         ' 1.5708.
-        PI180 = 180 / CDbl((4.0 * Math.Atan(1.0)))
+        PI180 = 180 / (4.0 * Math.Atan(1.0))
 
         ' i is still 0 here, so both arrays get a single slot 0. Slot 0 is never used, because
         ' counters and view options are 1-based. Every new cApp resets these shared counters and
@@ -1191,7 +1191,6 @@ Public Class cApp
 
     Public Shared Function GetCursorFromResources(ByVal inType As GrCursorTypes) As Cursor
 
-        Dim Curr As Cursor
         Dim inBytes As Byte()
 
         Select Case inType
@@ -1240,8 +1239,7 @@ Public Class cApp
         ' Every call builds a new Cursor from the resource bytes. Built-in cursors are returned
         ' directly.
         Dim Outstr As New System.IO.MemoryStream(inBytes)
-        Curr = New Cursor(Outstr)
-        Return Curr
+        Return New Cursor(Outstr)
 
     End Function
 
