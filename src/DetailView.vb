@@ -321,7 +321,7 @@ Partial Public Structure sDODrawingScalesList
     Select Case inUnitCode
       ' Codes 1 to 4 choose the engineering list and anything else the metric one. List 3 is
       ' never chosen here.
-      Case 1, 2, 3, 4
+      Case eDataBaseUnits.Eng_lb_in, eDataBaseUnits.Eng_lb_ft, eDataBaseUnits.Eng_Kip_in, eDataBaseUnits.Eng_Kip_ft
         'case imperial
         Me.ScalesID = 1
       Case Else

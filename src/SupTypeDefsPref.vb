@@ -526,7 +526,7 @@ Public Structure sDODrawingSizesList
         ' Unit codes 1 to 4 select ANSI Engineering (set 3); every other code selects Metric ISO
         ' (set 2).
         Select Case inUnitCode
-            Case 1, 2, 3, 4
+            Case eDataBaseUnits.Eng_lb_in, eDataBaseUnits.Eng_lb_ft, eDataBaseUnits.Eng_Kip_in, eDataBaseUnits.Eng_Kip_ft
                 SizesID = 3
             Case Else
                 SizesID = 2
