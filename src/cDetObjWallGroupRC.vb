@@ -258,8 +258,6 @@ Partial Public Class cDetObjWallGroupRC
 
             'add rebar dimension line
             aPoints = aView2D.Areas.GetUniquePoints()
-            ' Points are kept in the outline's own coordinates when the segment dimensions
-            ' are built.
 
             aOffset = 12.0#
             aPoints.SortByCordinate("X")
