@@ -93,12 +93,8 @@ Zage:
                         ByRef zz1cor As Single, ByRef xx2cor As Single, ByRef yy2cor As Single, _
                         ByRef zz2cor As Single, ByRef LineLayer As String, ByRef LineColor As Short, _
                         ByRef LineType As String) As Short
-        Dim hold As Single
-        hold = xx1cor
         Dim xx2 As Single
-        hold = yy1cor
         Dim yy2 As Single
-        hold = zz1cor
         xx2 = xx2cor
         yy2 = yy2cor
         Dim zz2 As Single
@@ -183,12 +179,8 @@ Zage:
     Private Function MakeZ54AddGridLine(ByRef f2n As Short, ByRef xx1cor As Single, ByRef yy1cor As Single, _
                                         ByRef zz1cor As Single, ByRef xx2cor As Single, ByRef yy2cor As Single, _
                                         ByRef zz2cor As Single, ByRef GridLineLayer As String, ByRef GridLineColor As Short) As Short
-        Dim hold As Single
-        hold = xx1cor
         Dim xx2 As Single
-        hold = yy1cor
         Dim yy2 As Single
-        hold = zz1cor
         xx2 = xx2cor
         yy2 = yy2cor
         Dim zz2 As Single
