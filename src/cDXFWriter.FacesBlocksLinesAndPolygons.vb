@@ -328,8 +328,7 @@ Partial Public Class cDXFWriter
 
     Public Overrides Function WriteLine2D(ByVal inObj As sLine2D) As FunctionCodes.FunctionResponse
         Dim myScale As Double = ScaleFactor
-        ' handl holds the colour number for group 62, not an entity handle.
-        Dim handl As Short = GetColorFromLayer(inObj.DrawProps.Layer, inObj.DrawProps.LineColor)
+        Dim LineColor As Short = GetColorFromLayer(inObj.DrawProps.Layer, inObj.DrawProps.LineColor)
         Dim LineType As String = GetACADLineType(inObj.DrawProps.LineStyle)
         Dim LayerName As String = inObj.DrawProps.Layer
         ' An empty layer name is replaced with "General", as in WritePolygon2D.
@@ -343,7 +342,7 @@ Partial Public Class cDXFWriter
                                 , CSng(inObj.Pt2.Y * myScale) _
                                 , 0 _
                                 , LayerName _
-                                , handl _
+                                , LineColor _
                                 , LineType)
     End Function
 
@@ -395,7 +394,7 @@ Partial Public Class cDXFWriter
     Public Overrides Function WritePolygon2D(ByVal inObj As SelteVo.sPolygon2D) As FunctionCodes.FunctionResponse
         Dim myTempFileNo2 As Integer = myTempFileNo
         Dim lyr, lineT, cSignT As String
-        Dim handl As Short
+        Dim lineColor As Short
         Dim x0, y0, myScale As Double
         Dim tmpX, tmpY As Single
         Dim handlPl As Integer
@@ -403,7 +402,7 @@ Partial Public Class cDXFWriter
         Dim totVerts As Integer
         lyr = inObj.DrawProps.Layer
         lineT = GetACADLineType(inObj.DrawProps.LineStyle)
-        handl = GetColorFromLayer(inObj.DrawProps.Layer, inObj.DrawProps.LineColor)
+        lineColor = GetColorFromLayer(inObj.DrawProps.Layer, inObj.DrawProps.LineColor)
         If lyr = "" Then lyr = "General"
 
 
@@ -426,7 +425,7 @@ Partial Public Class cDXFWriter
         PrintLine(myTempFileNo2, "  6")
         PrintLine(myTempFileNo2, lineT)
         PrintLine(myTempFileNo2, " 62")
-        PrintLine(myTempFileNo2, handl)
+        PrintLine(myTempFileNo2, lineColor)
 
         PrintLine(myTempFileNo2, "100")
         PrintLine(myTempFileNo2, "AcDbPolyline")
