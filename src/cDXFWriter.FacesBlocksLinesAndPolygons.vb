@@ -395,7 +395,7 @@ Partial Public Class cDXFWriter
         Dim myTempFileNo2 As Integer = myTempFileNo
         Dim lyr, lineT, cSignT As String
         Dim lineColor As Short
-        Dim x0, y0, myScale As Double
+        Dim elevation, thickness, myScale As Double
         Dim tmpX, tmpY As Single
         Dim handlPl As Integer
         Dim i As Integer
@@ -406,8 +406,8 @@ Partial Public Class cDXFWriter
         If lyr = "" Then lyr = "General"
 
 
-        x0 = 0
-        y0 = 0
+        elevation = 0
+        thickness = 0
 
         myScale = ScaleFactor
         totVerts = inObj.Points.Count
@@ -440,9 +440,9 @@ Partial Public Class cDXFWriter
         PrintLine(myTempFileNo2, "38")
         ' Group 38 is the elevation and group 39 the thickness, and both are written as 0, so the
         ' polygon lies flat at Z = 0.
-        PrintLine(myTempFileNo2, Trim(Str(x0)))
+        PrintLine(myTempFileNo2, Trim(Str(elevation)))
         PrintLine(myTempFileNo2, "39")
-        PrintLine(myTempFileNo2, Trim(Str(y0)))
+        PrintLine(myTempFileNo2, Trim(Str(thickness)))
 
         ' Points is read from 1 to Count, so vertex 1 is the first stored point. The count written
         ' under group 90 must match the number of pairs written here.
