@@ -401,12 +401,11 @@ Public Structure sSDSlabObject
 
         ' merge the arrays into the envelope
         Dim zPlsNew As New sPolygons2D(0), zPlNew As sPolygon2D
-        Dim zL As Integer = 1
         Dim zPts As sPoints2D
-        Dim zX As Double, zY As Double
+        Dim zY As Double
         zPlNew = New sPolygon2D(0)
         For i As Integer = 1 To zPtsT.Count
-            zX = zPtsT(i).X : zY = zPtsT(i).Y
+            zY = zPtsT(i).Y
             ' Until the polygon has more than one point, the current point's own Y is the
             ' reference for ordering a pair.
             If zPlNew.Points.Count > 1 Then
@@ -449,7 +448,6 @@ Public Structure sSDSlabObject
         ' The bottom is walked from high X back to low, so the polygon closes by returning
         ' along the underside after the top.
         For i As Integer = zPtsB.Count To 1 Step -1
-            zX = zPtsB(i).X
             zY = zPtsB(i).Y
             If zPlNew.Points.Count > 1 And i < zPtsB.Count Then
                 zY = zPlNew.Points.Item(zPlNew.Points.Count).Y
@@ -631,10 +629,9 @@ Public Structure sSDSlabObject
         ' Fewer than three points means there is no usable slab outline, so the result is
         ' Nothing.
         If zSlab.Points.Count > 2 Then
-            Dim zCountS As Integer = Slabs.Count, zK As Integer
+            Dim zCountS As Integer = Slabs.Count
             Dim zAreaMax As Double = Math.Abs(zSlab.ComputeArea)  ' maximum area
             Dim zLns As New sLines2D(0), zPts() As sPoint2D
-            zK = 0
             For i As Integer = 1 To zCountS
                 Dim zArea = Math.Abs(Slabs(i).MidPlane.ComputeArea)
                 If zArea > 0.25 * zAreaMax Then
@@ -771,8 +768,6 @@ Public Structure sSDSlabObject
         Dim icr As ObjectCompareResults = ObjectCompareResults.None
         Try
             Dim zObj As sSDSlabObject = CType(obj, sSDSlabObject)
-            Dim zToler As Double = cApp.Tol.PointMerge
-
             ' check critical aspects to see if none, partial or complete match in Similar lists
             If zObj.Slabs.Count = Slabs.Count And _
                     zObj.Waffles.Count = Waffles.Count And _
