@@ -679,8 +679,7 @@ Public Structure sSDSlabObject
         If zLargeIndex > 0 Then
             Return Slabs(zLargeIndex).MidPlane.Duplicate
         End If
-        Dim zPolygon As New sPolygon2D(0)
-        Return zPolygon
+        Return New sPolygon2D(0)
     End Function
 
 
