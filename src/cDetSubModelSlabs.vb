@@ -29,7 +29,6 @@ Public Class cDetSubModelSlabs
     '************************************************************
     Public Overrides Sub DefineDefaultViews()
         Dim NoOfStorys As Integer
-        Dim NoOfObjs As Integer
         Dim vScale As Double
         Dim hScale As Double
         Dim lAlignSectionLine As New sLine3D
