@@ -121,9 +121,9 @@ Public Class cDetSubModelSlabs
             Else
                 ' View2D is copied out, extended and assigned back, so the merge reaches inView
                 ' even if the property returns a copy.
-                Dim sView3D As sView2D = inView.View2D
-                sView3D.Add(tmpView.View2D)
-                inView.View2D = sView3D
+                Dim lView2D As sView2D = inView.View2D
+                lView2D.Add(tmpView.View2D)
+                inView.View2D = lView2D
             End If
             '
         Next I
