@@ -55,9 +55,6 @@ Public Class cGraphicEntities
 
     Public Overrides Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim myNewObj As cGraphicEntity
-        Dim myIDs() As Double
-        Dim myFoundInLib As Boolean
-        ReDim myIDs(0)
 
         ' Reading replaces the current contents.
         Call Me.Clear()
