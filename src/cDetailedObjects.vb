@@ -13,7 +13,7 @@ Public Class cDetailedObjects
             Dim I As Integer, CNt As Integer = Count()
             Dim strArr(CNt) As String
             For I = 0 To CNt - 1
-                strArr(I + 1) = CType(Item(I), cDetailedObject).Caption
+                strArr(I + 1) = Item(I).Caption
             Next I
             Return strArr
         End Get
@@ -25,7 +25,7 @@ Public Class cDetailedObjects
             Dim strArr(K) As String
             J = 0
             For I = 0 To K - 1
-                With CType(Item(I), cDetailedObject)
+                With Item(I)
                     ' Only detailed masters are listed. The array is trimmed to the last one,
                     ' leaving just slot 0 when none match.
                     If .IsMaster = True And .IsDetailed = True Then
