@@ -28,8 +28,7 @@ Public Class CWorkUnit
         myCaption = cap1
         myLabel = Label1
         myFactor = fact
-        ' Int of a Short returns that Short unchanged.
-        myDecimals = Int(decimal1)
+        myDecimals = decimal1
         Return Me
     End Function
     Public Property Label() As String
