@@ -28,7 +28,7 @@ Public Class cDetSubModelFrames
             scaleX = cAppDet.PrefMain.Memb.FrameHRS.DefScales.ScaleFraming
             scaleY = scaleX
 
-            Dim newView As New cDetBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), "Frame Layout -  Base", MemberDetViewTypes.Framing, scaleX, scaleY, CType(Me, cDetailedObject))
+            Dim newView As New cDetBaseView(cAppDet.GenerateDetItemID(DetItemTypes.BaseView), "Frame Layout -  Base", MemberDetViewTypes.Framing, scaleX, scaleY, Me)
             newView.DetModelType = ModelType
             myBaseViews.Add(newView, "")
         End If
