@@ -126,8 +126,6 @@ Public Structure sBounds3D
 
         Try
             Dim vp As sBounds3D = CType(obj, sBounds3D)
-            Dim TOLP As Double
-            TOLP = Tol.PointMerge
 
             If _
                               IsEqual(MinX, vp.MinX) AndAlso _
