@@ -25,9 +25,7 @@ Public Structure sGMDimLine
     ''' Returns a member-wise copy of this structure.
     ''' </summary>
     Public Function Duplicate() As sGMDimLine
-        Dim Temp As New sGMDimLine
-        Temp = Me
-        Return Temp
+        Return Me
     End Function
     Public Sub Move(ByVal inDX As Double, ByVal inDy As Double, _
                     ByVal inDz As Double)
