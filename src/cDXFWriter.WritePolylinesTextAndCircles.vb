@@ -20,7 +20,7 @@ Partial Public Class cDXFWriter
         Dim Layer, Ltype As String, I As Integer
         Dim X, Y As Double
         Dim ScaleFactor As Double
-        Dim CommaPosition As Integer, ColorIndex As Short
+        Dim ColorIndex As Short
         Dim MainString As String
 
         ' Writes one open LWPOLYLINE whose vertices are scaled by ScaleFactor.
@@ -142,8 +142,6 @@ Partial Public Class cDXFWriter
     Public Overrides Function WriteTextBox2D(ByVal inObj As sTextBox) As FunctionResponse
 
 
-        Dim I, j As Integer
-
         Dim TextToWrite As String = inObj.Text
         Dim AngleInDegrees As Double 'in degrees
         Dim AngleInRadians As Double
@@ -154,7 +152,6 @@ Partial Public Class cDXFWriter
         Dim XL, YB As Double
         Dim xO, yO, zO As Double
         Dim ScaleFactor As Double
-        Dim CommaPosition As Integer
         Dim MainString As String
         Dim Layer As String = inObj.DrawProps.Layer
         If Layer = "" Then Layer = "General"
@@ -375,11 +372,10 @@ Partial Public Class cDXFWriter
         Dim CurrScale As Double
         Dim WordWidth As Double
 
-        Dim I, k As Integer
+        Dim I As Integer
         Dim TotalWidth As Double
         Dim TotalHeight As Double
         Dim NewStr(0) As String
-        Dim NewWord As String
         Dim LineCount As Integer
         Dim WidthNeeded As Double
         Dim WidthTrial As Double
