@@ -379,7 +379,7 @@ Partial Public Class cDXFWriter
         Dim LineCount As Integer
         Dim WidthNeeded As Double
         Dim WidthTrial As Double
-        Dim CommaPosition As Integer
+        Dim WordLength As Integer
 
         ' Starts at Single.MaxValue, so empty text returns that value and imposes no limit.
         ComputeTextScaleToFitRectangle = Global.System.Single.MaxValue
@@ -408,14 +408,14 @@ Partial Public Class cDXFWriter
         For I = 1 To SSis
             If OrigStrings(I) = "" Then GoTo 1230
             If Left(OrigStrings(I), 1) = "|" Then
-                CommaPosition = Len(OrigStrings(I))
+                WordLength = Len(OrigStrings(I))
                 LineCount = LineCount + 1
                 ReDim Preserve NewStr(LineCount)
                 WordWidth = 0
-                If CommaPosition > 1 Then
+                If WordLength > 1 Then
                     ' Whatever follows the bar starts the new line, e.g. "|Beam" opens a line with
                     ' "Beam".
-                    NewStr(LineCount) = Right(OrigStrings(I), CommaPosition - 1)
+                    NewStr(LineCount) = Right(OrigStrings(I), WordLength - 1)
                 End If
             Else
                 WidthNeeded = GetTextWidth(OrigStrings(I) + "X", inTProps.Size)
