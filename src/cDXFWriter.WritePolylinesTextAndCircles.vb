@@ -363,9 +363,6 @@ Partial Public Class cDXFWriter
         Call Me.AddCircle(CShort(myTempFileNo), New sPoint3D(inPt.X * ScaleFactor, inPt.Y * ScaleFactor, 0.0#), inRadius * ScaleFactor, Layer, ColorIndex, Ltype)
     End Function
 
-    '''''''''''''''''''''''''''''''''''''''''''''''''''
-    'Write DimLine 2D
-
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     'Overriden function ComputeTextScaleToFitRectangle
     Public Overrides Function ComputeTextScaleToFitRectangle(ByVal inText As String, ByVal inTProps As sTextProperties, ByVal inRect As sRectangle2D) As Double
