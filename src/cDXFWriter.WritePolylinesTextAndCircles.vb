@@ -20,7 +20,7 @@ Partial Public Class cDXFWriter
         Dim Layer, Ltype As String, I As Integer
         Dim X, Y As Double
         Dim ScaleFactor As Double
-        Dim CommaPosition As Integer, ColorIndex As Short
+        Dim ColorIndex As Short
         Dim MainString As String
 
         ' Writes one open LWPOLYLINE whose vertices are scaled by ScaleFactor.
@@ -142,8 +142,6 @@ Partial Public Class cDXFWriter
     Public Overrides Function WriteTextBox2D(ByVal inObj As sTextBox) As FunctionResponse
 
 
-        Dim I, j As Integer
-
         Dim TextToWrite As String = inObj.Text
         Dim AngleInDegrees As Double 'in degrees
         Dim AngleInRadians As Double
@@ -154,7 +152,6 @@ Partial Public Class cDXFWriter
         Dim XL, YB As Double
         Dim xO, yO, zO As Double
         Dim ScaleFactor As Double
-        Dim CommaPosition As Integer
         Dim MainString As String
         Dim Layer As String = inObj.DrawProps.Layer
         If Layer = "" Then Layer = "General"
@@ -366,24 +363,20 @@ Partial Public Class cDXFWriter
         Call Me.AddCircle(CShort(myTempFileNo), New sPoint3D(inPt.X * ScaleFactor, inPt.Y * ScaleFactor, 0.0#), inRadius * ScaleFactor, Layer, ColorIndex, Ltype)
     End Function
 
-    '''''''''''''''''''''''''''''''''''''''''''''''''''
-    'Write DimLine 2D
-
     ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
     'Overriden function ComputeTextScaleToFitRectangle
     Public Overrides Function ComputeTextScaleToFitRectangle(ByVal inText As String, ByVal inTProps As sTextProperties, ByVal inRect As sRectangle2D) As Double
         Dim CurrScale As Double
         Dim WordWidth As Double
 
-        Dim I, k As Integer
+        Dim I As Integer
         Dim TotalWidth As Double
         Dim TotalHeight As Double
         Dim NewStr(0) As String
-        Dim NewWord As String
         Dim LineCount As Integer
         Dim WidthNeeded As Double
         Dim WidthTrial As Double
-        Dim CommaPosition As Integer
+        Dim WordLength As Integer
 
         ' Starts at Single.MaxValue, so empty text returns that value and imposes no limit.
         ComputeTextScaleToFitRectangle = Global.System.Single.MaxValue
@@ -412,14 +405,14 @@ Partial Public Class cDXFWriter
         For I = 1 To SSis
             If OrigStrings(I) = "" Then GoTo 1230
             If Left(OrigStrings(I), 1) = "|" Then
-                CommaPosition = Len(OrigStrings(I))
+                WordLength = Len(OrigStrings(I))
                 LineCount = LineCount + 1
                 ReDim Preserve NewStr(LineCount)
                 WordWidth = 0
-                If CommaPosition > 1 Then
+                If WordLength > 1 Then
                     ' Whatever follows the bar starts the new line, e.g. "|Beam" opens a line with
                     ' "Beam".
-                    NewStr(LineCount) = Right(OrigStrings(I), CommaPosition - 1)
+                    NewStr(LineCount) = Right(OrigStrings(I), WordLength - 1)
                 End If
             Else
                 WidthNeeded = GetTextWidth(OrigStrings(I) + "X", inTProps.Size)
