@@ -72,7 +72,6 @@ Public Class fCDPrefGenObject
 
 #Region "Private Helper Functions"
     Private Function RefreshDisplay(ByVal inType As RCMemberTypes) As Boolean
-        Dim myText As String
         Dim myMainPref As cDetPreferance
         Select Case inType
             Case RCMemberTypes.Beams
@@ -84,7 +83,6 @@ Public Class fCDPrefGenObject
             Case RCMemberTypes.Footings
                 myMainPref = cAppDet.PrefSets.Memb.GetMainPreference(DetPrefOptsMain.DetPrefOptsMainFooting)
         End Select
-        myText = myMainPref.GetEnumCategory
 
         Me.Text = " " & myMainPref.Caption
 
