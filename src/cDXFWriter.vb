@@ -30,10 +30,6 @@ Partial Public Class cDXFWriter
 #Region " METHODS for DXFFILE CREATION  CODE GROUPING FOR ZERO, TWO,  AND THREE"
 
     Public Sub New(ByVal inFileName As String, ByVal inLayers() As String, ByVal inColors() As String)
-        Dim myFileAccess As OpenMode
-
-        myFileAccess = OpenMode.Output
-
         Me.myFileName = inFileName
         myLayers = inLayers
         myColors = inColors
