@@ -12,7 +12,7 @@ Partial Public Class cDXFWriter
         ' To define the base block symbols, later, we will require certain datum
         ' dimensions.  For that matter, how we build the TABLES section of the DXF file is a function
         ' of some of these very datum.
-        Dim L As Double, Lg As Double, Tg As Double
+        Dim L As Double, Tg As Double
         Dim e As Double
         '
         e = GetSymbolSize()
@@ -20,7 +20,6 @@ Partial Public Class cDXFWriter
         ' keep the same proportion to the block symbols. With a symbol size of 0, every pattern
         ' comes out with zero length.
         L = 2 * e
-        Lg = 0.5 * e
         Tg = e
         '
         PrintLine(f2n, "  0")
