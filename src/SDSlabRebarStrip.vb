@@ -44,7 +44,6 @@ Public Structure sSDSlabRebarStrip
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim mCount As Integer = 10
-        Dim i As Integer
         ReDim CLPoints(mCount)
         mCount = 0
         Do While inFile.EOF() = False
@@ -124,7 +123,6 @@ Public Structure sSDSlabRebarStrips
         Dim mCount As Integer = 20, mInc As Integer = 20
         ReDim Items(mCount)
         mCount = 0
-        Dim i As Integer
         Do While inFile.EOF() = False
             'get next line
             inFile.ReadNextLine()
