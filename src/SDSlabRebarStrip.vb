@@ -21,8 +21,7 @@ Public Structure sSDSlabSripCLPoint
     End Sub
 
     Public Function ToPoint() As sPoint2D
-        Dim mPt As New sPoint2D(X, Y)
-        Return mPt
+        Return New sPoint2D(X, Y)
     End Function
 End Structure
 
@@ -84,8 +83,7 @@ Public Structure sSDSlabRebarStrip
             Next i
             Return mPline
         Else
-            Dim mPline As New sPolyLine2D(0)
-            Return mPline
+            Return New sPolyLine2D(0)
         End If
     End Function
 
@@ -151,8 +149,7 @@ Public Structure sSDRebarStripSegPoint 'defines a point on the rebar strip for s
     Public WRight As Double
 
     Public Function GetPoint() As sPoint2D
-        Dim mPt As New sPoint2D(X, Y)
-        Return mPt
+        Return New sPoint2D(X, Y)
     End Function
 
     Public Sub FromAttrPairList(ByVal inList() As String)
