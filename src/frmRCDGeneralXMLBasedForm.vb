@@ -149,9 +149,7 @@ Public Class frmRCDGeneralXMLBasedForm
             myContainer.Top = 4
             myContainer.Left = 4
             'adjust for special handling of Unit form group
-            Dim myEnumStr As String
-            myEnumStr = myPref.GetEnumCategory()
-            Select Case myEnumStr
+            Select Case myPref.GetEnumCategory()
                 ' The unit tab control must be the container's first child. Main units of US
                 ' select the first tab; any other value selects the second.
                 Case "DetDimUnitFormatCombined"
