@@ -21,8 +21,7 @@ Public Structure sSDSlabSripCLPoint
     End Sub
 
     Public Function ToPoint() As sPoint2D
-        Dim mPt As New sPoint2D(X, Y)
-        Return mPt
+        Return New sPoint2D(X, Y)
     End Function
 End Structure
 
@@ -44,7 +43,6 @@ Public Structure sSDSlabRebarStrip
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean
         Dim mCount As Integer = 10
-        Dim i As Integer
         ReDim CLPoints(mCount)
         mCount = 0
         Do While inFile.EOF() = False
@@ -85,8 +83,7 @@ Public Structure sSDSlabRebarStrip
             Next i
             Return mPline
         Else
-            Dim mPline As New sPolyLine2D(0)
-            Return mPline
+            Return New sPolyLine2D(0)
         End If
     End Function
 
@@ -124,7 +121,6 @@ Public Structure sSDSlabRebarStrips
         Dim mCount As Integer = 20, mInc As Integer = 20
         ReDim Items(mCount)
         mCount = 0
-        Dim i As Integer
         Do While inFile.EOF() = False
             'get next line
             inFile.ReadNextLine()
@@ -153,8 +149,7 @@ Public Structure sSDRebarStripSegPoint 'defines a point on the rebar strip for s
     Public WRight As Double
 
     Public Function GetPoint() As sPoint2D
-        Dim mPt As New sPoint2D(X, Y)
-        Return mPt
+        Return New sPoint2D(X, Y)
     End Function
 
     Public Sub FromAttrPairList(ByVal inList() As String)
