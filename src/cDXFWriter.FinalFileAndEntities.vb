@@ -18,9 +18,9 @@ Partial Public Class cDXFWriter
         FileClose(f2n)
     End Function
     Private Function MakeZ8EndOfFile(ByRef OldFileName As String, ByRef EndFileName As String) As Boolean
-        ' Any error while opening, reading or writing jumps to Zage, and the caller gets False
+        ' Any error while opening, reading or writing jumps to ErrorExit, and the caller gets False
         ' instead of an exception.
-        On Error GoTo Zage
+        On Error GoTo ErrorExit
         Dim EndFileNumber As Integer
         Dim DataIn As String 'each line
         Dim f2n As Integer
@@ -82,7 +82,7 @@ Partial Public Class cDXFWriter
         FileClose(f2n)
         FileClose(EndFileNumber)
         Return True
-Zage:
+ErrorExit:
         On Error Resume Next
         FileClose(f2n)
         FileClose(EndFileNumber)
