@@ -505,11 +505,11 @@ Public Class cApp
 
     Public Shared Function StringToNumber(ByVal inVal As String) As Double
 
-        Dim jbnX As Double
+        Dim tValue As Double
         ' Double.Parse follows the current culture and throws on empty or malformed text.
-        jbnX = Double.Parse(inVal)
-        If Double.IsNaN(jbnX) Then jbnX = 0
-        Return jbnX
+        tValue = Double.Parse(inVal)
+        If Double.IsNaN(tValue) Then tValue = 0
+        Return tValue
 
     End Function
 
