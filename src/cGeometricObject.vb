@@ -43,7 +43,7 @@ Partial Public Class cGeometricObject
     End Sub
 
     Public Sub New(ByVal inRefPtCount As Integer, ByVal inParamCount As Integer)
-        Call Initialize(inRefPtCount, 0)
+        Call Initialize(inRefPtCount, inParamCount)
     End Sub
 
     Private Shared Function FindWholeName(ByVal inExp As String, ByVal inName As String) As Integer
