@@ -284,20 +284,21 @@ Public Structure sEDWallPanels
         Dim I As Integer
         Dim tCount As Integer
         Dim sID As Integer
+        Dim tStep As Integer
         tCount = UBound(isJoined, 1)
         sID = Items(inID).StoryID
         For I = 1 To tCount
             If Not isJoined(I) Then
-                If (Items(I).StoryID = sID + 1 Or Items(I).StoryID = sID - 1) Then
+                If (Items(I).StoryID = sID + 1 Or Items(I).StoryID = sID - 1) And Items(I).StoryID - sID <> tStep Then
                     If Items(inID).CLine.IsSameRayAsLine(Items(I).CLine) Then
                         inConList = inConList & " " & Str(I)
                         isJoined(I) = True
                         GetConnectedStackList(inConList, I, isJoined)
-                        ' Only the first unjoined match in index order is followed, so each
-                        ' call extends the stack by at most one panel. If a panel has matches
-                        ' both above and below, the stack continues one way only; a panel left
-                        ' on the other side starts a separate stack.
-                        Exit For
+                        ' Only the first unjoined match in index order on each side is
+                        ' followed, so each call extends the stack by at most one panel above
+                        ' and one below.
+                        If tStep <> 0 Then Exit For
+                        tStep = Items(I).StoryID - sID
                     End If
                 End If
             End If

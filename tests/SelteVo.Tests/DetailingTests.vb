@@ -616,6 +616,18 @@ Public Class DetailingTests
         Assert.True(CType(tLay.View2D.Annotations.Item(1), sTextBox).RefPoint.Y < tOL.MinY)
     End Sub
 
+    <Fact>
+    Public Sub PanelsOnOneLineOverThreeStoriesMakeOneStackWhicheverIsListedFirst()
+        StartApp("Detailer")
+        Dim tPanels As New sEDWallPanels(0)
+        For Each tStory As Integer In {2, 3, 1}
+            tPanels.Add(New sEDWallPanel("", tStory) With {.CLine = New sLine2D(0, 0, 240, 0)})
+        Next
+        Dim tStacks As sEDWallPanelStacks = tPanels.GenerateWallStacks()
+        Assert.Equal(1, tStacks.Count)
+        Assert.Equal(3, tStacks(1).Panels.Count)
+    End Sub
+
     ''' <summary>
     ''' Bars as the detailing makes them (straight, L and U with 90 degree hooks, a 135 degree
     ''' stirrup), scheduled under each standard: the shape code of the standard, its dimensions,
