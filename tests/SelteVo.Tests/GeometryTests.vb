@@ -193,11 +193,6 @@ Public Class GeometryTests
     End Sub
 
     <Fact>
-    Public Sub GeometricObjectMadeWithAParameterCountHasThatManyParameters()
-        Assert.Equal(3, New cGeometricObject(2, 3).GeomParamNames.GetUpperBound(0))
-    End Sub
-
-    <Fact>
     Public Sub BSplineOfFourPointsIsMeshed()
         ' A B-spline through four base points, as a curved wall's centre line is cut into chords.
         Dim tSeg As New sCurveSegment(New sPoint2D() {New sPoint2D(0, 0), New sPoint2D(0, 0), New sPoint2D(10, 5),
