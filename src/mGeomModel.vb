@@ -262,6 +262,14 @@ Module mGeomModel
                 outPG.Move(-0.5 * B1, -0.5 * H1, 0)
 
             Case "Tee", "T", "T-Shape"
+                B1 = CDbl(Params("B1"))
+                H1 = CDbl(Params("H1"))
+                B3 = CDbl(Params("B3"))
+                H2 = CDbl(Params("H2"))
+                tShape = New cXSShapeParamTee(B1, H1, B3, H2)
+                outPG = tShape.Polygons(1).ToGMArea
+                outPG.Move(-0.5 * B1, -0.5 * H1, 0)
+
             Case "I", "W", "I-Shape"
                 B1 = CDbl(Params("B1"))
                 H1 = CDbl(Params("H1"))

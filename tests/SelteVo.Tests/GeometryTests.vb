@@ -192,6 +192,29 @@ Public Class GeometryTests
         Assert.Equal(New Double() {tB1.MinX, tB1.MaxY}, New Double() {tB2.MinX, tB2.MaxY})
     End Sub
 
+    ' A tee read from its shape parameters: flange 300 wide and 100 deep on a web 100 wide, 500 deep
+    ' in all, centred on the origin as the I is.
+    <Fact>
+    Public Sub TeePolygonIsReadFromItsShapeParameters()
+        Dim tName As String = Path.GetTempFileName()
+        Dim tOut As New cXMLFile(tName, OpenMode.Output)
+        tOut.WriteNodeStart("Polygon", 0)
+        tOut.WriteValueLine("Shape", "Tee", 1)
+        tOut.WriteValueLine("B1", "300", 1)
+        tOut.WriteValueLine("B3", "100", 1)
+        tOut.WriteValueLine("H1", "500", 1)
+        tOut.WriteValueLine("H2", "100", 1)
+        tOut.WriteNodeEnd("Polygon", 0)
+        tOut.CloseFile()
+        Dim tIn As New cXMLFile(tName, OpenMode.Input)
+        Dim tPg As sGMArea = mGeomModel.ReadPolygonFromXML(tIn, "/Polygon")(1)
+        tIn.CloseFile()
+        File.Delete(tName)
+        Assert.Equal(9, tPg.Points.Count)
+        Assert.Equal({-150.0, 150.0, -250.0, 250.0}, {tPg.Points.Points.Skip(1).Min(Function(p) p.Model.X), tPg.Points.Points.Skip(1).Max(Function(p) p.Model.X),
+                                                      tPg.Points.Points.Skip(1).Min(Function(p) p.Model.Y), tPg.Points.Points.Skip(1).Max(Function(p) p.Model.Y)})
+    End Sub
+
     <Fact>
     Public Sub BSplineOfFourPointsIsMeshed()
         ' A B-spline through four base points, as a curved wall's centre line is cut into chords.
