@@ -1197,6 +1197,7 @@ Public Structure sRebarShape
             i += 1
             myDims(i) = inVals(j)
         Next
+        If c > 0 Then Params = myDimID(1) & "=" & cApp.DblToStr(myDims(1))
     End Sub
     Public Sub Clip(ByVal inBounds As sBounds2D, ByVal inRetain As ClipReturnTypes) Implements iGraphicEntity2D.Clip
         'Not implemented

@@ -662,6 +662,26 @@ Public Class DetailingTests
         End If
     End Sub
 
+    ' A bar read from its file and written again keeps its length.
+    <Fact>
+    Public Sub RebarShapeReadAndWrittenAgainKeepsItsParameters()
+        StartApp("SAFE")
+        Dim tBar As New sRebarShape("#6", 0.75)
+        tBar.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Cut, 120)
+        For k As Integer = 1 To 2
+            Dim tName As String = Path.GetTempFileName()
+            Dim tOut As New cXMLFile(tName, OpenMode.Output)
+            tBar.WriteToXML(tOut, 0)
+            tOut.CloseFile()
+            tBar = New sRebarShape
+            Dim tIn As New cXMLFile(tName, OpenMode.Input)
+            tBar.ReadFromXML(tIn, "/RebarShape")
+            tIn.CloseFile()
+            File.Delete(tName)
+        Next
+        Assert.Equal(120.0, tBar.ParamVal("L"))
+    End Sub
+
     ' The beam rebar editor draws a bar lifted to its stacked call-out; dragging its end handle
     ' moves that end of the beam's bar, which keeps its own height in the beam.
     <Fact>
