@@ -438,8 +438,9 @@ Public Structure sGridLine2D
     p = Me.myDrawProps.GetPen
     Me.CLine.DrawProperties = Me.myDrawProps
     Call Me.CLine.Draw2D(inPaper, inViewer)
-    ' Only CLine is drawn, not StartPt or EndPt. The bubble is drawn only when there is a caption.
-    If Me.Caption <> "" Then Call Me.DrawGridMarker(inPaper, inViewer)
+    ' Only CLine is drawn, not StartPt or EndPt. The bubble is drawn only when there is a caption
+    ' and a bubble location.
+    If Me.Caption <> "" And Me.BubbleLoc <> GridBubleLocations.None Then Call Me.DrawGridMarker(inPaper, inViewer)
   End Function
     
     Private Sub DrawGridMarker(ByVal inPaper As System.Drawing.Graphics, ByVal inViewer As cGraphicViewerGDI)
@@ -588,7 +589,7 @@ Public Structure sGridLine2D
         Me.CLine.DrawProps = Me.myDrawProps
 
         Call Me.CLine.WriteToGraphicFile(inGRF)
-        If Me.Caption <> "" Then Call Me.WriteGridMarkerToGraphicFile(inGRF)
+        If Me.Caption <> "" And Me.BubbleLoc <> GridBubleLocations.None Then Call Me.WriteGridMarkerToGraphicFile(inGRF)
     End Function
 
     Private Sub WriteGridMarkerToGraphicFile(ByVal inGRF As cGraphicFileWriter)

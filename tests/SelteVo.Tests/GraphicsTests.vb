@@ -216,6 +216,33 @@ Public Class GraphicsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GridLineWithNoBubbleDrawsItsLineAlone()
+        StartApp("Detailer")
+        Dim tGL As New sGridLine2D("A", GridLineDirections.X, 5)
+        tGL.CLine = New sLine2D(5, 2, 5, 8)
+        tGL.DrawProperties = New sDrawProperties(Color.Black, 1)
+        tGL.TextProperties = New sTextProperties(Color.Black, "Arial", 8)
+        tGL.BubbleLoc = GridBubleLocations.None
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}, tBM As New Bitmap(400, 400)
+            Dim tViewer As New cGrViewerDrawing(tPic)
+            tViewer.GraphicModel = New cGraphicModel
+            tViewer.GraphicModel.GrObjects.Add(New cGrEntLine(0, 0, 10, 10), "")
+            tViewer.ResetView(True)
+            Using tG As Graphics = Graphics.FromImage(tBM)
+                tG.Clear(Color.White)
+                tGL.Draw2D(tG, tViewer)
+            End Using
+            ' The line is drawn; nothing (no bubble nor caption) lies at the device origin.
+            Assert.True(InkRows(tBM, tViewer, New sBounds2D(4, 2, 6, 8)) > 10)
+            For x As Integer = 0 To 30
+                For y As Integer = 0 To 30
+                    Assert.Equal(Color.White.ToArgb, tBM.GetPixel(x, y).ToArgb)
+                Next
+            Next
+        End Using
+    End Sub
+
     ''' <summary>
     ''' The number of pixel rows with ink inside the bounds (less their edge lines).
     ''' </summary>
