@@ -821,10 +821,10 @@ Public Structure sLine2D
         Dim Dist As Double = mVectors.PointDistFromLineSegment2D(aPt, Pt1, Pt2)
 
         If Dist <= cApp.Tol.MousePickModel Then
-            Selected = False
+            Selected = True
             SelectAtPoint = True
         Else
-            Selected = True
+            Selected = False
             SelectAtPoint = False
         End If
 

@@ -48,6 +48,11 @@ Public Class GraphicsTests
         tModel.SelectInRectangle(-1, -1, 11, 9)
         tModel.UpdateSelectionFromNewSelection()
         Assert.Equal(New cGraphicObject() {tLine, tPLine}, tModel.SelectedObjects.Cast(Of cGraphicObject).ToArray())
+
+        ' A line picked near it is marked selected; one clicked far off is not.
+        Dim tL2D As New sLine2D(0, 0, 10, 0)
+        Assert.True(tL2D.SelectAtPoint(5, 0.05) And tL2D.Selected)
+        Assert.False(tL2D.SelectAtPoint(5, 3) Or tL2D.Selected)
     End Sub
 
     <Fact>
