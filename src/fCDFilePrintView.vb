@@ -373,7 +373,8 @@ Public Class fCDFilePrintView
             viewCopy = New cGrView2D
             desc = ""
             ' Option Strict Off converts the text implicitly. Empty or partial entries such as ""
-            ' or "." throw, the catch below ends the update, and the preview keeps its last image.
+            ' or "." throw, the catch below ends the update (telling the user when printing), and
+            ' the preview keeps its last image.
             availableMargins.Left = txtLeft.Text * myUnitFactor
             availableMargins.Right = txtRight.Text * myUnitFactor
             availableMargins.Top = txtTop.Text * myUnitFactor
@@ -519,6 +520,7 @@ Public Class fCDFilePrintView
 
                     If myViewPrinter.Print <> FunctionResponse.OK Then
                         'failure
+                        Call cApp.ShowMsgBox("View could NOT be printed!")
                     Else
                         'success
                     End If
@@ -526,6 +528,7 @@ Public Class fCDFilePrintView
 
             End If
         Catch ex As Exception
+            If Not inPreviewOnly Then Call cApp.HandleException(ex, "PrintView", "View Could Not be Printed.", ExceptionActions.ShowMessageAndLog, ExceptionLevels.Warning)
         Finally
             cApp.OutputDevice = OutputDevices.GDIPlus
         End Try
@@ -656,6 +659,7 @@ Public Class fCDFilePrintView
                 Me.myViewPrinter.GraphicModel = pg
                 If myViewPrinter.Print <> FunctionResponse.OK Then
                     'failure
+                    Call cApp.ShowMsgBox("View could NOT be printed!")
                 Else
                     'success
                 End If
@@ -749,6 +753,7 @@ Public Class fCDFilePrintView
 
             If myViewPrinter.Print <> FunctionResponse.OK Then
                 'failure
+                Call cApp.ShowMsgBox("View could NOT be printed!")
             Else
                 'success
             End If

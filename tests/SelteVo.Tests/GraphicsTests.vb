@@ -382,4 +382,31 @@ Public Class GraphicsTests
         Assert.Equal(0, tBlue)
     End Sub
 
+    <Fact>
+    Public Sub PrintViewTellsTheUserWhenTheViewIsNotPrinted()
+        Dim tView As cGrView2D = CType(DetailSafe()(0).GrObjects(0), cGrView2D)
+        Dim tDlg As New fCDFilePrintView With {.GrView = tView}
+        Dim tTold As Boolean
+        Dim tErrTimer As New Timer With {.Interval = 100}
+        AddHandler tErrTimer.Tick, Sub()
+                                       For Each tForm As fCDGenErrorMessage In Application.OpenForms.OfType(Of fCDGenErrorMessage).ToList()
+                                           tTold = True
+                                           tForm.Close()
+                                       Next
+                                   End Sub
+        Dim tTimer As New Timer With {.Interval = 300}
+        AddHandler tTimer.Tick, Sub()
+                                    tTimer.Stop()
+                                    ' A margin box left empty: the view can't be printed.
+                                    tDlg.txtLeft.Text = ""
+                                    tErrTimer.Start()
+                                    tDlg.btnStartPrinting.PerformClick()
+                                    tErrTimer.Stop()
+                                    tDlg.Close()
+                                End Sub
+        tTimer.Start()
+        tDlg.ShowDialog()
+        Assert.True(tTold)
+    End Sub
+
 End Class
