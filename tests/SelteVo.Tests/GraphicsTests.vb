@@ -48,6 +48,11 @@ Public Class GraphicsTests
         tModel.SelectInRectangle(-1, -1, 11, 9)
         tModel.UpdateSelectionFromNewSelection()
         Assert.Equal(New cGraphicObject() {tLine, tPLine}, tModel.SelectedObjects.Cast(Of cGraphicObject).ToArray())
+
+        ' A line picked near it is marked selected; one clicked far off is not.
+        Dim tL2D As New sLine2D(0, 0, 10, 0)
+        Assert.True(tL2D.SelectAtPoint(5, 0.05) And tL2D.Selected)
+        Assert.False(tL2D.SelectAtPoint(5, 3) Or tL2D.Selected)
     End Sub
 
     <Fact>
@@ -216,6 +221,33 @@ Public Class GraphicsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub GridLineWithNoBubbleDrawsItsLineAlone()
+        StartApp("Detailer")
+        Dim tGL As New sGridLine2D("A", GridLineDirections.X, 5)
+        tGL.CLine = New sLine2D(5, 2, 5, 8)
+        tGL.DrawProperties = New sDrawProperties(Color.Black, 1)
+        tGL.TextProperties = New sTextProperties(Color.Black, "Arial", 8)
+        tGL.BubbleLoc = GridBubleLocations.None
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}, tBM As New Bitmap(400, 400)
+            Dim tViewer As New cGrViewerDrawing(tPic)
+            tViewer.GraphicModel = New cGraphicModel
+            tViewer.GraphicModel.GrObjects.Add(New cGrEntLine(0, 0, 10, 10), "")
+            tViewer.ResetView(True)
+            Using tG As Graphics = Graphics.FromImage(tBM)
+                tG.Clear(Color.White)
+                tGL.Draw2D(tG, tViewer)
+            End Using
+            ' The line is drawn; nothing (no bubble nor caption) lies at the device origin.
+            Assert.True(InkRows(tBM, tViewer, New sBounds2D(4, 2, 6, 8)) > 10)
+            For x As Integer = 0 To 30
+                For y As Integer = 0 To 30
+                    Assert.Equal(Color.White.ToArgb, tBM.GetPixel(x, y).ToArgb)
+                Next
+            Next
+        End Using
+    End Sub
+
     ''' <summary>
     ''' The number of pixel rows with ink inside the bounds (less their edge lines).
     ''' </summary>
@@ -348,6 +380,33 @@ Public Class GraphicsTests
         File.Delete(tNew(0))
         Assert.Equal("11x17 True", tShown)
         Assert.Equal(0, tBlue)
+    End Sub
+
+    <Fact>
+    Public Sub PrintViewTellsTheUserWhenTheViewIsNotPrinted()
+        Dim tView As cGrView2D = CType(DetailSafe()(0).GrObjects(0), cGrView2D)
+        Dim tDlg As New fCDFilePrintView With {.GrView = tView}
+        Dim tTold As Boolean
+        Dim tErrTimer As New Timer With {.Interval = 100}
+        AddHandler tErrTimer.Tick, Sub()
+                                       For Each tForm As fCDGenErrorMessage In Application.OpenForms.OfType(Of fCDGenErrorMessage).ToList()
+                                           tTold = True
+                                           tForm.Close()
+                                       Next
+                                   End Sub
+        Dim tTimer As New Timer With {.Interval = 300}
+        AddHandler tTimer.Tick, Sub()
+                                    tTimer.Stop()
+                                    ' A margin box left empty: the view can't be printed.
+                                    tDlg.txtLeft.Text = ""
+                                    tErrTimer.Start()
+                                    tDlg.btnStartPrinting.PerformClick()
+                                    tErrTimer.Stop()
+                                    tDlg.Close()
+                                End Sub
+        tTimer.Start()
+        tDlg.ShowDialog()
+        Assert.True(tTold)
     End Sub
 
 End Class
