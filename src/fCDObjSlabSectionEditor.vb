@@ -729,9 +729,9 @@ Public Class fCDObjSlabSectionEditor
             maxX = modelBounds.MaxX + modelBounds.Width * 0.1
             ' Default X cuts step up from MinY by a share of the height that depends on cnt.
             ' Example: with one view already held, cnt = 2, so the factor is 0.2 * 2/1 = 0.4 and
-            ' the cut sits at MinY + 0.4 * Height. The line overhangs the slab by 10% of its width
-            ' on each side.
-            minY = modelBounds.MinY + modelBounds.Height * 0.2 * (cnt / (cnt - 1))
+            ' the cut sits at MinY + 0.4 * Height; the first cut (cnt = 1) sits at MinY + 0.2 *
+            ' Height. The line overhangs the slab by 10% of its width on each side.
+            minY = modelBounds.MinY + modelBounds.Height * 0.2 * (cnt / Math.Max(cnt - 1, 1))
             maxY = minY
             ' Section bounds run from -1 to length + 2 along the cut, between the two depth
             ' limits, and from Z -1 to 100.
@@ -740,7 +740,7 @@ Public Class fCDObjSlabSectionEditor
             'new X1 is pt1, y  + 10
             minY = modelBounds.MinY - modelBounds.Height * 0.1
             maxY = modelBounds.MaxY + modelBounds.Height * 0.1
-            minX = modelBounds.MinX + modelBounds.Width * 0.2 * (cnt / (cnt - 1))
+            minX = modelBounds.MinX + modelBounds.Width * 0.2 * (cnt / Math.Max(cnt - 1, 1))
             maxX = minX
             newBound = New sBounds3D(-1, depth1, bottomZ, maxY - minY + 2, depth2, topZ)
         End If
