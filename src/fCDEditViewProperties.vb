@@ -53,8 +53,9 @@ Public Class fCDEditViewProperties
     Private Function InitializeDisplay() As FunctionResponse
 
         Try
-            ' currDrgSizesID is zero-based and the collection starts at 1. If the lookup fails,
-            ' the unit fields keep their present values.
+            ' currDrgSizesID is the sheet setup's size set, zero-based, and the collection starts
+            ' at 1. If the lookup fails, the unit fields keep their present values.
+            currDrgSizesID = cAppDet.PrefMain.Drg.Setup.DrgSizesID - 1
             Dim sinfo As sDODrawingSizes = cAppDet.DrgSizes.Item(currDrgSizesID + 1)
 
             With sinfo
@@ -216,9 +217,9 @@ Public Class fCDEditViewProperties
             End If
             ' A Validating handler that cancels keeps focus on its box, so the OK click does not
             ' go through while a value is out of range.
-            .BasicTextH = CDbl(Me.txtTxtH.Text)
-            .BasicSymbH = CDbl(Me.txtSymbol.Text)
-            .BasicLineTh = CDbl(Me.txtLineThickness.Text)
+            .BasicTextH = CDbl(Me.txtTxtH.Text) * myUnitFactor
+            .BasicSymbH = CDbl(Me.txtSymbol.Text) * myUnitFactor
+            .BasicLineTh = CDbl(Me.txtLineThickness.Text) * myUnitFactor
 
         End With
 
