@@ -134,6 +134,7 @@ Public Class fCDGenGRDrawControls
     Function UpdateObject() As FunctionResponse
         Dim sDrawType As String
         Dim sTemp() As String
+        Dim tShownType As GrDrawContraintTypes = myDrawData.DrawType
         With grdMain
             EntityCaption = CStr(.ItemVal(1, 1))
             sDrawType = CStr(.ItemVal(2, 1))
@@ -156,10 +157,10 @@ Public Class fCDGenGRDrawControls
             End Select
 
             Try
-                ' DrawData returns myDrawData, so this uses the type just chosen. Rows 3 and 4
-                ' still hold what was shown for the earlier type. A value that does not convert
-                ' stops the remaining assignments, and earlier ones are kept.
-                Select Case DrawData.DrawType
+                ' Rows 3 and 4 hold what was shown for the earlier type, so they are read by that
+                ' type; a new type keeps its stored values. A value that does not convert stops
+                ' the remaining assignments, and earlier ones are kept.
+                Select Case tShownType
                     Case GrDrawContraintTypes.Angle
                         myDrawData.Angle = CDbl(.ItemVal(3, 1))
                     Case GrDrawContraintTypes.DxDy
