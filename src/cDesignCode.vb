@@ -615,7 +615,7 @@ Public Class cDsnCodeConcRC_BS_97
         ' CInt rounds the millimetre diameter, and the first matching case wins. So 40 falls in
         ' the 33 to 40 band, and only 41 and up reach the last case.
         dDia = ConvertFromModelToDesignUnits(inDb, DataTypes.RebarDia)
-        ld = Me.RebarBendRadius(inDb, 12)
+        ld = ConvertFromModelToDesignUnits(Me.RebarBendRadius(inDb, 12), DataTypes.RebarDia)
         ' <150 and >=150 are the same
         If inAngle < 150 Then
             ' max bend
@@ -1006,7 +1006,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
         Dim s As Double
         Dim Kmult As Double
         dDia = ConvertFromModelToDesignUnits(inDb, DataTypes.RebarDia)
-        le = Me.RebarBendRadius(inDb, 12)
+        le = ConvertFromModelToDesignUnits(Me.RebarBendRadius(inDb, 12), DataTypes.RebarDia)
 
         Lb = BasicAnchorageLength(inDb)
         ' Initialize
@@ -1020,7 +1020,9 @@ Public Class cDsnCodeConcRC_IS_456_2000
         End Select
 
 
-        ld = ld - le - dDia / 2
+        ' A bend is worth 4 bar diameters for each 45 degrees (IS 456 26.2.2.1); less the bend
+        ' radius and half the bar, in millimetres, that leaves the straight lip.
+        ld = Kmult - le - dDia / 2
         Return ConvertFromDesignToModelUnits(ld, DataTypes.RebarDia)
 
     End Function

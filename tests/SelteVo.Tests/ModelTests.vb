@@ -150,4 +150,16 @@ Public Class ModelTests
         Assert.Equal(tExpected, tMat.ComputeDevLength(inDb, 1.5, inSpacing, RebarLocations.Bottom), 6)
     End Sub
 
+    ' The straight lip past a bend, in millimetres: BS 8666 end projection P (190 for a 20 mm bar)
+    ' less the bend radius to the bar's axis (70 + 10) and half the bar; IS 456 26.2.2.1, 4 bar
+    ' diameters for each 45 degrees less the bend radius (2.5 diameters) and half the bar.
+    <Theory>
+    <InlineData("BS", 20.0, 90.0, 100.0)>
+    <InlineData("IS", 16.0, 90.0, 80.0)>
+    <InlineData("IS", 10.0, 135.0, 90.0)>
+    Public Sub BendLipFollowsTheCode(ByVal inCode As String, ByVal inDbMM As Double, ByVal inAngle As Double, ByVal inLipMM As Double)
+        If inCode = "BS" Then cApp.DesignCodeRC = New cDsnCodeConcRC_BS_97() Else cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000()
+        Assert.Equal(inLipMM / 25.4, cApp.DesignCodeRC.RebarBendExtension(inDbMM / 25.4, inAngle, RebarUsageTypes.Any), 6)
+    End Sub
+
 End Class
