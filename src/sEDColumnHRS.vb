@@ -68,7 +68,8 @@ Public Structure sEDColumnHRS : Implements System.IComparable
 
   Public Function GetPolygonsInPlan() As sPolygons2D
     Dim tPolys As sPolygons2D = Me.XSection.GetPolygons(True) ' note sends all the data for the asym XS
-    '---
+    '--- turned by -(XSAngle + 90) as the framing plans turn the section, then moved
+    tPolys.Rotate(-(Me.XSAngle + 90))
     tPolys.Move(Me.CLine.Pt1.X, Me.CLine.Pt1.Y)
     '--- we are done
     Return tPolys ' in plan

@@ -88,8 +88,9 @@ Public Structure sEDColumnRC
         ' Get the Polygons and Move it in plan so that it can be used when detailing sectional views
         Dim tPolygons As sPolygons2D
         tPolygons = XSection.GetPolygons(True)
-        ' The section polygons are built about the local origin, so this places them at the
-        ' column's plan position.
+        ' The section polygons are built about the local origin, so this turns them by
+        ' -(XSAngle + 90) as the framing plans do and places them at the column's plan position.
+        tPolygons.Rotate(-(XSAngle + 90))
         tPolygons.Move(CLine.Pt1.X, CLine.Pt1.Y)
         Return tPolygons
     End Function

@@ -520,6 +520,18 @@ Public Class DetailingTests
             tTie.Rebar.Pline.UpdateBounds3D(tB, CoordinateTypes.Model)
             Assert.True(tB.MaxX - tB.MinX >= 13 + 1 And tB.MaxY - tB.MinY >= 13 + 1, String.Format("{0} x {1}", tB.MaxX - tB.MinX, tB.MaxY - tB.MinY))
         Next
+        ' A column turned by its angle stands in plan as the framing plans draw it, a steel one
+        ' alike: 12 wide and 24 deep at 30 degrees, it spans 24 cos 30 + 12 sin 30 along X and
+        ' 24 sin 30 + 12 cos 30 along Y.
+        Dim tTurned As sEDColumnRC = tCols(1)
+        tTurned.XSAngle = 30 : tTurned.XSection.BotB = 12 : tTurned.XSection.TopB = 12 : tTurned.XSection.Depth = 24
+        Dim tSteel As New sEDColumnHRS With {.CLine = tTurned.CLine, .XSAngle = 30, .XSection = tTurned.XSection}
+        For Each tPlan As sPolygons2D In {tTurned.GetPolygonsInPlan(), tSteel.GetPolygonsInPlan()}
+            Dim tPB As New sBounds2D(0)
+            tPlan.UpdateBounds(tPB)
+            Assert.Equal(24 * Math.Cos(Math.PI / 6) + 6, tPB.MaxX - tPB.MinX, 4)
+            Assert.Equal(12 + 12 * Math.Cos(Math.PI / 6), tPB.MaxY - tPB.MinY, 4)
+        Next
     End Sub
 
     <Fact>
