@@ -56,10 +56,11 @@ Public Class CWorkUnits
     End Function
 
     Public Function ConvertForce(ByVal inOld As String, ByVal inNew As String, ByVal inVal As Double, Optional ByVal inUseApprox As Boolean = False) As Double
+        ' Forces have no rounded factors, so both ways give the exact value.
         If inUseApprox Then
-            ConvertForce = myLFactsApprox(inOld, inNew) * inVal
+            ConvertForce = GetForcePoundsFromCaption(inOld) / GetForcePoundsFromCaption(inNew) * inVal
         Else
-            ConvertForce = myLFacts(inOld, inNew) * inVal
+            ConvertForce = GetForcePoundsFromCaption(inOld) / GetForcePoundsFromCaption(inNew) * inVal
         End If
     End Function
     Public Function ConvertTemperature(ByVal inOld As String, ByVal inNew As String, ByVal inVal As Double, Optional ByVal inUseApprox As Boolean = False) As Double
@@ -143,6 +144,20 @@ Public Class CWorkUnits
             Case "m", "Meter" : Return LengthUnitTypes.Meter
         End Select
         Return LengthUnitTypes.None
+    End Function
+    Public Function GetForcePoundsFromCaption(ByVal inCap As String) As Double
+        ' One unit in pounds, for the names GetForceUnitList gives and their short forms. MTon is
+        ' the metric ton of 1000 kg and Ton, listed with the English units, 2000 lb. Any other
+        ' caption counts as a pound.
+        Select Case inCap
+            Case "MTon" : Return 1000.0# / 0.4535924
+            Case "Kilogram", "Kgf" : Return 1.0# / 0.4535924
+            Case "Kilonewton", "kN" : Return 1000.0# / 4.448222
+            Case "Newton", "N" : Return 1.0# / 4.448222
+            Case "Ton" : Return 2000.0#
+            Case "Kip" : Return 1000.0#
+        End Select
+        Return 1.0#
     End Function
     Default Public Property Factor(ByVal key1 As String) As Double
         Get

@@ -67,6 +67,19 @@ Public Class CoreTests
         Assert.Equal(120.0, tUnits.ConvertToModelUnits(inLength, DataTypes.Length), 6)
     End Sub
 
+    ' A force parameter converts between the names of the force unit list: a kip is 4.448222 kN,
+    ' a metric ton 9.80665 kN and a ton 2 kips.
+    <Theory>
+    <InlineData("Kip", "Kilonewton", 4.448222)>
+    <InlineData("MTon", "Kilonewton", 9.80665)>
+    <InlineData("Ton", "Kip", 2.0)>
+    Public Sub ForceParametersConvertBetweenTheForceUnits(ByVal inOld As String, ByVal inNew As String, ByVal inVal As Double)
+        StartApp("SAFE")
+        Dim tParam As New sObjParam With {.ParamType = "Force", .DataType = "Number", .Value = "1", .Units = inOld}
+        tParam.ConvertUnits("Inch", inNew, "")
+        Assert.Equal(inVal, cApp.StringToNumber(tParam.Value), 5)
+    End Sub
+
     <Fact>
     Public Sub RebarSetFindsBarsByDesignationAndChoosesBarsForAnArea()
         StartApp("SAFE")
