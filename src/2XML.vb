@@ -691,7 +691,7 @@ Public Structure sXMLChange
         Dim aChangeCount As Integer = 0
         Dim aBaseRead As Boolean = False
         Try
-            FileOpen(aFile, inChangeFile, OpenMode.Random)
+            FileOpen(aFile, inChangeFile, OpenMode.Random, , , Short.MaxValue)
             FileGet(aFile, BaseModel, , False)
             FileGet(aFile, aChangeCount)
             ReDim Changes(aChangeCount)
@@ -743,7 +743,7 @@ Public Structure sXMLChange
         ' The whole change file is rewritten, base model first, with the count one higher than
         ' before. Example: a file holding 2 changes leaves this call with 3, the newest at index
         ' 3.
-        FileOpen(bFile1, inChangeFile, OpenMode.Random)
+        FileOpen(bFile1, inChangeFile, OpenMode.Random, , , Short.MaxValue)
         FilePut(bFile1, BaseModel, , False)
         FilePut(bFile1, aChangeCount)
         For j = 1 To aChangeCount

@@ -27,6 +27,20 @@ Public Class XMLFileTests
     End Sub
 
     <Fact>
+    Public Sub ChangeFileOfAModelKeepsItsBaseAndChanges()
+        cApp.TempPath = Path.GetTempPath()
+        Dim tModel As String = RepoPath("examples/etabs/model.xml")
+        Dim tChange As String = Path.Combine(Path.GetTempPath(), "SelteVoModel.cedc")
+        File.Delete(tChange)
+        Call New sXMLChange().UppdateChangeFile(tChange, tModel)
+        Dim tBack As New sXMLChange
+        tBack.UppdateChangeFile(tChange, tModel)
+        Assert.Equal(File.ReadAllText(tModel), tBack.BaseModel)
+        Assert.Equal(2, UBound(tBack.Changes))
+        File.Delete(tChange)
+    End Sub
+
+    <Fact>
     Public Sub MissingFileReadsAsEmpty()
         Dim tIn As New cXMLFile(Path.Combine(Path.GetTempPath(), "no-such-file.xml"), OpenMode.Input)
         Assert.False(tIn.IsFileOpen)
