@@ -298,12 +298,12 @@ Public Class cDrawings
         inFile.WriteValueLine("DrawingCount", icount2, inTabs + 1)
         For icount = 0 To icount1
             If Me(icount).Alive Then
-                ' An exception from one drawing is caught, and the remaining drawings are still
-                ' written.
+                ' An exception from one drawing is passed on, so the caller knows the save
+                ' failed.
                 Try
                     Me(icount).WriteToXML(inFile, inTabs + 1)
                 Catch ex As Exception
-
+                    Throw
                 End Try
             End If
         Next

@@ -118,7 +118,18 @@ Public Class CycleTests
         Loop
         tMsg.CloseFile()
         Assert.Equal("OK", tReturn)
+        ' A drawing that fails to write fails the save.
+        cAppDet.Drawings.Add(New cUnwritableDrawing)
+        tMain.CloseApplication(Nothing)
+        Assert.Equal("NotOK", cAppDet.DetClosing.ReturnMessage)
     End Sub
+
+    Private Class cUnwritableDrawing
+        Inherits cDrawing
+        Public Overrides Function WriteToXML(ByRef inFile As cXMLFile, ByVal inTabs As Integer) As Boolean
+            Throw New IOException("No space left on device")
+        End Function
+    End Class
 
     <Fact>
     Public Sub ReRunSynchronizedWithThePreviousDetailingKeepsTheSlabIDAndMarksARevision()
