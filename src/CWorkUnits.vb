@@ -56,12 +56,8 @@ Public Class CWorkUnits
     End Function
 
     Public Function ConvertForce(ByVal inOld As String, ByVal inNew As String, ByVal inVal As Double, Optional ByVal inUseApprox As Boolean = False) As Double
-        ' Forces have no rounded factors, so both ways give the exact value.
-        If inUseApprox Then
-            ConvertForce = GetForcePoundsFromCaption(inOld) / GetForcePoundsFromCaption(inNew) * inVal
-        Else
-            ConvertForce = GetForcePoundsFromCaption(inOld) / GetForcePoundsFromCaption(inNew) * inVal
-        End If
+        ' Forces have no rounded factors, so inUseApprox gives the exact value too.
+        ConvertForce = GetForcePoundsFromCaption(inOld) / GetForcePoundsFromCaption(inNew) * inVal
     End Function
     Public Function ConvertTemperature(ByVal inOld As String, ByVal inNew As String, ByVal inVal As Double, Optional ByVal inUseApprox As Boolean = False) As Double
         If inUseApprox Then
