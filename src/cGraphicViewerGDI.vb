@@ -363,7 +363,7 @@ Partial Public Class cGraphicViewerGDI
          Return Me.myAllowMultiSelect
       End Get
       Set(ByVal Value As Boolean)
-         myAllowMultiSelect = True
+         myAllowMultiSelect = Value
       End Set
    End Property
    Public Property HandleDelete() As Boolean
@@ -1321,7 +1321,7 @@ L0:
                      ' anchor.
                      AddToMouseTrack(myCurrMouse.Down)
                      AddToMouseTrack(myCurrMouse.Down)
-                     myObjDrawClickCount += 1
+                     myObjDrawClickCount = 1
                      myContDrawActive = True
                   Else
                      myObjDrawClickCount += 1
@@ -3358,6 +3358,7 @@ L0:
       End If
       If lType = DimMarkerTypes.MarkCircle Then
       End If
+      inPaper.ResetTransform()
 
    End Function
 

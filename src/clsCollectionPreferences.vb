@@ -87,9 +87,8 @@ Public Structure sUIControl
             ' With DropDownList the choice is made by index, so the saved text is looked up among
             ' the items below.
             .DropDownStyle = ComboBoxStyle.DropDownList
-            ' Items are filled only when the list has at least two entries. A one-entry array has
-            ' upper bound 0, so it leaves the drop-down empty with nothing selected.
-            If Not inList Is Nothing AndAlso inList.GetUpperBound(0) > 0 Then
+            ' Items are filled when the list has at least one entry.
+            If Not inList Is Nothing AndAlso inList.GetUpperBound(0) >= 0 Then
                 .Items.AddRange(inList)
                 Try
                     'Change Text to Item Index
@@ -149,7 +148,7 @@ Public Structure sUIControl
             .Height = Size.Height
             .Left = Location.X + TabStop(2)
             .Top = Location.Y
-            If Not inList Is Nothing AndAlso inList.GetUpperBound(0) > 0 Then
+            If Not inList Is Nothing AndAlso inList.GetUpperBound(0) >= 0 Then
                 .Items.AddRange(inList)
                 Try
                     If inText <> "" Then

@@ -55,6 +55,34 @@ Public Class GraphicsTests
         Assert.False(tL2D.SelectAtPoint(5, 3) Or tL2D.Selected)
     End Sub
 
+    ' In the viewer a click where two lines cross selects one of them while multi-select is off;
+    ' drawing a two-click object (the text editor's callout tools) ends at every second click.
+    <Fact>
+    Public Sub ViewerClicksSelectOneAndEndEachObjectDraw()
+        StartApp("Detailer")
+        cApp.Tol.MousePickModel = 0.1
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}
+            Dim tViewer As New cGraphicViewerGDI(tPic)
+            tViewer.GraphicModel = New cGraphicModel
+            tViewer.GraphicModel.GrObjects.Add(New cGrEntLine(0, 0, 10, 10), "")
+            tViewer.GraphicModel.GrObjects.Add(New cGrEntLine(0, 10, 10, 0), "")
+            tViewer.ResetView(True)
+            tViewer.AllowMultiSelect = False
+            Dim tDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim tAt As PointF = tViewer.DevicePointFromPoint2D(Pt(5, 5))
+            tDown.Invoke(tPic, New Object() {New MouseEventArgs(MouseButtons.Left, 1, CInt(tAt.X), CInt(tAt.Y), 0)})
+            Assert.Equal(1, tViewer.GraphicModel.SelectedObjects.Count)
+
+            Dim tEnded As Integer
+            AddHandler tViewer.DrawEnded, Sub(s, p) tEnded += 1
+            tViewer.SetDrawObjectMode(New cGrEntCOExtentWithDots(New sCallOut2D(" Text", 0, 0, 0.1, 0.1)), GrDrawEndModes.TwoClick)
+            For tX As Integer = 100 To 250 Step 50
+                tDown.Invoke(tPic, New Object() {New MouseEventArgs(MouseButtons.Left, 1, tX, 50, 0)})
+            Next
+            Assert.Equal(2, tEnded)
+        End Using
+    End Sub
+
     <Fact>
     Public Sub TableLaysOutCellsByColumnWidthsAndRowHeights()
         StartApp("Detailer")
@@ -245,6 +273,19 @@ Public Class GraphicsTests
                     Assert.Equal(Color.White.ToArgb, tBM.GetPixel(x, y).ToArgb)
                 Next
             Next
+        End Using
+    End Sub
+
+    ' A dimension marker drawn on a Graphics leaves it unmoved and unturned for what is drawn next.
+    <Fact>
+    Public Sub LineMarkerLeavesTheGraphicsUntransformed()
+        StartApp("Detailer")
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}, tBM As New Bitmap(400, 400)
+            Dim tViewer As New cGraphicViewerGDI(tPic)
+            Using tG As Graphics = Graphics.FromImage(tBM)
+                tViewer.DrawLineMarker(tG, DimMarkerTypes.TickVerticle, New sGMPoint(5, 5, 0), 10, 10, False, 45, Color.Black)
+                Assert.True(tG.Transform.IsIdentity)
+            End Using
         End Using
     End Sub
 

@@ -54,6 +54,20 @@ Public Class PreferenceTests
         Assert.Equal("Walls", tNames(ObjViewCategories.Wall))
     End Sub
 
+    ' A preference's drop-down list with a single choice offers that choice, selected, as the
+    ' editable check-box list does.
+    <Fact>
+    Public Sub DropDownListOfOneChoiceOffersIt()
+        Dim tUI As New sUIControl With {.Size = New Drawing.Size(200, 20)}
+        Dim tCtrls As New cWinControls
+        tUI.AddComboGroupControls(tCtrls, "Rebar Set", New String() {"ASTM"}, "ASTM")
+        tUI.AddCheckedComboControls(tCtrls, "Rebar Set", New String() {"ASTM"}, "")
+        For Each tCB As Windows.Forms.ComboBox In {tCtrls(1), tCtrls(3)}
+            Assert.Equal(New Object() {"ASTM"}, tCB.Items.Cast(Of Object).ToArray())
+            Assert.Equal(0, tCB.SelectedIndex)
+        Next
+    End Sub
+
     ' Saved settings carry the values of both sets; a fresh start updated from that file has them.
     <Fact>
     Public Sub PreferenceSetsWrittenToASettingsFileReadBack()
