@@ -28,7 +28,15 @@ Module mVectors
         If prod < 0.0001 Then Exit Function
         AngleBetweenLinesIn3D = sVector3.Dot(v1, v2) / Math.Sqrt(prod)
 
-        AngleBetweenLinesIn3D = Math.Acos(AngleBetweenLinesIn3D)
+        ' A cosine rounding to 1 or -1 is set straight to 0 or PI, so Acos never sees a value just
+        ' past either.
+        If Math.Round(AngleBetweenLinesIn3D, 5) = 1.0# Then
+            AngleBetweenLinesIn3D = 0.0#
+        ElseIf Math.Round(AngleBetweenLinesIn3D, 5) = -1.0# Then
+            AngleBetweenLinesIn3D = PI
+        Else
+            AngleBetweenLinesIn3D = Math.Acos(AngleBetweenLinesIn3D)
+        End If
         ' Example: 120 degrees (2.094 rad) becomes 60 degrees (1.047 rad).
         If GetAcute And (AngleBetweenLinesIn3D > (PI / 2)) Then
             AngleBetweenLinesIn3D = PI - AngleBetweenLinesIn3D
@@ -50,9 +58,11 @@ Module mVectors
         ' then 0.
         If (l1 * l2) > cApp.Tol.PointMerge Then
             AngleBetweenLinesIn2D = Vector2.Dot(v1, v2) / (l1 * l2)
-            ' A cosine rounding to -1 is set straight to PI, so Acos never sees a value just below
-            ' -1.
-            If Math.Round(AngleBetweenLinesIn2D, 5) = -1.0# Then
+            ' A cosine rounding to 1 or -1 is set straight to 0 or PI, so Acos never sees a value
+            ' just past either.
+            If Math.Round(AngleBetweenLinesIn2D, 5) = 1.0# Then
+                AngleBetweenLinesIn2D = 0.0#
+            ElseIf Math.Round(AngleBetweenLinesIn2D, 5) = -1.0# Then
                 AngleBetweenLinesIn2D = PI
             Else
                 AngleBetweenLinesIn2D = Math.Acos(AngleBetweenLinesIn2D)
@@ -121,6 +131,9 @@ Module mVectors
             ' Calculate sqr of the distance from pt1 on the Pt1-Pt2 line
             'NOTE: There is no "Sqrt" in this line. This is a distance SQUARED!
             distSqr = (Vector2.Dot(u, u)) - (dotUV * dotUV / dotUU)
+            ' Rounding can leave a tiny negative value for points on the line. Abs keeps Sqrt from
+            ' returning NaN.
+            distSqr = Math.Abs(distSqr)
             distSqr = Math.Sqrt(distSqr)
         Else
             'Outside the bounds of the line

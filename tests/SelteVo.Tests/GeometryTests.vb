@@ -53,6 +53,17 @@ Public Class GeometryTests
         Assert.Equal(inCheck, New sLine2D(0, 0, 10, 10).CheckPointStatus(New sPoint2D(inX, inY)))
     End Sub
 
+    ' Points and lines in line, where rounding puts the cosine just past 1 or -1, or the squared
+    ' distance just below 0: no NaN, so they are found in line.
+    <Fact>
+    Public Sub InLineChecksUnderRounding()
+        Dim tOrg As New sGMPoint(0, 0, 0)
+        Assert.True(mVectors.CheckThreePointsInLine(tOrg, New sGMPoint(0.1, 0, 0.3), New sGMPoint(0.3, 0, 0.9)))
+        Assert.True(mVectors.CheckThreePointsInLine(tOrg, New sGMPoint(0, 0, 0.3), New sGMPoint(0, 0, -0.9)))
+        Assert.Equal(0.0, mVectors.AngleBetweenLinesIn2D(New sLine2D(0, 0, 0.1, 0.6), New sLine2D(0, 0, 0.2, 1.2)))
+        Assert.True(New sGMPoint(0.1, 0.9, 0).CheckOnLineXY(New sGMLine(tOrg, New sGMPoint(0.2, 1.8, 0), ""), cApp.Tol.PointMerge))
+    End Sub
+
     <Fact>
     Public Sub PolygonAreaInsideAndBounds()
         ' An L, drawn clockwise: the notch at the top right is outside.
