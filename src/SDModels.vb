@@ -594,6 +594,12 @@ Public Structure sSDRCColumn
                     aList = inFile.AttributesPairString(",")
                     Center.X = cXMLFile.FindDblAttrFromPairList(aList, "X", 0)
                     Center.Y = cXMLFile.FindDblAttrFromPairList(aList, "Y", 0)
+                Case "Angle" : Angle = inFile.ValDouble
+                Case "CardinalPoint" : CardinalPoint = [Enum].Parse(GetType(SectionCardinalPoints), inFile.ValString)
+                Case "Offset2" : Offset2 = inFile.ValDouble
+                Case "Offset3" : Offset3 = inFile.ValDouble
+                Case "Mirror2" : Mirror2 = inFile.ValBool
+                Case "Mirror3" : Mirror3 = inFile.ValBool
                 Case "SDBeamXS" : XSection.ReadFromXML(inFile, inFile.TagTextEnd)
                 Case inEndTag
                     Exit Do
@@ -612,9 +618,13 @@ Public Structure sSDRCColumn
             .WriteValueLine("Tag", Tag, inTabs)
             .WriteValueLine("Height", cApp.DblToStr(Height), inTabs)
             .WriteValueLine("Location", Location.ToString, inTabs)
-            ' Column XML stores Center and the section, but not Angle, CardinalPoint, the
-            ' offsets or the mirror flags.
             .WriteAttributeLine("Center", inTabs + 1, "X", cApp.DblToStr(Center.X), "Y", cApp.DblToStr(Center.Y))
+            .WriteValueLine("Angle", cApp.DblToStr(Angle), inTabs)
+            .WriteValueLine("CardinalPoint", CardinalPoint.ToString, inTabs)
+            .WriteValueLine("Offset2", cApp.DblToStr(Offset2), inTabs)
+            .WriteValueLine("Offset3", cApp.DblToStr(Offset3), inTabs)
+            .WriteValueLine("Mirror2", Mirror2.ToString, inTabs)
+            .WriteValueLine("Mirror3", Mirror3.ToString, inTabs)
             XSection.WriteToXML(inFile, inTabs + 1, "SDBeamXS")
             .WriteNodeEnd(inTag, inTabs)
         End With

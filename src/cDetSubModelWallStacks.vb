@@ -93,7 +93,7 @@ Public Class cDetSubModelWallStacks
             Case MemberDetViewTypes.Framing
                 Return GenerateFramingView(inView)
             Case MemberDetViewTypes.BOQ
-                Return GenerateRebarTableView(inView)
+                Return GenerateBOQView(inView)
             Case MemberDetViewTypes.RebarSchedule
                 Return GenerateRebarScheduleView(inView)
             Case MemberDetViewTypes.RebarTable
@@ -176,6 +176,6 @@ Public Class cDetSubModelWallStacks
         inView.View2D = myRebarSched.RebarScheduleView(inView.Caption)
     End Function
     Private Function GenerateBOQView(ByRef inView As cDetBaseView) As FunctionResponse
-
+        inView.View2D = myRebarSched.GenerateRebarBOQ(inView.Caption)
     End Function
 End Class

@@ -130,10 +130,10 @@ Public Class cDetailedModel
     End Function
 
     ''' <summary>
-    ''' Only the object count is checked, so the slot must hold a sub model.
+    ''' Only the object count is checked; an empty slot is not active.
     ''' </summary>
     Public Function IsSubModelActive(ByVal inID As DetModelTypes) As Boolean
-        If SubModel(inID).DetObjects.Count > 0 Then Return True
+        If SubModel(inID) IsNot Nothing AndAlso SubModel(inID).DetObjects.Count > 0 Then Return True
     End Function
 
     ''' <summary>
@@ -381,7 +381,7 @@ Public Class cDetailedModel
 
         Dim allMeshInfos As New sRebarPlines3D(0)
         For i = 0 To nElts
-            allMeshInfos.Add(mySubModels(i).GetRebarCage)
+            If mySubModels(i) IsNot Nothing Then allMeshInfos.Add(mySubModels(i).GetRebarCage)
         Next i
 
         ' Coordinates, polyline factor and bar diameter are divided by FactorLength to leave model
@@ -398,8 +398,8 @@ Public Class cDetailedModel
     End Function
 
     ''' <summary>
-    ''' The geometric model is built and transformed before the surfaces are collected. Every slot
-    ''' must hold a sub model.
+    ''' The geometric model is built and transformed before the surfaces are collected. Empty slots
+    ''' are skipped.
     ''' </summary>
     Overrides Function GetConcreteSurfaces() As sGMAreas
         Dim i As Integer
@@ -413,7 +413,7 @@ Public Class cDetailedModel
         nElts = mySubModels.GetUpperBound(0)
 
         For i = 0 To nElts
-            GetConcreteSurfaces.AddAreas(mySubModels(i).GetConcreteSurfaces())
+            If mySubModels(i) IsNot Nothing Then GetConcreteSurfaces.AddAreas(mySubModels(i).GetConcreteSurfaces())
         Next i
     End Function
 
@@ -609,7 +609,7 @@ Public Class cDetailedModel
         If mySubModels IsNot Nothing Then
             nElts = mySubModels.GetUpperBound(0)
             For j = 0 To nElts
-                If mySubModels(j).IsDetailed Then
+                If mySubModels(j) IsNot Nothing AndAlso mySubModels(j).IsDetailed Then
                     tSubNode = inNode.Nodes.Add("")
                     tSubNode.Name = inNode.Name & "_SM" & j
                     mySubModels(j).UpdateTreeNode(tSubNode, inAddBaseViews)

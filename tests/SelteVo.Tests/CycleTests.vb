@@ -101,6 +101,21 @@ Public Class CycleTests
         ' The rebar shapes table on General Notes - 1 keeps its pictures.
         Assert.True(CellViewCount(tOpened(1)) > 0)
         Assert.Equal(CellViewCount(cAppDet.Drawings(1)), CellViewCount(tOpened(1)))
+        ' Read into a model without slots, as ConnectDrawingsToModel reads a previous file: the
+        ' types the file lacks leave their slots empty, and these pass over them.
+        Dim tRead As New cDetailedModel
+        Dim tIn As New cXMLFile(tFile, OpenMode.Input)
+        Do Until tIn.EOF
+            tIn.ReadNextLine()
+            If tIn.TagText = cAppDet.DetActivation.GetModelXMLTag() Then tRead.ReadFromXML(tIn, tIn.TagTextEnd) : Exit Do
+        Loop
+        tIn.CloseFile()
+        Assert.Null(tRead(DetModelTypes.ColumnsRC))
+        Dim tNode As New Windows.Forms.TreeNode
+        tRead.UpdateTreeNode(tNode)
+        Assert.True(tNode.Nodes.Count > 0)
+        tRead.GetRebarCage()
+        tRead.GetConcreteSurfaces()
     End Sub
 
     <Fact>

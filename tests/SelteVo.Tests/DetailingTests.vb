@@ -626,6 +626,10 @@ Public Class DetailingTests
         tLay.View2D.Areas.UpdateBounds(tOL)
         Assert.True(tLay.View2D.Areas.Count > 0)
         Assert.True(CType(tLay.View2D.Annotations.Item(1), sTextBox).RefPoint.Y < tOL.MinY)
+        ' The bill of quantities view holds the quantities table, not the rebar table.
+        Dim tBOQ As cDetBaseView = Enumerable.Range(0, tSub.BaseViews.Count).Select(Function(i) tSub.BaseViews.Item(i)).First(Function(v) v.ViewType = MemberDetViewTypes.BOQ)
+        tSub.GenerateNewView(tBOQ)
+        Assert.Equal("Bar Size", tBOQ.View2D.Tables.Tables(1).Text(1, 2).Text)
     End Sub
 
     <Fact>

@@ -15,6 +15,10 @@ Public Class ModelTests
     Public Sub SafeModelWrittenAndReadBackKeepsItsObjects()
         StartApp("SAFE")
         Dim tFirst As sSDModel = ReadSDModel(RepoPath("examples/safe/model.xml"), "SAFEDetailingModel")
+        ' A column turned, shifted, set on a corner and mirrored keeps all of that.
+        With tFirst.Columns.Items(5)
+            .Angle = 30 : .CardinalPoint = SectionCardinalPoints.TopLeft : .Offset2 = 2.5 : .Offset3 = -1.5 : .Mirror2 = True : .Mirror3 = True
+        End With
         Dim tName As String = Path.GetTempFileName()
         Dim tOut As New cXMLFile(tName, OpenMode.Output)
         tOut.WriteHeaderLine()
@@ -44,6 +48,11 @@ Public Class ModelTests
         End With
         Assert.Equal({300.0, 240.0, 18.0}, {tBack.Columns(5).Center.X, tBack.Columns(5).Center.Y, tBack.Columns(5).XSection.BotB})
         Assert.Equal(WallColLocationTypes.Below, tBack.Columns(5).Location)
+        With tBack.Columns(5)
+            Assert.Equal({30.0, 2.5, -1.5}, {.Angle, .Offset2, .Offset3})
+            Assert.Equal(SectionCardinalPoints.TopLeft, .CardinalPoint)
+            Assert.True(.Mirror2 And .Mirror3)
+        End With
         Assert.Equal({12.0, 144.0, 600.0, 480.0}, {tBack.Walls(1).Thickness, tBack.Walls(1).Height, tBack.Walls(1).CLine.Pt2.X, tBack.Walls(1).CLine.Pt2.Y})
         ' The wall's outline as the slab plans draw it: 12 in across its centre line.
         Dim tB As New sBounds2D(0)
