@@ -330,7 +330,7 @@ Friend Class cGREntRebarExtent
             SizingHandles.Draw2D(inPaper, inViewer)
 
             ' This runs on every selected redraw, so the controls follow the current
-            ' projection and take focus each time.
+            ' projection; the combo takes focus unless the user is typing in the text box.
             LocateComboBox()
         Else
             ''''restore active control for overlap
@@ -373,7 +373,7 @@ Friend Class cGREntRebarExtent
             tY += (myViewer.PicBox.Top - myCBO.Height / 2)
             myCBO.Width = 75
             myCBO.Location = New Point(CInt(tX), CInt(tY))
-            myCBO.Focus()
+            If Not myTB.Focused Then myCBO.Focus()
             myTB.Width = 50
             ' The text box sits left of the combo with a 10-pixel gap (60 offset, 50 wide).
             myTB.Left = CInt(tX - 60)

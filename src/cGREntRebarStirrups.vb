@@ -196,7 +196,8 @@ Friend Class cGREntRebarStirrups
                 inViewer.DrawTextAtPoint(inPaper, myTxt, myCoordTextProps, myPT, True, myCoordDrawProps)
             Next
             SizingHandles.Draw2D(inPaper, inViewer)
-            ' This runs on every selected draw, so the boxes follow pan and zoom.
+            ' This runs on every selected draw, so the boxes follow pan and zoom; the count box
+            ' keeps the focus while the user types in it.
             Call LocateComboBox()
         Else
             myCall.CallOut.TextPt.Alive = True
@@ -228,7 +229,7 @@ Friend Class cGREntRebarStirrups
             myPY = myPY + (myViewer.PicBox.Top - myCBO.Height / 2)
             myCBO.Width = 75
             myCBO.Location = New Point(myPX, myPY)
-            myCBO.Focus()
+            If Not myTB.Focused Then myCBO.Focus()
             myTB.Width = 50
             myTB.Left = myPX - 60
             myTB.Top = myPY
@@ -278,13 +279,15 @@ Friend Class cGREntRebarStirrups
                 ' 250. A count left as the run has it (as its call-out counts it) keeps the spacing.
                 If myNumbars <> CInt(myLW / myRE.Spacing) Then myRE.Spacing = myLW / myNumbars
                 ' The callout is rebuilt from the changed extent, restyled with the stored tag,
-                ' and scaled to drawing units before the beam is updated.
+                ' and moved and scaled to drawing units as the constructor does before the beam
+                ' is updated.
                 myCall = myRE.GetCalloutInElevation(0, 0, 0, SurfaceLocations.None)
                 myCall.CallOut.TextProperties = cApp.GetTextPropertiesFromViewOpts(myCall.CallOut.DisplayTag, OutputDevices.GDIPlus)
                 For i As Integer = 1 To myCall.Lines.Count
                     myCall.Lines.PLines(i).DrawProps = cApp.GetDrawPropertiesFromViewOpts(myDrawTag, OutputDevices.GDIPlus)
                     myCall.Lines.PLines(i).TextProperties = cApp.GetTextPropertiesFromViewOpts(myDrawTag, OutputDevices.GDIPlus)
                 Next
+                myCall.Move(0, myYOff)
                 myCall.Scale(1 / myScaleFact, 1 / myScaleFact)
                 myBeam.UpdateWebRebarExtent(myRE, myRE.ParentTag)
             Else

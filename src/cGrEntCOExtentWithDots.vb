@@ -90,7 +90,11 @@ Public Class cGrEntCOExtentWithDots
       End If
     Next
     If Sized Then
-      If myAllowTextMove Then
+      If myAllowMarkMove And SizeIndex <= myCO.Points.Count Then
+        ' A point handle moves its callout point; the text keeps its offset along the line.
+        myCO.Points.Points(SizeIndex).X = SizingHandles(SizeIndex - 1).X0
+        myCO.Points.Points(SizeIndex).Y = SizingHandles(SizeIndex - 1).Y0
+      ElseIf myAllowTextMove Then
         Dim TextPt As sPoint2D = SizingHandles(SizeIndex - 1).GetPoint
         Dim NewTextLine As New sLine2D(myCO.Points(1), myCO.Points(2))
         Dim LineAng As Double = NewTextLine.AngleDeg
@@ -109,11 +113,17 @@ Public Class cGrEntCOExtentWithDots
   End Sub
 
   ''' <summary>
-  ''' inIndex is zero based. The moved handle sets the text offset by the same rule as mouse moves.
+  ''' inIndex is zero based. A point handle moves its callout point and the text handle sets the
+  ''' text offset, by the same rules as mouse moves.
   ''' </summary>
   Public Overrides Sub MoveHandleTo(ByVal inIndex As Integer, ByVal X As Double, ByVal Y As Double)
     Try
       SizingHandles(inIndex).SetPosition(X, Y)
+      If myAllowMarkMove And inIndex < myCO.Points.Count Then
+        myCO.Points.Points(inIndex + 1).X = SizingHandles(inIndex).X0
+        myCO.Points.Points(inIndex + 1).Y = SizingHandles(inIndex).Y0
+        Return
+      End If
       Dim LineAng As Double
       Dim LineLen As Double
       Dim TextPt As sPoint2D = SizingHandles(inIndex).GetPoint

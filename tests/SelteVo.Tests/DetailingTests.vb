@@ -201,8 +201,16 @@ Public Class DetailingTests
         tDR.RebarExtents(0).Selected = True
         tDR.RebarExtents(0).Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
         Assert.Equal(tOpen, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        Dim tForm As New Windows.Forms.Form
+        tForm.Controls.AddRange({tViewer.TextBox, tViewer.ComboBox1})
+        tForm.Show()
         tDR.RebarExtents(0).OnDoubleClick(New sMouseMovement, GrViewerModes.SelectGen)
         Assert.Equal(tExt.NumbBarsTot & "-#6", tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        ' A redraw while the count is typed leaves the focus in its box.
+        tViewer.TextBox.Focus()
+        tDR.RebarExtents(0).Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
+        Assert.True(tViewer.TextBox.Focused)
+        tForm.Dispose()
         ' Cancel puts back the bars the editor opened on: they show again, and OK marks the same schedule.
         Dim tSchedOK As String = tSched(tProj.DetModel)
         tSlab.GenerateRebarPlanForEditing()
@@ -741,6 +749,11 @@ Public Class DetailingTests
         tViewer.ComboBox1.SelectedIndex = tViewer.ComboBox1.Items.Count - 1
         Dim tOpen As String = tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text
         Dim tRun As cGREntRebarStirrups = tBeam.RebarExtents.Cast(Of Object).OfType(Of cGREntRebarStirrups).First()
+        Dim tCallY As Func(Of Double) = Function() CType(GetType(cGREntRebarStirrups).GetField("myCall", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(tRun), sLineDotCall).CallOut.Points.Points(1).Y
+        Dim tY As Double = tCallY()
+        Dim tForm As New Windows.Forms.Form
+        tForm.Controls.AddRange({tViewer.TextBox, tViewer.ComboBox1})
+        tForm.Show()
         tRun.Selected = True
         tRun.Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
         ' Picked while another bar's boxes are open, the run leaves that bar's values in them.
@@ -748,8 +761,15 @@ Public Class DetailingTests
         Dim tMouse As New sMouseMovement
         tRun.OnDoubleClick(tMouse, GrViewerModes.SelectGen)
         Assert.Equal(CInt(tExt.CLine.Length / tExt.Spacing) & "-" & tExt.BarDesig, tViewer.TextBox.Text & "-" & tViewer.ComboBox1.Text)
+        ' A redraw while the count is typed leaves the focus in its box.
+        tViewer.TextBox.Focus()
+        tRun.Draw2D(Drawing.Graphics.FromImage(New Drawing.Bitmap(9, 9)), tViewer)
+        Assert.True(tViewer.TextBox.Focused)
         tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
         tRun.OnMouseUp(tMouse, GrViewerModes.SelectGen)
+        tForm.Dispose()
+        ' The call-out rebuilt by the edit stands where the run's call-out stood.
+        Assert.Equal(tY, tCallY(), 6)
         Dim tBack As sRebarExtentStirrup = CType(tBeam.GetWebRebarExtents(1), sRebarExtentStirrup)
         Assert.Equal(tExt.BarDesig & "@" & tExt.Spacing, tBack.BarDesig & "@" & tBack.Spacing)
         ' A size changed in the editor goes back on Cancel.

@@ -55,6 +55,24 @@ Public Class GraphicsTests
         Assert.False(tL2D.SelectAtPoint(5, 3) Or tL2D.Selected)
     End Sub
 
+    ' A dot extent call-out whose mark and text may both move: a point handle dragged, or moved to a
+    ' point (as Undo does), takes the call-out's point there and leaves the text's offset along the
+    ' line; the text handle, after the point handles, sets the offset.
+    <Fact>
+    Public Sub DotExtentCalloutPointHandleMovesItsPoint()
+        StartApp("Detailer")
+        Dim tCO As New sCallOut2D("A", New sPoints2D(New sPoint2D() {Nothing, Pt(0, 0), Pt(10, 0)}))
+        tCO.COType = CallOutTypes.ExtentWithDots
+        Dim tEnt As New cGrEntCOExtentWithDots(tCO, False, True, True)
+        tEnt.SizingHandles(0).Selected = True
+        tEnt.OnMouseMove(New sMouseMovement With {.X = -5, .Y = 0, .Viewer = New cGraphicViewerGDI(New PictureBox)}, GrViewerModes.SelectGen)
+        tEnt.MoveHandleTo(1, 15, 0)
+        Assert.Equal("-5,0 15,0 0.5,0", tEnt.Callout2D.Points(1).X & "," & tEnt.Callout2D.Points(1).Y & " " &
+                     tEnt.Callout2D.Points(2).X & "," & tEnt.Callout2D.Points(2).Y & " " & tEnt.Callout2D.TextOffset.X & "," & tEnt.Callout2D.TextOffset.Y)
+        tEnt.MoveHandleTo(2, 0, 0)
+        Assert.Equal(0.25, tEnt.Callout2D.TextOffset.X, 6)
+    End Sub
+
     <Fact>
     Public Sub TableLaysOutCellsByColumnWidthsAndRowHeights()
         StartApp("Detailer")
