@@ -817,13 +817,7 @@ Public Structure sAnnotations2D
     End Sub
 
     Public Sub SetItemArrowProperties(ByVal Index As Integer, ByVal inAr1 As sArrowHead, ByVal inAr2 As sArrowHead) Implements iGraphicEntities2D.SetItemArrowProperties
-        Dim n As Integer = Count()
-
-        ' Index is not used; every item gets both arrow heads.
-        For i As Integer = 1 To n
-            Items(i).ArrowStart = inAr1
-            Items(i).ArrowEnd = inAr2
-        Next
-
+        Items(Index).ArrowStart = inAr1
+        Items(Index).ArrowEnd = inAr2
     End Sub
 End Structure

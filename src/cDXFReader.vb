@@ -594,10 +594,10 @@ Err:
                     Exit While
                 Case "  8" ' Layer
                     Me.dxfPLines(aPolyLineIndex).Layer = Me.ReadNextLine()
-                ' Only a flag value of exactly 1 marks the polyline closed.
+                ' Bit 1 of the flag marks the polyline closed, whatever other bits are set.
                 Case " 70"
                     myClosed = CInt(Me.ReadNextLine())
-                    If myClosed = 1 Then Me.dxfPLines(aPolyLineIndex).Closed = True
+                    If (myClosed And 1) = 1 Then Me.dxfPLines(aPolyLineIndex).Closed = True
                 Case " 90"
                     myNumPts = CInt(Me.ReadNextLine())
                     ' Group 90 resets the point array. The declared count is read, but storage

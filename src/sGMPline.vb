@@ -233,8 +233,8 @@ Public Structure sGMPline
 
     End Sub
     ''' <summary>
-    ''' Device positions are refreshed for every point even when nothing is drawn (DrawInvisible set
-    ''' or not outlined).
+    ''' Device positions are refreshed for every point even when nothing is drawn (DrawInvisible set,
+    ''' not outlined, or SetDrawProps False, which leaves no pen).
     ''' </summary>
     Function Draw2D(ByVal inPaper As System.Drawing.Graphics, _
                 ByVal inViewer As cGraphicViewerGDI, _
@@ -254,7 +254,7 @@ Public Structure sGMPline
                 Points.Points(ii).Device = inViewer.ProjectedToDevice(Points(ii))
                 Pts(ii - 1) = Points(ii).Device
             Next
-            If Not DrawInvisible AndAlso DrawProps.Outlined Then _
+            If Not DrawInvisible AndAlso DrawProps.Outlined AndAlso APen IsNot Nothing Then _
                       inPaper.DrawLines(APen, Pts)
 
         End If

@@ -154,6 +154,22 @@ Public Class DrawingFileTests
         Directory.Delete(Path.GetDirectoryName(tFile), True)
     End Sub
 
+    ' A closed polyline whose flag also asks for linetype generation (1 + 128) comes back closed.
+    <Fact>
+    Public Sub ClosedPolylineWithMoreFlagBitsReadsClosed()
+        StartWithViewOptions()
+        Dim tFile As String = Path.Combine(NewFolder(), "box.dxf")
+        File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
+            "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
+            "  0", "LWPOLYLINE", "  8", "0", " 90", "3", " 70", "129", " 10", "0", " 20", "0", " 10", "4", " 20", "0", " 10", "4", " 20", "3", _
+            "  0", "ENDSEC", "  0", "EOF"})
+        Dim tR As New cDXFReader
+        Assert.Equal(FunctionResponse.OK, tR.ReadNativeModel(tFile))
+        Dim tPL As sPolyLine2D = tR.GetView2D().View2D.Plines(1)
+        Assert.Equal("0,0 4,0 4,3 0,0", String.Join(" ", Enumerable.Range(1, tPL.Points.Count).Select(Function(k) Pt(tPL.Points(k)))))
+        Directory.Delete(Path.GetDirectoryName(tFile), True)
+    End Sub
+
     <Fact>
     Public Sub PageExportedToDWGListsItsLayersAndEntities()
         StartWithViewOptions()

@@ -198,6 +198,18 @@ Public Class GraphicsTests
         File.Delete(tFile)
     End Sub
 
+    ' Arrow heads set for one annotation by its index leave the others as they were.
+    <Fact>
+    Public Sub ArrowHeadsSetForOneAnnotationOnly()
+        Dim tAnns As New sAnnotations2D
+        tAnns.Add(New sTextBox("A", New sPoint2D(0, 0)))
+        tAnns.Add(New sTextBox("B", New sPoint2D(5, 0)))
+        tAnns.SetItemArrowProperties(2, New sArrowHead(ArrowHeadTypes.Triangle), New sArrowHead(ArrowHeadTypes.Slash))
+        Assert.Equal(ArrowHeadTypes.None, tAnns.Items(1).ArrowStart.HeadType)
+        Assert.Equal(ArrowHeadTypes.Triangle, tAnns.Items(2).ArrowStart.HeadType)
+        Assert.Equal(ArrowHeadTypes.Slash, tAnns.Items(2).ArrowEnd.HeadType)
+    End Sub
+
     <Fact>
     Public Sub ViewerDrawsTheSheetWhereItsViewsAre()
         Dim tDrg As cDrawing = DetailSafe().Cast(Of cDrawing).First(Function(d) d.Caption = "Beam Rebar")
@@ -245,6 +257,24 @@ Public Class GraphicsTests
                     Assert.Equal(Color.White.ToArgb, tBM.GetPixel(x, y).ToArgb)
                 Next
             Next
+        End Using
+    End Sub
+
+    ' A polyline drawn without setting its draw properties (so with no pen) still places its points.
+    <Fact>
+    Public Sub PolylineDrawnWithoutItsDrawPropsPlacesItsPoints()
+        StartApp("Detailer")
+        Dim tPL As New sPolyLine2D(2)
+        tPL.Points(1) = New sPoint2D(0, 0) : tPL.Points(2) = New sPoint2D(10, 10)
+        tPL.DrawProps = New sDrawProperties(Color.Black, 1)
+        Dim tGM As New sGMPline(tPL)
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}, tBM As New Bitmap(400, 400), tG As Graphics = Graphics.FromImage(tBM)
+            Dim tViewer As New cGrViewerDrawing(tPic)
+            tViewer.GraphicModel = New cGraphicModel
+            tViewer.GraphicModel.GrObjects.Add(New cGrEntLine(0, 0, 10, 10), "")
+            tViewer.ResetView(True)
+            tGM.Draw2D(tG, tViewer, False)
+            Assert.Equal(tViewer.ProjectedToDevice(tGM.Points.Points(2)), tGM.Points.Points(2).Device)
         End Using
     End Sub
 
