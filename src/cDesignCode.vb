@@ -1097,30 +1097,31 @@ Public Class cDsnCodeConcRC_IS_456_2000
     End Function
 
     ''' <summary>
-    ''' CInt rounds first and the first matching case wins. So 25 gives 1.2, 26 to 30 give 1.4, 31
-    ''' to 35 give 1.5, 36 to 40 give 1.7, and above 40 gives 1.9.
+    ''' CInt rounds first, and each grade takes its own bond stress up to the next grade. So
+    ''' below 25 gives 1.2 (M20), 25 to 29 give 1.4, 30 to 34 give 1.5, 35 to 39 give 1.7, and 40
+    ''' and above give 1.9.
     ''' </summary>
     Private Function BasicAnchorageLength(ByVal inDb As Double) As Double
         Dim mLd As Double
         Dim tau_bm As Double
         ' IS 456:2000 design bond stress by concrete strength
         Select Case CInt(myConcFc) 'concrete strength
-            Case Is <= 25
+            Case Is < 25
                 tau_bm = 1.2
-            Case 25 To 30
+            Case 25 To 29
                 tau_bm = 1.4
-            Case 30 To 35
+            Case 30 To 34
                 tau_bm = 1.5
-            Case 35 To 40
+            Case 35 To 39
                 tau_bm = 1.7
-            Case Is > 40
+            Case Is >= 40
                 tau_bm = 1.9
         End Select
 
 
         mLd = 0.87 * myRebarFy
         ' Bar stress 0.87 fy and bond stress are both in MPa, so the ratio is a pure multiple and
-        ' the result keeps inDb's units. For example, fy 500 and fc 25 give 435 / 4.8 = 90.6 × inDb.
+        ' the result keeps inDb's units. For example, fy 500 and fc 25 give 435 / 5.6 = 77.7 × inDb.
         Return (inDb * mLd) / (4 * tau_bm)
 
 

@@ -389,6 +389,8 @@ Public Structure sEDColumnRC
         Tval2 = 12.0
         TbarSpc = 1.25
         maxTieExt = 2.5
+        ' Largest bar spacing along a face left without a cross tie.
+        xfrmMaxLen = 3.0
 
         ' Threshold on the tie's other dimension. At or below it a closed rectangular inner tie is
         ' used; above it a pair of U bars is used.

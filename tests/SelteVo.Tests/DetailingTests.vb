@@ -520,6 +520,14 @@ Public Class DetailingTests
             tTie.Rebar.Pline.UpdateBounds3D(tB, CoordinateTypes.Model)
             Assert.True(tB.MaxX - tB.MinX >= 13 + 1 And tB.MaxY - tB.MinY >= 13 + 1, String.Format("{0} x {1}", tB.MaxX - tB.MinX, tB.MaxY - tB.MinY))
         Next
+        ' Bars 3 in apart or closer along a face get no cross tie: 12 by 24 at the 2.5 cover, three
+        ' bars 2 in apart inside each 12 in face and one inside each 24 in face, takes the closed
+        ' tie and one L tie across the long faces.
+        Dim tClose As sEDColumnRC = tCols(2)
+        tClose.XSection.BotB = 12 : tClose.XSection.TopB = 12 : tClose.XSection.Depth = 24
+        tClose.RebarLayout.CornerBars = "4-#8" : tClose.RebarLayout.XBarList = "3-#8" : tClose.RebarLayout.YBarList = "1-#8"
+        tClose.GenerateBarsInXS()
+        Assert.Equal(2, tClose.TieBarExts.Count)
         ' A column turned by its angle stands in plan as the framing plans draw it, a steel one
         ' alike: 12 wide and 24 deep at 30 degrees, it spans 24 cos 30 + 12 sin 30 along X and
         ' 24 sin 30 + 12 cos 30 along Y.

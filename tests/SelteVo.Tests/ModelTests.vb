@@ -150,6 +150,20 @@ Public Class ModelTests
         Assert.Equal(tExpected, tMat.ComputeDevLength(inDb, 1.5, inSpacing, RebarLocations.Bottom), 6)
     End Sub
 
+    ' IS 456 26.2.1.1, design bond stress by grade: M20 1.2, M25 1.4, M30 1.5, M35 1.7, M40 and
+    ' above 1.9 (raised 60 % for deformed bars), fy 415 MPa.
+    <Theory>
+    <InlineData(20.0, 1.2)>
+    <InlineData(25.0, 1.4)>
+    <InlineData(30.0, 1.5)>
+    <InlineData(35.0, 1.7)>
+    <InlineData(40.0, 1.9)>
+    Public Sub ISDevelopmentLengthTakesTheGradesBondStress(ByVal inFcMPa As Double, ByVal inTau As Double)
+        cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000(inFcMPa / 6.894757889515779, 415 / 6.894757889515779, 40)
+        Dim tMat As New cDetObjMatRC
+        Assert.Equal(0.87 * 415 / (4 * inTau * 1.6), tMat.ComputeDevLength(1.0, 1.5, 3, RebarLocations.Bottom), 6)
+    End Sub
+
     ' The straight lip past a bend, in millimetres: BS 8666 end projection P (190 for a 20 mm bar)
     ' less the bend radius to the bar's axis (70 + 10) and half the bar; IS 456 26.2.2.1, 4 bar
     ' diameters for each 45 degrees less the bend radius (2.5 diameters) and half the bar.
