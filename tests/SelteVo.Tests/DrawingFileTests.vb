@@ -137,34 +137,23 @@ Public Class DrawingFileTests
     End Sub
 
     ' A title block's MTEXT keeps its height (group 40) and the place of its point on it (group
-    ' 71; 9 is bottom right, so the text ends at the point and stands on it).
+    ' 71; 9 is bottom right, so the text ends at the point and stands on it); a closed polyline
+    ' whose flag also asks for linetype generation (1 + 128) comes back closed.
     <Fact>
-    Public Sub MTextReadsWithItsHeightAndAttachment()
+    Public Sub MTextAndPolylineReadWithTheirPlacesAndClosing()
         StartWithViewOptions()
         Dim tFile As String = Path.Combine(NewFolder(), "title.dxf")
         File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
             "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
-            "  0", "MTEXT", "  8", "0", " 10", "2", " 20", "3", " 40", "0.5", " 71", "9", "  1", "NOTE", "  0", "ENDSEC", "  0", "EOF"})
+            "  0", "MTEXT", "  8", "0", " 10", "2", " 20", "3", " 40", "0.5", " 71", "9", "  1", "NOTE", _
+            "  0", "LWPOLYLINE", "  8", "0", " 90", "3", " 70", "129", " 10", "0", " 20", "0", " 10", "4", " 20", "0", " 10", "4", " 20", "3", _
+            "  0", "ENDSEC", "  0", "EOF"})
         Dim tR As New cDXFReader
         Assert.Equal(FunctionResponse.OK, tR.ReadNativeModel(tFile))
         Dim tRect As sRectangle2D = CType(tR.GetView2D().View2D.Annotations.Item(1), sTextBox).GetTextRectangle
         Assert.Equal(0.5, tRect.Height, 6)
         Assert.Equal(2.0, tRect.GetX2, 6)
         Assert.Equal(3.0, tRect.Y1, 6)
-        Directory.Delete(Path.GetDirectoryName(tFile), True)
-    End Sub
-
-    ' A closed polyline whose flag also asks for linetype generation (1 + 128) comes back closed.
-    <Fact>
-    Public Sub ClosedPolylineWithMoreFlagBitsReadsClosed()
-        StartWithViewOptions()
-        Dim tFile As String = Path.Combine(NewFolder(), "box.dxf")
-        File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
-            "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
-            "  0", "LWPOLYLINE", "  8", "0", " 90", "3", " 70", "129", " 10", "0", " 20", "0", " 10", "4", " 20", "0", " 10", "4", " 20", "3", _
-            "  0", "ENDSEC", "  0", "EOF"})
-        Dim tR As New cDXFReader
-        Assert.Equal(FunctionResponse.OK, tR.ReadNativeModel(tFile))
         Dim tPL As sPolyLine2D = tR.GetView2D().View2D.Plines(1)
         Assert.Equal("0,0 4,0 4,3 0,0", String.Join(" ", Enumerable.Range(1, tPL.Points.Count).Select(Function(k) Pt(tPL.Points(k)))))
         Directory.Delete(Path.GetDirectoryName(tFile), True)
