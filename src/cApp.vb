@@ -862,10 +862,10 @@ Public Class cApp
             outErrMsg = "Value is required."
             Return False
         End If
-        ' String, integer, true/false and yes/no types are checked only for being non-empty.
+        ' String, true/false and yes/no types are checked only for being non-empty.
         ' Whitespace-only text passes.
         Select Case inDataType
-            Case DataTypes.GenString, DataTypes.IntNumber, DataTypes.TrueFalse, DataTypes.YesNo
+            Case DataTypes.GenString, DataTypes.TrueFalse, DataTypes.YesNo
 
             Case Else
                 Try

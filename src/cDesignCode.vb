@@ -890,12 +890,12 @@ Public Class cDsnCodeConcRC_BS_97
         Dim lcResult As Double = MyBase.MaxBarSpacing(inMembType, inDb, inDepth, inLocation)
         Select Case inMembType
             Case RCMemberTypes.Slabs
-                ' For slabs the limit is three times the depth, converted to mm and capped at 75.
-                ' For example, depth 6 in gives 457.2 mm, capped to 75 mm and returned as 2.95 in.
+                ' For slabs the limit is three times the depth, converted to mm and capped at 750.
+                ' For example, depth 12 in gives 914.4 mm, capped to 750 mm and returned as 29.53 in.
                 ' Other member types keep the base 18.
                 lcResult = inDepth * 3
                 lcResult = Me.ConvertFromModelToDesignUnits(lcResult, DataTypes.XSSize)
-                lcResult = Math.Min(lcResult, 75)
+                lcResult = Math.Min(lcResult, 750)
                 lcResult = Me.ConvertFromDesignToModelUnits(lcResult, DataTypes.XSSize)
         End Select
         Return lcResult
@@ -1159,7 +1159,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
         Return MyBase.MinBarSpacing(inMembType, inDb, inDepth, inLocation)
     End Function
     ''' <summary>
-    ''' Same slab rule as the BS code: three times the depth, capped at 75 mm. Other member types
+    ''' Slabs take three times the depth, capped at 300 mm (IS 456 26.3.3). Other member types
     ''' keep the base 18.
     ''' </summary>
     Public Overrides Function MaxBarSpacing(ByVal inMembType As RCMemberTypes, ByVal inDb As Double, ByVal inDepth As Double, ByVal inLocation As RebarLocations) As Double
@@ -1168,7 +1168,7 @@ Public Class cDsnCodeConcRC_IS_456_2000
             Case RCMemberTypes.Slabs
                 lcResult = inDepth * 3
                 lcResult = Me.ConvertFromModelToDesignUnits(lcResult, DataTypes.XSSize)
-                lcResult = Math.Min(lcResult, 75)
+                lcResult = Math.Min(lcResult, 300)
                 lcResult = Me.ConvertFromDesignToModelUnits(lcResult, DataTypes.XSSize)
         End Select
         Return lcResult

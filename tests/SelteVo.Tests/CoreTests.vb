@@ -160,6 +160,16 @@ Public Class CoreTests
         tForm.Dispose()
     End Sub
 
+    ' A whole-number box with bounds takes only a number within them.
+    <Theory>
+    <InlineData("abc", False)>
+    <InlineData("50", False)>
+    <InlineData("5", True)>
+    Public Sub IntegerTextBoxIsCheckedAgainstItsBounds(ByVal inText As String, ByVal inValid As Boolean)
+        Dim tMsg As String = ""
+        Assert.Equal(inValid, cApp.ValidateTextBox(New TextBox With {.Text = inText}, DataTypes.IntNumber, 1, 10, tMsg))
+    End Sub
+
     ' The dialog shows the catalogue's text for a known message ID, else the caller's text.
     <Theory>
     <InlineData(ExceptionActions.AddToLog, "cDetObjBeamRC.GenerateRebars", True, Nothing)>

@@ -173,6 +173,16 @@ Public Class ModelTests
         Assert.Equal(0.87 * 415 / (4 * inTau * 1.6), tMat.ComputeDevLength(1.0, 1.5, 3, RebarLocations.Bottom), 6)
     End Sub
 
+    ' The widest bar spacing in a slab, in millimetres: three times the depth, but no more than
+    ' 750 (BS 8110 3.12.11.2.7) or 300 (IS 456 26.3.3).
+    <Theory>
+    <InlineData("BS", 300.0, 750.0)>
+    <InlineData("IS", 150.0, 300.0)>
+    Public Sub SlabBarSpacingIsCappedByTheCode(ByVal inCode As String, ByVal inDepthMM As Double, ByVal inMaxMM As Double)
+        If inCode = "BS" Then cApp.DesignCodeRC = New cDsnCodeConcRC_BS_97() Else cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000()
+        Assert.Equal(inMaxMM / 25.4, cApp.DesignCodeRC.MaxBarSpacing(RCMemberTypes.Slabs, 0.5, inDepthMM / 25.4, RebarLocations.Bottom), 6)
+    End Sub
+
     ' The straight lip past a bend, in millimetres: BS 8666 end projection P (190 for a 20 mm bar)
     ' less the bend radius to the bar's axis (70 + 10) and half the bar; IS 456 26.2.2.1, 4 bar
     ' diameters for each 45 degrees less the bend radius (2.5 diameters) and half the bar.
