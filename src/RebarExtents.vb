@@ -275,8 +275,8 @@ Public Structure sRebarExtentStirrup
     End Function
     ''' <summary>
     ''' Tags are matched without regard to case because of Option Compare Text, and unknown tags
-    ''' are skipped. Only X and Y of CLine are stored, so Z keeps its previous value, which is 0
-    ''' for a new item. Of the bar, only Desig is read back.
+    ''' are skipped. A file without Z1 or Z2 leaves that Z at its previous value, which is 0 for a
+    ''' new item. Of the bar, only Desig is read back.
     ''' </summary>
     Public Function ReadFromXML(ByRef inFile As cXMLFile, ByVal inEndTag As String) As Boolean Implements iXMLRoutines.ReadFromXML
         Do Until inFile.EOF
@@ -293,6 +293,10 @@ Public Structure sRebarExtentStirrup
                     CLine.Pt1.Y = inFile.ValDouble
                 Case "Y2"
                     CLine.Pt2.Y = inFile.ValDouble
+                Case "Z1"
+                    CLine.Pt1.Z = inFile.ValDouble
+                Case "Z2"
+                    CLine.Pt2.Z = inFile.ValDouble
                 Case "Desig1"
                     Rebar.Desig = inFile.ValString
                 Case "Spacing"
@@ -321,8 +325,10 @@ Public Structure sRebarExtentStirrup
             .WriteValueLine("IDName", IDName, inTabs + 1)
             .WriteValueLine("X1", cApp.DblToStr(CLine.Pt1.X), inTabs + 1)
             .WriteValueLine("Y1", cApp.DblToStr(CLine.Pt1.Y), inTabs + 1)
+            .WriteValueLine("Z1", cApp.DblToStr(CLine.Pt1.Z), inTabs + 1)
             .WriteValueLine("X2", cApp.DblToStr(CLine.Pt2.X), inTabs + 1)
             .WriteValueLine("Y2", cApp.DblToStr(CLine.Pt2.Y), inTabs + 1)
+            .WriteValueLine("Z2", cApp.DblToStr(CLine.Pt2.Z), inTabs + 1)
             .WriteValueLine("Desig1", Rebar.Desig, inTabs + 1)
             .WriteValueLine("Spacing", cApp.DblToStr(Spacing), inTabs + 1)
             .WriteValueLine("HideInExt", myHideInExts.ToString, inTabs + 1)

@@ -910,19 +910,18 @@ Public Structure sRebarShape
         End If
     End Sub
     ''' <summary>
-    ''' All four tie builders take the radius and lip for a 45 degree bend, whatever end the name
-    ''' shows.
+    ''' The tie builders take the radius and lip for the bend their name shows, 45 or 90 degrees.
     ''' </summary>
     Public Sub MakeTieRect90End(ByVal inB As Double, ByVal inH As Double)
         Dim lip, r As Double
-        r = GetBendRad(RebarEndCodes.Bend45)
-        lip = GetBendLip(RebarEndCodes.Bend45)
+        r = GetBendRad(RebarEndCodes.Bend90)
+        lip = GetBendLip(RebarEndCodes.Bend90)
         MakeTieRect90End(inB, inH, lip, r)
     End Sub
     Public Sub MakeTieRectLap90End(ByVal inB As Double, ByVal inH As Double)
         Dim lip, r As Double
-        r = GetBendRad(RebarEndCodes.Bend45)
-        lip = GetBendLip(RebarEndCodes.Bend45)
+        r = GetBendRad(RebarEndCodes.Bend90)
+        lip = GetBendLip(RebarEndCodes.Bend90)
         MakeTieRectLap90End(inB, inH, lip, r)
     End Sub
     Public Sub MakeTieRectLap45End(ByVal inB As Double, ByVal inH As Double)
@@ -1377,9 +1376,9 @@ Public Structure sRebarShape
     ''' <summary>
     ''' Returns a match level converted to Integer, not an ordering sign, so it cannot drive a sort.
     ''' Only None or PartailMatch come out. Desig is compared without case because of Option Compare
-    ''' Text, and Dia must be exactly equal. Each end code may match either end of the other bar, so
-    ''' a reversed bar still matches. Any exception, such as obj being another type, leaves the
-    ''' result at None.
+    ''' Text, and Dia must be exactly equal. The end codes must match those of the other bar in the
+    ''' same or the reverse order, so a reversed bar still matches. Any exception, such as obj being
+    ''' another type, leaves the result at None.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         Dim result As ObjectCompareResults = ObjectCompareResults.None
@@ -1387,8 +1386,8 @@ Public Structure sRebarShape
             Dim b As sRebarShape = CType(obj, sRebarShape)
             Dim tol As Double = cApp.Tol.PointMerge
             If Desig = b.Desig AndAlso Dia = b.Dia AndAlso ShapeCode = b.ShapeCode AndAlso _
-                (StartCode = b.StartCode Or StartCode = b.EndCode) AndAlso _
-                (EndCode = b.EndCode Or EndCode = b.StartCode) Then
+                ((StartCode = b.StartCode And EndCode = b.EndCode) Or _
+                (StartCode = b.EndCode And EndCode = b.StartCode)) Then
                 If ShapeCode = RebarShapeCodes.Straight Then
                     Dim m As Boolean = True
                     Dim v1 As Double = ParamVal(1)

@@ -726,6 +726,61 @@ Public Class DetailingTests
         Assert.Equal(120.0, tBar.ParamVal("L"))
     End Sub
 
+    ' A run of stirrups read from its file and written again keeps the Z of its centre line, where
+    ' its call-out in section stands.
+    <Fact>
+    Public Sub StirrupRunReadAndWrittenAgainKeepsItsCentreLineZ()
+        StartApp("SAFE")
+        Dim tBar As New sRebarShape("#3", 0.375)
+        tBar.MakeTieRect45End(9, 21)
+        Dim tRun As New sRebarExtentStirrup(tBar, 6, New sLine3D(0, 10, 4, 60, 10, 4))
+        Dim tName As String = Path.GetTempFileName()
+        Dim tOut As New cXMLFile(tName, OpenMode.Output)
+        tRun.WriteToXML(tOut, 0)
+        tOut.CloseFile()
+        Dim tBack As New sRebarExtentStirrup(New sRebarShape("#3", 0.375), 0, New sLine3D(0, 0, 0, 0, 0, 0))
+        tBack.Rebar.MakeTieRect45End(9, 21)
+        Dim tIn As New cXMLFile(tName, OpenMode.Input)
+        tBack.ReadFromXML(tIn, "/RebarExtentStirrup")
+        tIn.CloseFile()
+        File.Delete(tName)
+        Assert.Equal(4.0, tBack.CLine.Pt1.Z)
+        Assert.Equal(4.0, tBack.CLine.Pt2.Z)
+    End Sub
+
+    ' A tie with 90 degree ends takes the lip and radius of a 90 degree bend: under IS 456 the lip
+    ' is 8 bar diameters less the bend, not the 4 of a 45 degree bend.
+    <Fact>
+    Public Sub TiesWith90DegreeEndsTakeTheLipOfA90DegreeBend()
+        StartApp("SAFE")
+        cApp.DesignCodeRC = New cDsnCodeConcRC_IS_456_2000()
+        Dim tLip As Double = cApp.DesignCodeRC.RebarBendExtension(0.5, 90, RebarUsageTypes.Any)
+        Dim tR As Double = cApp.DesignCodeRC.RebarBendRadius(0.5, 90)
+        Dim tTie As New sRebarShape("#4", 0.5)
+        tTie.MakeTieRect90End(24, 18)
+        Assert.Equal(18 - tR - tLip, tTie.Pline.Points.Points(1).Model.Y, 6)
+        tTie = New sRebarShape("#4", 0.5)
+        tTie.MakeTieRectLap90End(24, 18)
+        Assert.Equal(18 - tR - tLip, tTie.Pline.Points.Points(1).Model.Y, 6)
+    End Sub
+
+    ' A bar hooked at both ends and one hooked at one end get their own marks; the same bar laid the
+    ' other way round shares a mark.
+    <Fact>
+    Public Sub BarsHookedAtBothEndsAndAtOneEndGetTheirOwnMarks()
+        StartApp("SAFE")
+        Dim tSched As New sRebarSchedule(0)
+        Dim tBoth As New sRebarShape("#6", 0.75)
+        tBoth.MakeStraight(RebarEndCodes.Bend90, RebarEndCodes.Bend90, 120)
+        Dim tOne As New sRebarShape("#6", 0.75)
+        tOne.MakeStraight(RebarEndCodes.Bend90, RebarEndCodes.Cut, 120)
+        Dim tOneBack As New sRebarShape("#6", 0.75)
+        tOneBack.MakeStraight(RebarEndCodes.Cut, RebarEndCodes.Bend90, 120)
+        Dim tMark As String = tSched.AssignBarMark(tOne, 1)
+        Assert.NotEqual(tMark, tSched.AssignBarMark(tBoth, 1))
+        Assert.Equal(tMark, tSched.AssignBarMark(tOneBack, 1))
+    End Sub
+
     ' The beam rebar editor draws a bar lifted to its stacked call-out; dragging its end handle
     ' moves that end of the beam's bar, which keeps its own height in the beam.
     <Fact>
