@@ -391,6 +391,7 @@ Public Class cGeometricModel
     End Sub
     Public Sub MoveSelectedRadial(ByVal Rz As Double, ByVal Dr As Double, ByVal Dz As Double)
         Dim i, n As Integer
+        Dim tX, tY, tR As Double
 
         Dim myTempMatrix As sMatrix
 
@@ -402,6 +403,12 @@ Public Class cGeometricModel
                 ' Every selected object turns by Rz about its own Z rotation.
                 myObjects.Item(i).RotateZ(Rz)
                 myObjects.Item(i).TransformByMatrix(myTempMatrix)
+                ' Dr then moves it away from the Z axis, through the middle of its turned bounds.
+                tX = myObjects.Item(i).ComputeBounds().Model.MidX() : tY = myObjects.Item(i).ComputeBounds().Model.MidY()
+                tR = Math.Sqrt(tX ^ 2 + tY ^ 2)
+                If tR > 0 Then tX = Dr * tX / tR : tY = Dr * tY / tR
+                myObjects.Item(i).Move(tX, tY, Dz)
+                myObjects.Item(i).TransformByMatrix(myTempMatrix)
                 myObjects.Item(i).ProjectByMatrix(myProjMatrix)
             End If
         Next i
@@ -410,6 +417,10 @@ Public Class cGeometricModel
         For i = 0 To n
             If GrObjects.Item(i).Selected Then
                 GrObjects.Item(i).RotateZ(Rz)
+                tX = GrObjects.Item(i).ProjectedBounds.MidX() : tY = GrObjects.Item(i).ProjectedBounds.MidY()
+                tR = Math.Sqrt(tX ^ 2 + tY ^ 2)
+                If tR > 0 Then tX = Dr * tX / tR : tY = Dr * tY / tR
+                GrObjects.Item(i).Move(tX, tY, Dz)
             End If
         Next i
 

@@ -386,8 +386,16 @@ p60:
             'exit for
             Dim PlConst As Double
             Dim ioutPt As Integer
+            Dim tN As sVector3
 
-            PlConst = GetPlaneConstant(R(1), R(2), R(3), False, ioutPt)
+            PlConst = GetPlaneConstant(R(1), R(2), R(3), True, ioutPt)
+            tN = sVector3.Cross(sVector3.Subtract(R(2).ToVector3, R(1).ToVector3), sVector3.Subtract(R(3).ToVector3, R(1).ToVector3))
+            tN.Normalize()
+            ' Planar when the first three points span a plane and every point lies on it.
+            IsPlaner = (ioutPt = 0)
+            For Ipt As Integer = 4 To I1
+                If Abs(tN.X * R(Ipt).X + tN.Y * R(Ipt).Y + tN.Z * R(Ipt).Z + PlConst) > cApp.Tol.PointMerge Then IsPlaner = False
+            Next
         End If
     End Function
     Public Function OffsetXY(ByVal inOffset As Double)

@@ -345,6 +345,7 @@ Public Structure sLine2D
         Dim Ang2 As Double = inLin.AngleDeg()
 
         Dim AngBet As Double = Ang2 - Ang1
+        If AngBet < 0 Then AngBet += 360
         If AngBet > 180 Then AngBet -= 180
         Return AngBet
 

@@ -504,7 +504,7 @@ Public Structure sSDAstProfile
         Temp = New sPolyLine2D(UB)
         For i = 1 To UB
             Select Case inType
-                Case AstProfileTypes.Minimum : y = Points(i).Req
+                Case AstProfileTypes.Minimum : y = Points(i).Min
                 Case AstProfileTypes.Provided : y = Points(i).Prov
                 Case AstProfileTypes.Required : y = Points(i).Req
                 Case AstProfileTypes.ProvOverMin : y = Points(i).Prov - Points(i).Min
@@ -528,7 +528,7 @@ Public Structure sSDAstProfile
             Temp.Points(1) = New sPoint2D(Points(1).Dist, 0)
             For i = 1 To UB
                 Select Case inType
-                    Case AstProfileTypes.Minimum : y = Points(i).Req
+                    Case AstProfileTypes.Minimum : y = Points(i).Min
                     Case AstProfileTypes.Provided : y = Points(i).Prov
                     Case AstProfileTypes.Required : y = Points(i).Req
                     Case AstProfileTypes.ProvOverMin : y = Points(i).Prov - Points(i).Min
@@ -553,7 +553,7 @@ Public Structure sSDAstProfile
         Temp = New sBounds1D(0)
         For i = 1 To UB
             Select Case inType
-                Case AstProfileTypes.Minimum : v = Points(i).Req
+                Case AstProfileTypes.Minimum : v = Points(i).Min
                 Case AstProfileTypes.Provided : v = Points(i).Prov
                 Case AstProfileTypes.Required : v = Points(i).Req
                 Case AstProfileTypes.ProvOverMin : v = Points(i).Prov - Points(i).Min

@@ -158,6 +158,19 @@ Public Class DetailingTests
         Assert.Equal({"#4x" & tExt.NumbBars1()}, tObj.GetRebarSchedule().Items.Skip(1).Select(Function(r) r.BarShape.Desig & "x" & r.Numbers).ToArray())
     End Sub
 
+    ' A strip's steel profile drawn, filled or bounded for its minimum steel takes the Min values.
+    <Fact>
+    Public Sub AstProfileOfTheMinimumSteelIsDrawnFromItsMinValues()
+        Dim tProf As New sSDAstProfile
+        ReDim tProf.Points(2)
+        tProf.Points(1) = New sSDAstPoint(0, 1.5, 2.0) : tProf.Points(1).Min = 0.2
+        tProf.Points(2) = New sSDAstPoint(60, 0.6, 0.8) : tProf.Points(2).Min = 0.4
+        Assert.Equal({0.2, 0.4}, {tProf.ToPolyline(1, AstProfileTypes.Minimum).Points(1).Y, tProf.ToPolyline(1, AstProfileTypes.Minimum).Points(2).Y})
+        Assert.Equal({0.2, 0.4}, {tProf.ToPolygon(1, AstProfileTypes.Minimum).Points(2).Y, tProf.ToPolygon(1, AstProfileTypes.Minimum).Points(3).Y})
+        Dim tB As sBounds1D = tProf.GetMaxMinAst(AstProfileTypes.Minimum)
+        Assert.Equal({0.2, 0.4}, {tB.Min, tB.Max})
+    End Sub
+
     ' The Slab Rebar Editor on a saved detailing read back: each layer lists its own strips, and
     ' the strip picked becomes the current region, whose bar edits are the slab's own bars.
     <Fact>

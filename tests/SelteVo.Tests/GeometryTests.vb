@@ -53,6 +53,28 @@ Public Class GeometryTests
         Assert.Equal(inCheck, New sLine2D(0, 0, 10, 10).CheckPointStatus(New sPoint2D(inX, inY)))
     End Sub
 
+    ' The deflection between a line at 30 degrees and one at 300 is 90 either way round, never negative.
+    <Theory>
+    <InlineData(30, 300, 90)>
+    <InlineData(300, 30, 90)>
+    <InlineData(0, 45, 45)>
+    Public Sub DeflectedAngleBetweenLines(ByVal inAng1 As Double, ByVal inAng2 As Double, ByVal inWant As Double)
+        Dim tL1 As New sLine2D(0, 0, Math.Cos(inAng1 * Math.PI / 180), Math.Sin(inAng1 * Math.PI / 180))
+        Dim tL2 As New sLine2D(0, 0, Math.Cos(inAng2 * Math.PI / 180), Math.Sin(inAng2 * Math.PI / 180))
+        Assert.Equal(inWant, tL1.AngleToLineDeflected(tL2), 6)
+    End Sub
+
+    ' A flat square at Z 3 is planar; lifting one corner makes it not.
+    <Fact>
+    Public Sub FlatAreaIsPlanar()
+        Dim tA As New sGMArea
+        tA.Points = New sGMPoints(0)
+        tA.Points.AddNew(0, 0, 3) : tA.Points.AddNew(10, 0, 3) : tA.Points.AddNew(10, 10, 3) : tA.Points.AddNew(0, 10, 3)
+        Assert.True(tA.IsPlaner())
+        tA.Points.Points(4).Model.Z = 8
+        Assert.False(tA.IsPlaner())
+    End Sub
+
     ' Points and lines in line, where rounding puts the cosine just past 1 or -1, or the squared
     ' distance just below 0: no NaN, so they are found in line.
     <Fact>

@@ -55,6 +55,22 @@ Public Class GraphicsTests
         Assert.False(tL2D.SelectAtPoint(5, 3) Or tL2D.Selected)
     End Sub
 
+    ' A radial move turns the selection about the Z axis, then moves it out from the axis by Dr and
+    ' up by Dz: a line from 10 to 20 on X moved out by 5 runs from 15 to 25, the axis object rises 4.
+    <Fact>
+    Public Sub RadialMoveTakesTheSelectionOutAndUp()
+        StartApp("Detailer")
+        Dim tModel As New cGeometricModel
+        Dim tLine As New cGrEntLine(10, 0, 20, 0)
+        tModel.GrObjects.Add(tLine, "")
+        tLine.Selected = True
+        tModel.GeomObjects.Item(0).Selected = True
+        Dim tZ As Double = tModel.GeomObjects.Item(0).OriginPoint.Point.Z
+        tModel.MoveSelectedRadial(0, 5, 4)
+        Assert.Equal({15.0, 25.0}, {tLine.ProjectedBounds.MinX, tLine.ProjectedBounds.MaxX})
+        Assert.Equal(tZ + 4, tModel.GeomObjects.Item(0).OriginPoint.Point.Z, 6)
+    End Sub
+
     ' In the viewer a click where two lines cross selects one of them while multi-select is off;
     ' drawing a two-click object (the text editor's callout tools) ends at every second click.
     <Fact>
