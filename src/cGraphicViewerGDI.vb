@@ -162,6 +162,12 @@ Partial Public Class cGraphicViewerGDI
    Private myNDigits As Integer = 3
    Private myBackColor As System.Drawing.Color
    Private myClipObjects As New cGraphicObjects
+   ''' <summary>
+   ''' Entries taken off the undo list by UndoOperation, newest last, for RedoOperation. They hold
+   ''' only while the undo list keeps the count myRedoCount it had after the last undo or redo.
+   ''' </summary>
+   Private myRedoList As New cOperations
+   Private myRedoCount As Integer
    Private myHoverList As New cGraphicObjects
    Private mySelHandleMouseDownCords As sPoint2D
    Private myMouseDrawObj As cGraphicObject
@@ -2522,9 +2528,12 @@ L0:
                      lSelObj = Nothing
                      If myModel.SelectedObjects.Count = 1 Then lSelObj = myModel.SelectedObjects(0)
                      If lSelObj IsNot Nothing AndAlso lSelObj.SizingHandles.IsAnySelected Then
-                        ' A handle drag is undone by putting the handle back where it was pressed.
+                        ' A handle drag is undone by putting the handle back where it was pressed,
+                        ' and redone by putting it where it was let go.
                         cApp.UndoList.AddNew("MoveHandleTo", lList, lSelObj.SizingHandles.SelectedIndex, _
-                                             mySelHandleMouseDownCords.X, mySelHandleMouseDownCords.Y)
+                                             mySelHandleMouseDownCords.X, mySelHandleMouseDownCords.Y, _
+                                             lSelObj.SizingHandles(lSelObj.SizingHandles.SelectedIndex).GetPoint.X, _
+                                             lSelObj.SizingHandles(lSelObj.SizingHandles.SelectedIndex).GetPoint.Y)
                      ElseIf lList.Count > 0 Then
                         cApp.UndoList.AddNew("Move", lList, myCurrMouse.Up.X - myCurrMouse.Down.X, _
                                              myCurrMouse.Up.Y - myCurrMouse.Down.Y, 0)
@@ -3688,7 +3697,7 @@ L0:
             inX2 = inX1
             GetConstraintCords = FunctionResponse.OK
          Case GrDrawContraintTypes.XY
-            If dy < dx Then
+            If Math.Abs(dy) < Math.Abs(dx) Then
                inY2 = inY1
             Else
                inX2 = inX1
@@ -4143,6 +4152,7 @@ L0:
             myModel.SelectedObjects(J).Alive = False
          Next J
          Me.RefreshDisplay()
+         cApp.UndoList.AddNew("Cut", myModel.SelectedObjects, "None")
          Return myClipObjects
       End If
    End Function
@@ -4179,6 +4189,7 @@ L0:
             lList.Add(lObj, "")
          Next J
          Me.RefreshDisplay()
+         cApp.UndoList.AddNew("Paste", lList, "None")
          Return myClipObjects
       End If
    End Function
@@ -4305,7 +4316,10 @@ L0:
          End Try
          If UndoOperation = FunctionResponse.OK Then
             Me.RefreshDisplay()
+            If lICount + 1 <> myRedoCount Then myRedoList.Clear()
+            myRedoList.Add(cApp.UndoList.Item(lICount))
             cApp.UndoList.Remove(lICount)
+            myRedoCount = lICount
          End If
 
       End If
@@ -4313,13 +4327,14 @@ L0:
    '------------------------------------------------------------
    Public Function RedoOperation() As FunctionResponse
       Dim lICount As Integer
-
-      lICount = cApp.UndoList.Count - 1
+      ' Works on the newest undone entry; an entry added or removed since makes them stale.
+      If cApp.UndoList.Count <> myRedoCount Then myRedoList.Clear()
+      lICount = myRedoList.Count - 1
       RedoOperation = FunctionResponse.NotOK
       If lICount >= 0 Then
          Try
             Dim lop As cOperation
-            lop = cApp.UndoList.Item(lICount)
+            lop = myRedoList.Item(lICount)
             Dim I, U As Integer
             Dim lObj As cGraphicObject
             '------------------------------------------------------
@@ -4346,11 +4361,11 @@ L0:
                   Dim lY1, lZ1 As Double
                   Dim lHandleNo As Integer
                   If lPrmCnt > -1 Then lHandleNo = CInt(lop.Parameters(0))
-                  If lPrmCnt > 0 Then lY1 = CDbl(lop.Parameters(1))
-                  If lPrmCnt > 1 Then lZ1 = CDbl(lop.Parameters(2))
+                  If lPrmCnt > 2 Then lY1 = CDbl(lop.Parameters(3))
+                  If lPrmCnt > 3 Then lZ1 = CDbl(lop.Parameters(4))
                   For I = 0 To lop.TargetObjets.Count - 1
                      lObj = lop.TargetObjets(I)
-                     lObj.MoveHandleTo(lHandleNo, -lY1, -lZ1)
+                     lObj.MoveHandleTo(lHandleNo, lY1, lZ1)
                   Next
                   RedoOperation = FunctionResponse.OK
                Case "Cut"
@@ -4423,7 +4438,9 @@ L0:
          End Try
          If RedoOperation = FunctionResponse.OK Then
             Me.RefreshDisplay()
-            cApp.UndoList.Remove(lICount)
+            cApp.UndoList.Add(myRedoList.Item(lICount))
+            myRedoList.Remove(lICount)
+            myRedoCount = cApp.UndoList.Count
          End If
 
       End If

@@ -83,6 +83,55 @@ Public Class GraphicsTests
         End Using
     End Sub
 
+    ' Redo does again what Undo took back, a move or a handle drag, and a cut or paste is undone; the XY
+    ' constraint keeps a move mostly to the left horizontal.
+    <Fact>
+    Public Sub ViewerRedoesWhatWasUndoneAndUndoesACut()
+        StartApp("Detailer")
+        cApp.Tol.MousePickModel = 0.1
+        cApp.UndoList = New cOperations
+        Using tPic As New PictureBox With {.Width = 400, .Height = 400}
+            Dim tViewer As New cGraphicViewerGDI(tPic)
+            Dim tLine As New cGrEntLine(0, 0, 10, 10)
+            tViewer.GraphicModel = New cGraphicModel
+            tViewer.GraphicModel.GrObjects.Add(tLine, "")
+            tViewer.ResetView(True)
+            tViewer.GraphicModel.SelectAll()
+            tViewer.SelectionMove(1, 0)
+            tViewer.UndoOperation()
+            tViewer.RedoOperation()
+            Assert.Equal("1,0 1", tLine.Line.Pt1.X & "," & tLine.Line.Pt1.Y & " " & cApp.UndoList.Count)
+            tViewer.UndoOperation()
+            tViewer.SelectionCut()
+            tViewer.UndoOperation()
+            Assert.True(tLine.Alive)
+            Assert.Equal(0.0, tLine.Line.Pt1.X)
+            tViewer.SelectionPaste()
+            tViewer.UndoOperation()
+            Assert.Equal(1, tViewer.GraphicModel.GrObjects.Cast(Of cGraphicObject).Count(Function(o) o.Alive))
+
+            ' The line's end handle dragged from 10,10 to 12,10, undone and redone.
+            Dim tDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim tMove As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseMove", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Dim tUp As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            For Each tXY As Double() In {New Double() {10, 10}, New Double() {11, 10}, New Double() {12, 10}}
+                Dim tAt As PointF = tViewer.DevicePointFromPoint2D(Pt(tXY(0), tXY(1)))
+                Dim tArgs As New MouseEventArgs(MouseButtons.Left, 1, CInt(tAt.X), CInt(tAt.Y), 0)
+                If tXY(0) = 10 Then tDown.Invoke(tPic, New Object() {tArgs}) Else tMove.Invoke(tPic, New Object() {tArgs})
+                If tXY(0) = 12 Then tUp.Invoke(tPic, New Object() {tArgs})
+            Next
+            Dim tEnd As Double = Math.Round(tLine.Line.Pt2.X, 1)
+            tViewer.UndoOperation()
+            Dim tBack As Double = Math.Round(tLine.Line.Pt2.X, 1)
+            tViewer.RedoOperation()
+            Assert.Equal("12 10 " & tEnd & "," & 10, tEnd & " " & tBack & " " & Math.Round(tLine.Line.Pt2.X, 1) & "," & Math.Round(tLine.Line.Pt2.Y, 1))
+
+            tViewer.DrawConstraint = GrDrawContraintTypes.XY
+            Dim tPt As sPoint2D = tViewer.GetSnapedPoint(Pt(0, 0), Pt(-10, 2))
+            Assert.Equal("-10,0", tPt.X & "," & tPt.Y)
+        End Using
+    End Sub
+
     ' A dot extent call-out whose mark and text may both move: a point handle dragged, or moved to a
     ' point (as Undo does), takes the call-out's point there and leaves the text's offset along the
     ' line; the text handle, after the point handles, sets the offset.
