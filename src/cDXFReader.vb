@@ -610,12 +610,13 @@ Err:
                         ' gives size 6, and point 7 gives size 14.
                         ReDim Preserve Me.dxfPLines(aPolyLineIndex).Pts(myPtCount * 2)
                     End If
-                    ' CDbl parses by the current culture and throws on text that is not a number.
-                    Me.dxfPLines(aPolyLineIndex).Pts(myPtCount).X = CDbl(Me.ReadNextLine())
+                    ' Val reads the file's dot decimal whatever the culture, and gives 0 for text that
+                    ' is not a number.
+                    Me.dxfPLines(aPolyLineIndex).Pts(myPtCount).X = Val(Me.ReadNextLine())
                     ' Each X must be followed directly by group 20. Otherwise reading of this
                     ' polyline stops.
                     If Me.ReadNextLine() <> " 20" Then Exit While
-                    Me.dxfPLines(aPolyLineIndex).Pts(myPtCount).Y = CDbl(Me.ReadNextLine())
+                    Me.dxfPLines(aPolyLineIndex).Pts(myPtCount).Y = Val(Me.ReadNextLine())
                 Case Else
             End Select
         End While
@@ -641,13 +642,13 @@ Err:
                 Case "  8" ' Layer
                     Me.dxfCircles(aIndex).Layer = Me.ReadNextLine()
                 Case " 10"
-                    dxfCircles(aIndex).Center.X = CDbl(Me.ReadNextLine())
+                    dxfCircles(aIndex).Center.X = Val(Me.ReadNextLine())
                 Case " 20"
-                    dxfCircles(aIndex).Center.Y = CDbl(Me.ReadNextLine())
+                    dxfCircles(aIndex).Center.Y = Val(Me.ReadNextLine())
                 Case " 30"
-                    Me.dxfCircles(aIndex).Center.Z = CDbl(Me.ReadNextLine())
+                    Me.dxfCircles(aIndex).Center.Z = Val(Me.ReadNextLine())
                 Case " 40"
-                    Me.dxfCircles(aIndex).Rad = CDbl(Me.ReadNextLine())
+                    Me.dxfCircles(aIndex).Rad = Val(Me.ReadNextLine())
                 Case Else
             End Select
         End While
@@ -672,17 +673,17 @@ Err:
                 Case "  8", "8"
                     Me.dxfMTexts(aIndex).Layer = Me.ReadNextLine()
                 Case " 10", "10"
-                    Me.dxfMTexts(aIndex).RefPt.X = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).RefPt.X = Val(Me.ReadNextLine())
                 Case " 20", "20"
-                    Me.dxfMTexts(aIndex).RefPt.Y = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).RefPt.Y = Val(Me.ReadNextLine())
                 Case " 30", "30"
-                    Me.dxfMTexts(aIndex).RefPt.Z = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).RefPt.Z = Val(Me.ReadNextLine())
                 Case " 40", "40"
-                    Me.dxfMTexts(aIndex).Size = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).Size = Val(Me.ReadNextLine())
                 Case " 50", "50"
-                    Me.dxfMTexts(aIndex).Angle = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).Angle = Val(Me.ReadNextLine())
                 Case " 41", "41"
-                    Me.dxfMTexts(aIndex).RectW = CDbl(Me.ReadNextLine())
+                    Me.dxfMTexts(aIndex).RectW = Val(Me.ReadNextLine())
                 Case " 71", "71"
                     ' The attachment code from group 71 is stored as a number.
                     Me.dxfMTexts(aIndex).Align = CDbl(Me.ReadNextLine())
