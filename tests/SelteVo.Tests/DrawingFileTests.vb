@@ -138,38 +138,17 @@ Public Class DrawingFileTests
 
     ' A title block's MTEXT keeps its height (group 40) and the place of its point on it (group
     ' 71; 9 is bottom right, so the text ends at the point and stands on it); a closed polyline
-    ' whose flag also asks for linetype generation (1 + 128) comes back closed.
+    ' whose flag also asks for linetype generation (1 + 128) comes back closed; a circle keeps its
+    ' centre and radius. Read where the decimal separator is a comma, the file's dot decimals hold.
     <Fact>
-    Public Sub MTextAndPolylineReadWithTheirPlacesAndClosing()
+    Public Sub MTextPolylineAndCircleReadWithTheirPlacesAndClosingInAnyCulture()
         StartWithViewOptions()
         Dim tFile As String = Path.Combine(NewFolder(), "title.dxf")
         File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
             "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
             "  0", "MTEXT", "  8", "0", " 10", "2", " 20", "3", " 40", "0.5", " 71", "9", "  1", "NOTE", _
-            "  0", "LWPOLYLINE", "  8", "0", " 90", "3", " 70", "129", " 10", "0", " 20", "0", " 10", "4", " 20", "0", " 10", "4", " 20", "3", _
-            "  0", "ENDSEC", "  0", "EOF"})
-        Dim tR As New cDXFReader
-        Assert.Equal(FunctionResponse.OK, tR.ReadNativeModel(tFile))
-        Dim tRect As sRectangle2D = CType(tR.GetView2D().View2D.Annotations.Item(1), sTextBox).GetTextRectangle
-        Assert.Equal(0.5, tRect.Height, 6)
-        Assert.Equal(2.0, tRect.GetX2, 6)
-        Assert.Equal(3.0, tRect.Y1, 6)
-        Dim tPL As sPolyLine2D = tR.GetView2D().View2D.Plines(1)
-        Assert.Equal("0,0 4,0 4,3 0,0", String.Join(" ", Enumerable.Range(1, tPL.Points.Count).Select(Function(k) Pt(tPL.Points(k)))))
-        Directory.Delete(Path.GetDirectoryName(tFile), True)
-    End Sub
-
-    ' A title block read where the decimal separator is a comma keeps the dot decimals of its
-    ' file: the polyline's points, the circle's centre and radius, and the MTEXT's place and height.
-    <Fact>
-    Public Sub DXFReadInACommaDecimalCultureKeepsItsDecimals()
-        StartWithViewOptions()
-        Dim tFile As String = Path.Combine(NewFolder(), "title.dxf")
-        File.WriteAllLines(tFile, New String() {"  0", "SECTION", "  2", "TABLES", "  0", "TABLE", "  2", "LAYER", " 70", "1", _
-            "  0", "LAYER", "  2", "0", " 62", "7", "  0", "ENDTAB", "  0", "ENDSEC", "  0", "SECTION", "  2", "ENTITIES", _
-            "  0", "LWPOLYLINE", "  8", "0", " 90", "2", " 70", "0", " 10", "0.5", " 20", "1.25", " 10", "4.75", " 20", "1.25", _
+            "  0", "LWPOLYLINE", "  8", "0", " 90", "3", " 70", "129", " 10", "0.5", " 20", "1.25", " 10", "4.75", " 20", "1.25", " 10", "4.75", " 20", "3", _
             "  0", "CIRCLE", "  8", "0", " 10", "2.5", " 20", "1.5", " 30", "0.0", " 40", "0.75", _
-            "  0", "MTEXT", "  8", "0", " 10", "2.5", " 20", "3.5", " 40", "0.5", " 71", "7", "  1", "NOTE", _
             "  0", "ENDSEC", "  0", "EOF"})
         Dim tCulture As CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE")
@@ -181,13 +160,13 @@ Public Class DrawingFileTests
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = tCulture
         End Try
-        Assert.Equal("0.5,1.25 4.75,1.25", String.Join(" ", Enumerable.Range(1, tV.Plines(1).Points.Count).Select(Function(k) Pt(tV.Plines(1).Points(k)))))
-        Dim tB As sBounds2D = tV.Areas.Item(1).GetBounds()
-        Assert.Equal("1.75,0.75 3.25,2.25", Pt(New sPoint2D(tB.MinX, tB.MinY)) & " " & Pt(New sPoint2D(tB.MaxX, tB.MaxY)))
         Dim tRect As sRectangle2D = CType(tV.Annotations.Item(1), sTextBox).GetTextRectangle
         Assert.Equal(0.5, tRect.Height, 6)
-        Assert.Equal(2.5, tRect.X1, 6)
-        Assert.Equal(3.5, tRect.Y1, 6)
+        Assert.Equal(2.0, tRect.GetX2, 6)
+        Assert.Equal(3.0, tRect.Y1, 6)
+        Assert.Equal("0.5,1.25 4.75,1.25 4.75,3 0.5,1.25", String.Join(" ", Enumerable.Range(1, tV.Plines(1).Points.Count).Select(Function(k) Pt(tV.Plines(1).Points(k)))))
+        Dim tB As sBounds2D = tV.Areas.Item(1).GetBounds()
+        Assert.Equal("1.75,0.75 3.25,2.25", Pt(New sPoint2D(tB.MinX, tB.MinY)) & " " & Pt(New sPoint2D(tB.MaxX, tB.MaxY)))
         Directory.Delete(Path.GetDirectoryName(tFile), True)
     End Sub
 
