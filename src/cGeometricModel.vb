@@ -404,7 +404,7 @@ Public Class cGeometricModel
                 myObjects.Item(i).RotateZ(Rz)
                 myObjects.Item(i).TransformByMatrix(myTempMatrix)
                 ' Dr then moves it away from the Z axis, through the middle of its turned bounds.
-                tX = myObjects.Item(i).ComputeBounds().Model.MidX() : tY = myObjects.Item(i).ComputeBounds().Model.MidY()
+                With myObjects.Item(i).ComputeBounds().Model : tX = .MidX() : tY = .MidY() : End With
                 tR = Math.Sqrt(tX ^ 2 + tY ^ 2)
                 If tR > 0 Then tX = Dr * tX / tR : tY = Dr * tY / tR
                 myObjects.Item(i).Move(tX, tY, Dz)
@@ -417,7 +417,7 @@ Public Class cGeometricModel
         For i = 0 To n
             If GrObjects.Item(i).Selected Then
                 GrObjects.Item(i).RotateZ(Rz)
-                tX = GrObjects.Item(i).ProjectedBounds.MidX() : tY = GrObjects.Item(i).ProjectedBounds.MidY()
+                With GrObjects.Item(i).ProjectedBounds : tX = .MidX() : tY = .MidY() : End With
                 tR = Math.Sqrt(tX ^ 2 + tY ^ 2)
                 If tR > 0 Then tX = Dr * tX / tR : tY = Dr * tY / tR
                 GrObjects.Item(i).Move(tX, tY, Dz)
